@@ -9,7 +9,7 @@ Public Class EventTipi
     ''' <summary>
     ''' Sets only the error state and time; str stays Nothing unless a caller assigns it.
     ''' </summary>
-    Public Sub New(dt As DateTime, err As Boolean, errmsg As String)
+    Public Sub New(dt As DateTime, Optional err As Boolean = False, Optional errmsg As String = "")
         Me._Error = err
         Me._ErrorMessage = errmsg
         Me._Tarih = dt

@@ -328,20 +328,20 @@ a:
         ' File number 1 is fixed and also used by istanimyaz and Get_Debi, so these calls must
         ' not overlap.
         FileOpen(1, ds, OpenMode.Input, OpenAccess.Read)
-        Input(1, istasyon.istn)
-        Input(1, istasyon.suadi)
-        Input(1, istasyon.ista)
-        Input(1, istasyon.bolge)
-        Input(1, istasyon.acilistarihi)
-        Input(1, istasyon.kot)
-        Input(1, istasyon.yagisalani)
-        Input(1, istasyon.kordinat)
-        Input(1, istasyon.istnot)
-        Input(1, istasyon.telefon)
-        Input(1, istasyon.telefondis)
-        Input(1, istasyon.modemhq)
-        Input(1, istasyon.havza)
-        Input(1, istasyon.sifre)
+        FileSystem.Input(1, istasyon.istn)
+        FileSystem.Input(1, istasyon.suadi)
+        FileSystem.Input(1, istasyon.ista)
+        FileSystem.Input(1, istasyon.bolge)
+        FileSystem.Input(1, istasyon.acilistarihi)
+        FileSystem.Input(1, istasyon.kot)
+        FileSystem.Input(1, istasyon.yagisalani)
+        FileSystem.Input(1, istasyon.kordinat)
+        FileSystem.Input(1, istasyon.istnot)
+        FileSystem.Input(1, istasyon.telefon)
+        FileSystem.Input(1, istasyon.telefondis)
+        FileSystem.Input(1, istasyon.modemhq)
+        FileSystem.Input(1, istasyon.havza)
+        FileSystem.Input(1, istasyon.sifre)
         ' kot and yagisalani are stored times 100: 12345 on disk reads as 123.45.
         istasyon.kot = istasyon.kot / 100
         istasyon.yagisalani = istasyon.yagisalani / 100
@@ -355,25 +355,25 @@ a:
             ' over the caller's values. If the file cannot be read, the caller's values are
             ' kept.
             FileOpen(1, ds, OpenMode.Input, OpenAccess.Read)
-            Input(1, tmp)
-            Input(1, tmp)
-            Input(1, tmp)
-            Input(1, istasyon.bolge)
-            Input(1, tmp)
+            FileSystem.Input(1, tmp)
+            FileSystem.Input(1, tmp)
+            FileSystem.Input(1, tmp)
+            FileSystem.Input(1, istasyon.bolge)
+            FileSystem.Input(1, tmp)
             ' An empty stored opening date becomes today. Otherwise the caller's value is
             ' kept.
             If tmp = "" Then
                 istasyon.acilistarihi = Now.ToShortDateString
             End If
-            Input(1, istasyon.kot)
-            Input(1, istasyon.yagisalani)
-            Input(1, istasyon.kordinat)
-            Input(1, istasyon.istnot)
-            Input(1, istasyon.telefon)
-            Input(1, istasyon.telefondis)
-            Input(1, istasyon.modemhq)
-            Input(1, istasyon.havza)
-            Input(1, istasyon.sifre)
+            FileSystem.Input(1, istasyon.kot)
+            FileSystem.Input(1, istasyon.yagisalani)
+            FileSystem.Input(1, istasyon.kordinat)
+            FileSystem.Input(1, istasyon.istnot)
+            FileSystem.Input(1, istasyon.telefon)
+            FileSystem.Input(1, istasyon.telefondis)
+            FileSystem.Input(1, istasyon.modemhq)
+            FileSystem.Input(1, istasyon.havza)
+            FileSystem.Input(1, istasyon.sifre)
             istasyon.kot = istasyon.kot / 100
             istasyon.yagisalani = istasyon.yagisalani / 100
             FileClose(1)

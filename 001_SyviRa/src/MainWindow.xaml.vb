@@ -168,11 +168,11 @@ Public Class MainWindow
 
     End Sub
     Private Sub menuitem_about_Click(sender As Object, e As RoutedEventArgs) Handles menuitem_about.Click, vLinkButton8.MouseLeftButtonUp
-        frmAbout.Show()
+        My.Windows.frmAbout.Show()
     End Sub
 
     Private Sub vbtnipsett_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles vbtnipsett.MouseLeftButtonUp
-        frm_iplist.ShowDialog()
+        My.Windows.frm_iplist.ShowDialog()
         pgipstationitems.yenile()
     End Sub
 
@@ -201,7 +201,7 @@ Public Class MainWindow
     End Sub
 
     Private Sub vLinkButton2_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles vLinkButton2.MouseLeftButtonUp
-        frmServerAyarlari.Show()
+        My.Windows.frmServerAyarlari.Show()
     End Sub
 
     Private Sub Window_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
@@ -216,22 +216,22 @@ Public Class MainWindow
         End Try
     End Sub
     Private Sub mnserverayarlari_Click(sender As Object, e As RoutedEventArgs) Handles mnserverayarlari.Click
-        frmServerAyarlari.Show()
+        My.Windows.frmServerAyarlari.Show()
     End Sub
     Private Sub mniplistesi_Click(sender As Object, e As RoutedEventArgs) Handles mniplistesi.Click
-        frm_iplist.ShowDialog()
+        My.Windows.frm_iplist.ShowDialog()
         If si = 0 Then pgipitems.yenile()
         If si = 1 Then pgipstationitems.yenile()
     End Sub
 
     Private Sub MenuItem3_Click(sender As Object, e As RoutedEventArgs) Handles MenuItem3.Click
-        frmServerAyarlari.ShowDialog()
+        My.Windows.frmServerAyarlari.ShowDialog()
         If si = 0 Then pgipitems.yenile()
         If si = 1 Then pgipstationitems.yenile()
     End Sub
 
     Private Sub vlinkbtngnlayarlar_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles vlinkbtngnlayarlar.MouseLeftButtonUp
-        frm_ayarlar.ShowDialog()
+        My.Windows.frm_ayarlar.ShowDialog()
         If si = 1 Then
 
         Else
@@ -244,7 +244,7 @@ Public Class MainWindow
     End Sub
 
     Private Sub mngenelayarlar_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles mngenelayarlar.MouseLeftButtonUp
-        frm_ayarlar.ShowDialog()
+        My.Windows.frm_ayarlar.ShowDialog()
         If si = 1 Then
 
         Else
@@ -253,7 +253,7 @@ Public Class MainWindow
     End Sub
 
     Private Sub VLinkButton3_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles VLinkButton3.MouseLeftButtonUp
-        frm_lim_manuel_baglanti.ShowDialog()
+        My.Windows.frm_lim_manuel_baglanti.ShowDialog()
     End Sub
 
     Private Sub vbtnnotekaydet_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles vbtnnotekaydet.MouseLeftButtonUp

@@ -68,7 +68,7 @@ Partial Public Class Page_Ip_Items
     End Sub
 
     Private Sub VLinkButton1_MouseLeftButtonUp(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles VLinkButton1.MouseLeftButtonUp
-        frm_iplist.ShowDialog()
+        My.Windows.frm_iplist.ShowDialog()
         yenile()
     End Sub
 

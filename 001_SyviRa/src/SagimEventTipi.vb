@@ -16,7 +16,7 @@ Public Class SagimEventTipi
     Public ds As String
     Public tar As String
 
-    Public Sub New(ByVal dt As DateTime, ByVal err As Boolean, ByVal errmsg As String, ByVal _byts() As Byte)
+    Public Sub New(ByVal dt As DateTime, ByVal err As Boolean, Optional ByVal errmsg As String = "", Optional ByVal _byts() As Byte = Nothing)
         _Error = err
         _ErrorMessage = errmsg
         _Tarih = dt

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 
-
+Namespace My
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "12.0.0.0"),  _
  Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
 Partial Friend NotInheritable Class MySettings
@@ -250,6 +250,7 @@ Partial Friend NotInheritable Class MySettings
         End Set
     End Property
 End Class
+End Namespace
 
 Namespace My
     
@@ -258,9 +259,9 @@ Namespace My
     Friend Module MySettingsProperty
         
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
-        Friend ReadOnly Property Settings() As Global.SyviRa.MySettings
+        Friend ReadOnly Property Settings() As Global.SyviRa.My.MySettings
             Get
-                Return Global.SyviRa.MySettings.Default
+                Return Global.SyviRa.My.MySettings.Default
             End Get
         End Property
     End Module

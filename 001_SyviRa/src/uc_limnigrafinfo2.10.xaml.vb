@@ -418,7 +418,7 @@ Partial Public Class uc_limnigrafinfo2
 
                     ' DurumEvent is skipped only when an exception is raised outside the inner
                     ' file-writing Try; those exceptions are swallowed below.
-                    RaiseEvent DurumEvent(Me, True)
+                    RaiseEvent Durum(Me, True)
                 Else
                 End If
             Catch ex As Exception

@@ -328,7 +328,7 @@ Partial Public Class uc_limnigrafinfo2
                     End If 'otokayit  
                     ' Raised for every record system, including "2", which stores nothing. It is
                     ' not raised when an exception occurs.
-                    RaiseEvent DurumEvent(Me, True)
+                    RaiseEvent Durum(Me, True)
 
                 Catch ex As Exception
                     errlogadd("m2014-4-Şamandıralı_rev1 limnigraf iletişim " & _mpemlim2014_4_rev1_samandirali.ipdata.ip.ToString & "  " & ex.ToString)

@@ -358,7 +358,7 @@ Partial Public Class uc_limnigrafinfo2
 
                         ' This is raised only when nothing above threw to the Catch below. A
                         ' failure there shows the error labels and does not raise the event.
-                        RaiseEvent DurumEvent(Me, True)
+                        RaiseEvent Durum(Me, True)
 
                     Catch ex As Exception
                         genel.errlogadd("m2015-1-Şamandıralı limnigraf iletişim " & _mpemlim2015_1_samandirali.ipdata.ip.ToString & "  " & ex.ToString)

@@ -60,7 +60,7 @@ Partial Public Class uc_limnigrafinfo2
                     End Try
                 End If
                 ' Raised only when the reading carried no error, and after the log was written.
-                If eo.DurumEventEvent IsNot Nothing Then eo.DurumEventEvent.Invoke(eo, True)
+                If eo.DurumEvent IsNot Nothing Then eo.DurumEvent.Invoke(eo, True)
             End If
         End Sub
     End Class
@@ -224,7 +224,7 @@ Partial Public Class uc_limnigrafinfo2
                         End If
                     End If
                 End If
-                If er.DurumEventEvent IsNot Nothing Then er.DurumEventEvent.Invoke(er, True)
+                If er.DurumEvent IsNot Nothing Then er.DurumEvent.Invoke(er, True)
             End If
         End Sub
     End Class

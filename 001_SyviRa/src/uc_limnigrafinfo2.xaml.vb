@@ -18,30 +18,6 @@ Partial Public Class uc_limnigrafinfo2
     Public Property TimerDurumu As TimerDurumlari
 
 
-    Friend WithEvents anagrid As Grid
-    Friend WithEvents gridabone As Grid
-    Friend WithEvents lbltarihsaat As Label
-    Friend WithEvents StackPanel1 As StackPanel
-    Friend WithEvents lblseviye As Label
-    Friend WithEvents lblmin As Label
-    Friend WithEvents griddurum As Grid
-    Friend WithEvents lblsicakliklar As Label
-    Friend WithEvents prgbaraku As uc_ProgressBar
-    Friend WithEvents lblakuyuzde As Label
-    Friend WithEvents Grid1 As Grid
-    Friend WithEvents lblistasyonno As Label
-    Friend WithEvents lblistasyonadi As Label
-    Friend WithEvents vlinkbtn_baslat_durdur As vLinkButton
-    Friend WithEvents vlinkbtndurum As vLinkButton
-    Friend WithEvents Uc_ProgressBar1 As uc_ProgressBar
-    Friend WithEvents lblislembilgi As Label
-    Friend WithEvents pbislem As uc_ProgressBar
-    Friend WithEvents lblekbilgi As Label
-    Friend WithEvents imggraph As Image
-    Friend WithEvents imgnote As Image
-    Friend WithEvents imgaktar As Image
-    Friend WithEvents imgSettings As Image
-    Friend WithEvents imghata As Image
 
     Public isFirstConnected As Boolean = False
     Public dispatcherLimYenilemeTimer As DispatcherTimer

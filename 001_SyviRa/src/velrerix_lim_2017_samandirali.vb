@@ -30,7 +30,7 @@ Public Class velrerix_lim_2017_samandirali
     Public rawbytes As Byte() = Nothing
 
     Dim netstream As NetworkStream
-    Dim thisthread As Threading.Thread
+    Dim thisthread As System.Threading.Thread
     Dim filesroot As String = ""
     Dim yazdialdi As Boolean = False
     Sub New(_ipdata As Ip_Data_Type)
@@ -48,9 +48,9 @@ Public Class velrerix_lim_2017_samandirali
 
         End Try
         If ipdata.isSerial = True Then
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_LimBilgileriniAl))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_LimBilgileriniAl))
         Else
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_Bilgileri_Al))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_Bilgileri_Al))
         End If
 
         thisthread.Start()
@@ -65,9 +65,9 @@ Public Class velrerix_lim_2017_samandirali
 
         End Try
         If ipdata.isSerial = True Then
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_Lim_files_Al))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_Lim_files_Al))
         Else
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_dolsyalari_al))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_dolsyalari_al))
         End If
 
         thisthread.Start()
@@ -81,9 +81,9 @@ Public Class velrerix_lim_2017_samandirali
 
         End Try
         If ipdata.isSerial = True Then
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_LimKur5))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_LimKur5))
         Else
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf ip_Lim_Kur5))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf ip_Lim_Kur5))
         End If
 
         thisthread.Start()
@@ -95,9 +95,9 @@ Public Class velrerix_lim_2017_samandirali
 
         End Try
         If ipdata.isSerial = True Then
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_LimBilgileriniKur))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_LimBilgileriniKur))
         Else
-            thisthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_Bilgileri_Kur))
+            thisthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_Bilgileri_Kur))
         End If
 
         thisthread.Start()
@@ -125,11 +125,11 @@ Public Class velrerix_lim_2017_samandirali
             sagimbitsaat = bitsaat
             sagimdk = dk
             tar = _tar
-            Dim newthread As Threading.Thread
+            Dim newthread As System.Threading.Thread
             If ipdata.isSerial = True Then
-                newthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_SagimYap))
+                newthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_SagimYap))
             Else
-                newthread = New Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_Sagim_Yap_Yeni))
+                newthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_Sagim_Yap_Yeni))
             End If
             newthread.Start()
         End If
@@ -228,7 +228,7 @@ Public Class velrerix_lim_2017_samandirali
             End If
             If connected = True Then
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
                 Dim yazi_bytes As Byte() = System.Text.Encoding.ASCII.GetBytes("FILES:" & filesroot)
 
                 Dim rbuffer(1024) As Byte
@@ -236,7 +236,7 @@ Public Class velrerix_lim_2017_samandirali
 
                 ' The send runs through the dispatcher, and Invoke blocks this worker until it has
                 ' executed.
-                Application.Dispatcher.Invoke(New Action(Sub()
+                My.Application.Dispatcher.Invoke(New Action(Sub()
                                                               tcpsocket.Send(yazi_bytes, SocketFlags.None)
 
 
@@ -298,7 +298,7 @@ Public Class velrerix_lim_2017_samandirali
             End If
             If connected = True Then
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
 
                 ' Frame: "KUR5:", then the serial number zero-padded to 10 (for example "1234"
                 ' becomes "0000001234"), the baud value zero-padded to 9, a fixed tail, "#" and CR
@@ -310,7 +310,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim rbuffer(1024) As Byte
 
                 Dim rc As Integer = 0
-                Application.Dispatcher.Invoke(New Action(Sub()
+                My.Application.Dispatcher.Invoke(New Action(Sub()
                                                               If tcpsocket.Connected = True Then
                                                                   tcpsocket.Send(yazi_bytes)
                                                               End If
@@ -347,7 +347,7 @@ Public Class velrerix_lim_2017_samandirali
             End If
             If connected = True Then
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
                 Dim btlen As Integer
                 Dim strbas As String = ""
                 ' Record: a 10-character date, "-", a 10-character time, "-", twelve 10-character
@@ -387,7 +387,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim rbuffer(1024) As Byte
                 Dim rc As Integer = 0
 
-                Application.Dispatcher.Invoke(New Action(Sub()
+                My.Application.Dispatcher.Invoke(New Action(Sub()
                                                               If tcpsocket.Connected = True Then
                                                                   tcpsocket.Send(yazi_bytes)
                                                               End If
@@ -404,7 +404,7 @@ Public Class velrerix_lim_2017_samandirali
                 yazi_bytes = System.Text.Encoding.ASCII.GetBytes(yazi)
 
 
-                Application.Dispatcher.Invoke(New Action(Sub()
+                My.Application.Dispatcher.Invoke(New Action(Sub()
                                                               If tcpsocket.Connected = True Then
                                                                   tcpsocket.Send(yazi_bytes)
                                                               End If
@@ -422,7 +422,7 @@ Public Class velrerix_lim_2017_samandirali
                 yazi_bytes = System.Text.Encoding.ASCII.GetBytes(yazi)
 
 
-                Application.Dispatcher.Invoke(New Action(Sub()
+                My.Application.Dispatcher.Invoke(New Action(Sub()
                                                               If tcpsocket.Connected = True Then
                                                                   tcpsocket.Send(yazi_bytes)
                                                               End If
@@ -457,7 +457,7 @@ Public Class velrerix_lim_2017_samandirali
             End If
             If connected = True Then
                 'veri almadan once bir sure bekle 
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
 
 
 
@@ -626,14 +626,14 @@ Public Class velrerix_lim_2017_samandirali
     End Sub
     Private Sub _Lim_Sagim_Yap()
         Try
-            Threading.Thread.Sleep(2000)
+            System.Threading.Thread.Sleep(2000)
             socketbagla()
             If connected = True Then
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
 
 
-                Threading.Thread.Sleep(2000)
+                System.Threading.Thread.Sleep(2000)
 
 
                 Dim yazi As Byte() = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & Convert.ToChar(13) & Convert.ToChar(10))
@@ -705,16 +705,16 @@ Public Class velrerix_lim_2017_samandirali
     ''' </summary>
     Private Sub _Lim_Sagim_Yap_Yeni()
         Try
-            Threading.Thread.Sleep(2000)
+            System.Threading.Thread.Sleep(2000)
             If connected = False Or denemesayisi > 2 Then
                 socketbagla()
             End If
             If connected = True Then
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
 
 
-                Threading.Thread.Sleep(2000)
+                System.Threading.Thread.Sleep(2000)
                 Dim timeout As Integer = 0
                 Dim perstr As String = ""
                 ' sagimdk is in minutes. timeout holds a byte count that ends the read, not a
@@ -751,7 +751,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim rbuffer(1024) As Byte
                 Dim cur_buf_len As Integer = 0
                 Dim rc As Integer = 0
-                Application.Dispatcher.Invoke(New Action(Sub()
+                My.Application.Dispatcher.Invoke(New Action(Sub()
                                                               If tcpsocket.Connected = True Then
                                                                   tcpsocket.Send(sgm_buf)
                                                               End If
@@ -871,7 +871,7 @@ Public Class velrerix_lim_2017_samandirali
                 For indexer = 0 To 10
 
 
-                    Threading.Thread.Sleep(100)
+                    System.Threading.Thread.Sleep(100)
 
                     Dim datastr As String = sp.ReadExisting
 
@@ -937,14 +937,14 @@ Public Class velrerix_lim_2017_samandirali
             If SeriPortAc() = True Then
 
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
 
                 Dim strrx As String = "KUR5:" & yaziolustur(serialno, "0", True, "0", 10) & yaziolustur(baudh, "0", True, "0", 9) & "010014720561000120000          #" & vbNewLine
                 Dim buflen As Integer = strrx.Length
                 Dim yazi As String = strrx
 
                 sp.Write(yazi)
-                Threading.Thread.Sleep(200)
+                System.Threading.Thread.Sleep(200)
                 Dim str As String = sp.ReadExisting()
 
 
@@ -959,7 +959,7 @@ Public Class velrerix_lim_2017_samandirali
             If SeriPortAc() = True Then
 
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
 
                 Dim yaz As String = ""
 
@@ -986,7 +986,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim yazi As String = strrx
 
                 sp.Write(yazi)
-                Threading.Thread.Sleep(200)
+                System.Threading.Thread.Sleep(200)
                 Dim str As String = sp.ReadExisting()
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
@@ -1003,7 +1003,7 @@ Public Class velrerix_lim_2017_samandirali
 
 
                 'cihaza baslik bilgisini gonder
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
                 Dim totalReadLen2 As Integer = 0
                 Dim records_to_read As Integer = 0
                 Dim byte_count_to_read As Integer = 0
@@ -1035,11 +1035,11 @@ Public Class velrerix_lim_2017_samandirali
                 ' Whatever otokayitsiklik is, the serial request is always BASL:1. The read ends
                 ' at the first 200 ms pause, not at a byte count.
                 sp.Write("BASL:1" + vbNewLine)
-                Dim yazi As String = Me.ipdata.StationNo
+                Dim yazi As String = Me.ipdata.IstasyonNo
                 Dim prevLen As Integer = 0
 
                 Dim totalbytes As Byte() = Nothing
-                Threading.Thread.Sleep(100)
+                System.Threading.Thread.Sleep(100)
                 While (True)
                     Dim readBuffer(4096) As Byte
                     Dim currentReadLen As Integer
@@ -1143,7 +1143,7 @@ Public Class velrerix_lim_2017_samandirali
         Try
             If SeriPortAc() = True Then
                 'One additional timer for the acutal transmission ON
-                Threading.Thread.Sleep(2000)
+                System.Threading.Thread.Sleep(2000)
                 sp.Write("FILES:" & filesroot & vbNewLine)
 
 
@@ -1151,7 +1151,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim totalbytes As Byte() = Nothing
 
 
-                Threading.Thread.Sleep(2000)
+                System.Threading.Thread.Sleep(2000)
                 Dim retryreadct = 0
                 ' retryreadct is never reset by incoming data, so the listing ends at the third
                 ' read timeout counted over the whole transfer.
@@ -1182,7 +1182,7 @@ Public Class velrerix_lim_2017_samandirali
                         Array.Resize(readBuffer, currentReadLen)
                         Array.Resize(totalbytes, prevLength + currentReadLen)
                         readBuffer.CopyTo(totalbytes, prevLength)
-                        Threading.Thread.Sleep(300)
+                        System.Threading.Thread.Sleep(300)
                     End If
 
                 End While
@@ -1202,7 +1202,7 @@ Public Class velrerix_lim_2017_samandirali
 
             If SeriPortAc() = True Then
                 'One additional timer for the acutal transmission ON
-                Threading.Thread.Sleep(1000)
+                System.Threading.Thread.Sleep(1000)
 
                 Dim timeout As Integer = 0
                 Dim perstr As String = ""
@@ -1236,7 +1236,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim currentReadLen As Integer = 0
                 Dim retryreadct = 0
                 Dim totalbytes As Byte() = Nothing
-                Threading.Thread.Sleep(200)
+                System.Threading.Thread.Sleep(200)
                 ' The transfer ends at the fourth read timeout. The byte count chosen above is not
                 ' used to stop it.
                 While (True)
