@@ -156,7 +156,7 @@ Public Class MainWindow
             Me.lblgeneltargun.Content = Date.Now.Day.ToString
         End If
         Try
-            Me.lblgeneltargunyazi.Content = genel.sTarihGun(Date.Now.DayOfWeek - 1)
+            Me.lblgeneltargunyazi.Content = genel.sTarihGun((Date.Now.DayOfWeek + 6) Mod 7)
             Me.lblgeneltarsaat.Content = Date.Now.ToShortTimeString
             Me.lblgeneltaryil.Content = Date.Now.Year.ToString()
             Me.lblgentaray.Content = genel.sTarihAy(Date.Now.Month - 1).ToString()
@@ -184,7 +184,7 @@ Public Class MainWindow
         anaformyenile(0)
     End Sub
 
-    Private Sub vLinkButton7_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles vLinkButton7.MouseLeftButtonUp, MenuItem2.MouseLeftButtonUp
+    Private Sub vLinkButton7_MouseLeftButtonUp(sender As Object, e As RoutedEventArgs) Handles vLinkButton7.MouseLeftButtonUp, MenuItem2.Click
         System.Diagnostics.Process.Start("http://ixvemex.example/")
     End Sub
 
@@ -243,7 +243,7 @@ Public Class MainWindow
         pgipstationitems.yenile()
     End Sub
 
-    Private Sub mngenelayarlar_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles mngenelayarlar.MouseLeftButtonUp
+    Private Sub mngenelayarlar_MouseLeftButtonUp(sender As Object, e As RoutedEventArgs) Handles mngenelayarlar.Click
         My.Windows.frm_ayarlar.ShowDialog()
         If si = 1 Then
 

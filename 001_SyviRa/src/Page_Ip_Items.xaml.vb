@@ -6,7 +6,7 @@ Partial Public Class Page_Ip_Items
         ' Cleared first so a refresh does not add duplicate rows.
         gridlst.Children.Clear()
 
-        Dim xmlinput As String = apppath + "SelectedIpList.xml"
+        Dim xmlinput As String = apppath + "\SelectedIpList.xml"
         Dim okunan2 As String = ""
         If IO.File.Exists(xmlinput) Then okunan2 = IO.File.ReadAllText(xmlinput)
         Dim ipls = okunan2.Split({"#"c})
@@ -48,7 +48,7 @@ Partial Public Class Page_Ip_Items
         Next
 
         If selecteditems.Count <> 0 Then
-            Dim xmlinput As String = apppath + "SelectedIpList.xml"
+            Dim xmlinput As String = apppath + "\SelectedIpList.xml"
             ' The file is overwritten only when something is chosen, so an empty selection keeps
             ' the earlier saved list.
             IO.File.WriteAllText(xmlinput, w)

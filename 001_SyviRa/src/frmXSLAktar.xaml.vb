@@ -7,7 +7,7 @@ Partial Public Class frmXSLAktar
     Public dosyakonum As String = ""
     Public hqdos As String = ""
     Public AnlikDataDs As String = ""
-    Public Class datayapisi
+    Public Structure datayapisi
         Public tarih As Date
         Public seviye As Double
         Public debi As Double
@@ -15,7 +15,7 @@ Partial Public Class frmXSLAktar
         ''' Hourly readings keep the default of 0.
         ''' </summary>
         Public turu As Integer 'max=2,min=1,ortalama=3,maxsaat=4,
-    End Class
+    End Structure
     Dim datalar As New List(Of datayapisi)
     Dim hqbl As Boolean = False
 
@@ -216,8 +216,8 @@ Partial Public Class frmXSLAktar
     End Sub
     Private Sub VLinkButton1_MouseLeftButtonUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles VLinkButton1.MouseLeftButtonUp
         Try
-            Me.Close()
             Me.DialogResult = False
+            Me.Close()
 
         Catch ex As Exception
 

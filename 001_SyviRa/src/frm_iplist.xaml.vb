@@ -28,6 +28,7 @@ Partial Public Class frm_iplist
                 End If
             Next
         Next
+        Dim kayitli As New List(Of Ip_Data_Type)(dm)
         dm.Sort(Function(x As Ip_Data_Type, y As Ip_Data_Type) As Integer
                     If x.ip Is Nothing AndAlso y.ip Is Nothing Then
                         Return 0
@@ -43,14 +44,11 @@ Partial Public Class frm_iplist
         For a As Integer = 0 To dm.Count - 1
             Dim x As New uc_ip_item
             x.Data = dm(a)
-            ' no is the index in the sorted dm, which is the index the delete handler removes.
-            x.no = a
+            ' no is the index in the stored (unsorted) list, which genel.Ip_Data_Ekle_Sil uses.
+            x.no = kayitli.IndexOf(dm(a))
             AddHandler x.SilClick, Sub(o As Object, es As Integer)
                                        If MsgBox("IP adresini silmek istediğinizden emin misiniz?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                                           ' Saving dm writes the whole list back in its sorted
-                                           ' order.
-                                           dm.RemoveAt(es)
-                                           Ip_Data_Kaydet(dm)
+                                           Ip_Data_Ekle_Sil(Nothing, es)
                                            yenile()
                                        End If
                                    End Sub

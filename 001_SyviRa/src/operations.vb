@@ -378,7 +378,7 @@ Public Class operations
             Dim tsorgu As OracleConnection = GetOracleConnection(sqlname.name)
             ' TARIH is the station's own timestamp and PCTARIH is this machine's clock at insert.
             ' Aku is divided by 10, e.g. 125 becomes "12,5". NEM and HIZ are always written as 0.
-            Dim command2 As New OracleCommand("INSERT INTO ANLIKOLCUMLER (ID, IST_ID, ISTNO, TARIH, PCTARIH, SEVIYE, DEBI, SICAKLIK, SUSICAKLIK,NEM,AKU,HIZ) VALUES (ANLIKOLCUMLER_SEQ.nextval, '" & sqlistasyon.SQL_ID.ToString & "', :istno, " & DateToOracleSqlDateString(istasyon.LimDate) & ", " & DateToOracleSqlDateString(Now) & ", '" & istasyon.Level.ToString.Replace(".", ",") & "', '" & genel.Get_Debi(ipdata.debiakimdosyasi, istasyon.Level).ToString.Replace(".", ",") & "', :sicaklik, :susicaklik, '" & "0" & "', '" & CStr(istasyon.Aku / 10).Replace(".", ",") & "', '" & "0" & "')", tsorgu)
+            Dim command2 As New OracleCommand("INSERT INTO ANLIKOLCUMLER (ID, IST_ID, ISTNO, TARIH, PCTARIH, SEVIYE, DEBI, SICAKLIK, SUSICAKLIK,NEM,AKU,HIZ) VALUES (ANLIKOLCUMLER_SEQ.nextval, '" & sqlistasyon.SQL_ID.ToString & "', :istno, " & DateToOracleSqlDateString(istasyon.LimDate) & ", " & DateToOracleSqlDateString(Now) & ", '" & istasyon.Level.ToString.Replace(".", ",") & "', '" & genel.Get_Debi(ipdata.debiakimdosyasi, istasyon.Level * 100).ToString.Replace(".", ",") & "', :sicaklik, :susicaklik, '" & "0" & "', '" & CStr(istasyon.Aku / 10).Replace(".", ",") & "', '" & "0" & "')", tsorgu)
             command2.BindByName = True
             command2.Parameters.Add(New OracleParameter("istno", istasyon.StationNo))
             command2.Parameters.Add(New OracleParameter("sicaklik", istasyon.HavaSicakligi.Replace(".", ",")))

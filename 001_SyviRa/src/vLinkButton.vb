@@ -57,8 +57,9 @@ Public Class vLinkButton
         End If
     End Sub
     Friend Sub buttonlarıyenile()
-        ' The parent must be a Grid, or this fails.
-        Dim par = CType(Parent, Grid)
+        ' Only siblings in the same Panel are cleared; a button in a Border or Expander has none.
+        Dim par = TryCast(Parent, Panel)
+        If par Is Nothing Then Exit Sub
         For Each v As UIElement In par.Children
             If TypeOf v Is vLinkButton Then
                 Dim vv = CType(v, vLinkButton)

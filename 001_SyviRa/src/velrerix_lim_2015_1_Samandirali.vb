@@ -1119,10 +1119,9 @@ Public Class velrerix_lim_2015_1_Samandirali
                     pemliminfo.Smsgondermezamani = cv.Substring(107, 2)
 
                     Dim bu As String = cv.Substring(111, 5)
-                    ' A leading "-" at column 111 is skipped, and the five characters after it are
-                    ' read.
+                    ' A leading "-" at column 111 makes the five characters after it negative.
                     If cv.Substring(111, 1) = "-" Then
-                        pemliminfo.Esel = CSng(cv.Substring(112, 5))
+                        pemliminfo.Esel = -CSng(cv.Substring(112, 5))
                     Else
                         pemliminfo.Esel = CSng(cv.Substring(111, 5))
                     End If

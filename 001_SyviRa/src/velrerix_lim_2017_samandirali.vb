@@ -223,7 +223,7 @@ Public Class velrerix_lim_2017_samandirali
             ' denemesayisi rises after each send and falls only after success, so a call that
             ' throws leaves it raised. Once it passes 2 the socket is rebuilt here or in the catch
             ' below.
-            If tcpsocket.Connected = False Or connected = False Or denemesayisi > 2 Then
+            If tcpsocket Is Nothing OrElse tcpsocket.Connected = False Or connected = False Or denemesayisi > 2 Then
                 socketbagla()
             End If
             If connected = True Then
@@ -293,7 +293,7 @@ Public Class velrerix_lim_2017_samandirali
     Private Sub ip_Lim_Kur5()
 
         Try
-            If tcpsocket.Connected = False Or connected = False Or denemesayisi > 2 Then
+            If tcpsocket Is Nothing OrElse tcpsocket.Connected = False Or connected = False Or denemesayisi > 2 Then
                 socketbagla()
             End If
             If connected = True Then
@@ -342,7 +342,7 @@ Public Class velrerix_lim_2017_samandirali
     Private Sub _Lim_Bilgileri_Kur()
 
         Try
-            If tcpsocket.Connected = False Or connected = False Or denemesayisi > 2 Then
+            If tcpsocket Is Nothing OrElse tcpsocket.Connected = False Or connected = False Or denemesayisi > 2 Then
                 socketbagla()
             End If
             If connected = True Then
@@ -1100,10 +1100,10 @@ Public Class velrerix_lim_2017_samandirali
                 pemliminfo.Aku = str.Substring(103, 3)
                 pemliminfo.Smsgondermezamani = str.Substring(107, 2)
                 Dim eselstr As String = str.Substring(111, 5)
-                ' A leading minus is skipped and not kept, so Esel is stored unsigned. Unlike the
+                ' A leading minus makes Esel negative. Unlike the
                 ' TCP path, the temperatures below are stored without the conversion above 128.
                 If str.Substring(111, 1) = "-" Then
-                    pemliminfo.Esel = str.Substring(112, 5)
+                    pemliminfo.Esel = -CSng(str.Substring(112, 5))
                 Else
                     pemliminfo.Esel = str.Substring(111, 5)
                 End If
