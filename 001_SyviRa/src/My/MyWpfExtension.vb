@@ -14,8 +14,7 @@ Namespace My
             ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Devices.Computer)
         Private s_User As ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.User) = New  _
             ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.ApplicationServices.User)
-        Private s_Windows As ThreadSafeObjectProvider(Of MyWindows) = New  _
-            ThreadSafeObjectProvider(Of MyWindows)
+        Private s_Windows As ThreadSafeObjectProvider(Of MyWindows)
         Private s_Log As ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Logging.Log) = New ThreadSafeObjectProvider(Of Global.Microsoft.VisualBasic.Logging.Log)
         <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")> _
         Friend ReadOnly Property Application() As Global.SyviRa.Application
@@ -47,6 +46,7 @@ Namespace My
         Friend ReadOnly Property Windows() As MyWindows
             <Global.System.Diagnostics.DebuggerHidden()> _
             Get
+                If s_Windows Is Nothing Then s_Windows = New ThreadSafeObjectProvider(Of MyWindows)
                 Return s_Windows.GetInstance()
             End Get
         End Property
