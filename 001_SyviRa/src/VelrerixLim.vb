@@ -158,7 +158,7 @@ Partial Public Class VelrerixLim
     ''' 0–5, RecordInterval 7, Level 11–12, Suyuzu 13–14, LimCode/SerialNo 41–42, sagimbas 43,
     ''' sagimtam 45, sagimson 47, AlarmLevelMax 68–69, AlarmLevelMin 70–71, StationName 100–119,
     ''' StationNo 120–139, WaterName 140–159, TelNo 160–174, TelNo2 175–189, url 190–204, kulladi
-    ''' 205–219, sifre 230–244, min/max levels 251–255. Getters throw when the record is shorter
+    ''' 205–219, sifre 230–244, min/max levels 251–254. Getters throw when the record is shorter
     ''' than the offset they read.
     ''' </summary>
     Private rawdata As String = ""
@@ -260,8 +260,8 @@ Partial Public Class VelrerixLim
 
     Public Property MinLevel() As levelType
         Get
-            ' Mid counts from 1, so these calls read zero-based offsets 251 and 252. The same
-            ' applies to 254 and 255 in MaxLevel.
+            ' Mid counts from 1, so these calls read zero-based offsets 251 and 252, and 253 and
+            ' 254 in MaxLevel. The setters write the same offsets.
             Dim Val1 As Integer = Convert.ToByte(Mid(rawdata, 252, 1)(0))
             Dim Val2 As Integer = Convert.ToByte(Mid(rawdata, 253, 1)(0))
             ' The level is stored as tenths in two big-endian bytes. High byte 4 and low byte 210
@@ -272,14 +272,10 @@ Partial Public Class VelrerixLim
         Set(ByVal Value As levelType)
             Value.value *= 10
             Dim tempstr As String = ""
-            If CLng(Value.value) \ 256 <> 0 Then
-                tempstr = tempstr + Convert.ToChar(CByte(CLng(Value.value) \ 256))
-            End If
+            tempstr = tempstr + Convert.ToChar(CByte(CLng(Value.value) \ 256))
             ' ((v/256) - (v\256))*256 is v mod 256. For 1234 it gives (4.8203 - 4)*256 = 210.
-            If ((Value.value / 256) - (CLng(Value.value) \ 256)) * 256 <> 0 Then
-                tempstr = tempstr + Convert.ToChar(CByte(((Value.value / 256) - (CLng(Value.value) \ 256)) * 256))
-            End If
-            degerdegis(rawdata, 252, 2, tempstr)
+            tempstr = tempstr + Convert.ToChar(CByte(((Value.value / 256) - (CLng(Value.value) \ 256)) * 256))
+            degerdegis(rawdata, 251, 2, tempstr)
         End Set
     End Property
     Public Property MaxLevel() As levelType
@@ -292,9 +288,9 @@ Partial Public Class VelrerixLim
         Set(ByVal Value As levelType)
             Value.value *= 10
             Dim tempstr As String = ""
-            If CLng(Value.value) \ 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(CLng(Value.value) \ 256))
-            If ((Value.value / 256) - (CLng(Value.value) \ 256)) * 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(((Value.value / 256) - (CLng(Value.value) \ 256)) * 256))
-            degerdegis(rawdata, 254, 2, tempstr)
+            tempstr = tempstr + Convert.ToChar(CByte(CLng(Value.value) \ 256))
+            tempstr = tempstr + Convert.ToChar(CByte(((Value.value / 256) - (CLng(Value.value) \ 256)) * 256))
+            degerdegis(rawdata, 253, 2, tempstr)
         End Set
     End Property
 
@@ -310,8 +306,8 @@ Partial Public Class VelrerixLim
 
         Set(ByVal Value As Integer)
             Dim tempstr As String = ""
-            If Value \ 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(Value \ 256))
-            If ((Value / 256) - (Value \ 256)) * 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (Value \ 256)) * 256))
+            tempstr = tempstr + Convert.ToChar(CByte(Value \ 256))
+            tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (Value \ 256)) * 256))
             degerdegis(rawdata, 41, 2, tempstr)
         End Set
     End Property
@@ -326,7 +322,7 @@ Partial Public Class VelrerixLim
         Set(ByVal Value As Double)
             Value *= 10
             Dim tempstr As String = ""
-            If CLng(Value) \ 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(CLng(Value) \ 256))
+            tempstr = tempstr + Convert.ToChar(CByte(CLng(Value) \ 256))
             ' The high and low bytes are written as two separate one-character fields at 68 and
             ' 69.
             degerdegis(rawdata, 68, 1, tempstr)
@@ -334,7 +330,7 @@ Partial Public Class VelrerixLim
             ' If the low byte cannot be converted to a byte, CByte overflows and 255 is stored
             ' instead.
             Try
-                If ((Value / 256) - (CLng(Value) \ 256)) * 256 <> 0 Then tempstr2 = tempstr2 + Convert.ToChar(CByte(((Value / 256) - (CLng(Value) \ 256)) * 256))
+                tempstr2 = tempstr2 + Convert.ToChar(CByte(((Value / 256) - (CLng(Value) \ 256)) * 256))
             Catch ex As Exception
                 tempstr2 = tempstr2 + Convert.ToChar(CByte(255))
             End Try
@@ -352,8 +348,8 @@ Partial Public Class VelrerixLim
         Set(ByVal Value As Double)
             Value *= 10
             Dim tempstr As String = ""
-            If CLng(Value) \ 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(CLng(Value) \ 256))
-            If ((Value / 256) - (CLng(Value) \ 256)) * 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (CLng(Value) \ 256)) * 256))
+            tempstr = tempstr + Convert.ToChar(CByte(CLng(Value) \ 256))
+            tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (CLng(Value) \ 256)) * 256))
             degerdegis(rawdata, 70, 2, tempstr)
         End Set
     End Property
@@ -367,8 +363,8 @@ Partial Public Class VelrerixLim
         Set(ByVal Value As Double)
             Value *= 10
             Dim tempstr As String = ""
-            If CLng(Value) \ 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(CLng(Value) \ 256))
-            If ((Value / 256) - (CLng(Value) \ 256)) * 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (CLng(Value) \ 256)) * 256))
+            tempstr = tempstr + Convert.ToChar(CByte(CLng(Value) \ 256))
+            tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (CLng(Value) \ 256)) * 256))
             degerdegis(rawdata, 11, 2, tempstr)
         End Set
     End Property
@@ -412,8 +408,8 @@ Partial Public Class VelrerixLim
 
         Set(ByVal Value As Integer)
             Dim tempstr As String = ""
-            If Value \ 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(Value \ 256))
-            If ((Value / 256) - (Value \ 256)) * 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (Value \ 256)) * 256))
+            tempstr = tempstr + Convert.ToChar(CByte(Value \ 256))
+            tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (Value \ 256)) * 256))
             degerdegis(rawdata, 41, 2, tempstr)
 
         End Set
@@ -427,8 +423,8 @@ Partial Public Class VelrerixLim
 
         Set(ByVal Value As Integer)
             Dim tempstr As String = ""
-            If Value \ 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(Value \ 256))
-            If ((Value / 256) - (Value \ 256)) * 256 <> 0 Then tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (Value \ 256)) * 256))
+            tempstr = tempstr + Convert.ToChar(CByte(Value \ 256))
+            tempstr = tempstr + Convert.ToChar(CByte(((Value / 256) - (Value \ 256)) * 256))
             degerdegis(rawdata, 13, 2, tempstr)
         End Set
     End Property
@@ -566,6 +562,46 @@ Partial Public Class VelrerixLim
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Fetches the day blocks blokstart..blokend. The request is framed as SetDatafromip frames its
+    ''' upload: after the "BASI" greeting, byte 254, "SAG", blokstart and blokend as one character
+    ''' each, "son", then CR LF. The device answers with day blocks in the layout genel.DataCikar
+    ''' reads (FE FE, day, month, year-2000, 3-byte readings) and ends them with FF FF FF FF; the
+    ''' reply is read until that mark or until the device closes the connection.
+    ''' </summary>
+    Private Sub sagimyap()
+        Try
+            sagimdata = New SagimEventTipi(Now, False, "", SagimBloklariniAl(blokstart, blokend))
+        Catch ex As Exception
+            sagimdata = New SagimEventTipi(Now, True, ex.ToString)
+        End Try
+        RaiseEvent EventLimnigrafıSagimBitti(Me, sagimdata)
+    End Sub
+
+    ''' <summary>
+    ''' The download itself, also used by pemlimgeneldata; it throws when the device does not greet.
+    ''' </summary>
+    Friend Function SagimBloklariniAl(ByVal blokstart As Integer, ByVal blokend As Integer) As Byte()
+        Dim veri0(2048) As Byte
+        Dim gelen As New List(Of Byte)
+        Dim sockets As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
+        sockets.ReceiveTimeout = 120000
+        sockets.SendTimeout = 120000
+        sockets.Connect(ipadress, port)
+        Try
+            Dim incomingcount As Int32 = sockets.Receive(veri0)
+            If ConvertBytetoString(veri0).Substring(0, 4) <> "BASI" Then Throw New Exception("BASI gelmedi.")
+            sockets.Send(ConvertStringtoByte(Convert.ToChar(CByte(254)) + "SAG" + Convert.ToChar(CByte(blokstart)) + Convert.ToChar(CByte(blokend)) + "son" + Convert.ToChar(CByte(13)) + Convert.ToChar(CByte(10))))
+            Do
+                incomingcount = sockets.Receive(veri0)
+                gelen.AddRange(veri0.Take(incomingcount))
+            Loop Until incomingcount = 0 OrElse (gelen.Count >= 4 AndAlso gelen.Skip(gelen.Count - 4).All(Function(b) b = 255))
+        Finally
+            sockets.Close()
+        End Try
+        Return gelen.ToArray
+    End Function
 
     Public Sub SetDatafromip3()
         Try

@@ -41,7 +41,8 @@ Public Class frmVeriKayit
                     Return liste
                 End If
                 Dim b1 As Boolean = veri(ii) = 254 And veri(ii + 1) = 254
-                Dim b2 As Boolean = False
+                ' Four 255 bytes end the last day of a download, as in genel.DataCikar.
+                Dim b2 As Boolean = veri(ii) = 255 AndAlso veri(ii + 1) = 255 AndAlso veri(ii + 2) = 255 AndAlso veri(ii + 3) = 255
 
                 If b1 = True Or b2 = True Then
                     If fy = 0 Then

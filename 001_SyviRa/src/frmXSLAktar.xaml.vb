@@ -224,4 +224,37 @@ Partial Public Class frmXSLAktar
         End Try
 
     End Sub
+
+    Private Sub VLinkButton2_MouseLeftButtonUp(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
+        Dim dialog As New Microsoft.Win32.SaveFileDialog
+        dialog.Filter = "Excel (*.xlsx)|*.xlsx"
+        If dialog.ShowDialog = True Then
+            xlsyazici.yaz(datalar, dialog.FileName)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes the rows apart from the window, one row each under a header: date, level, discharge
+    ''' and kind (turu 0 to 3).
+    ''' </summary>
+    Public Class xlsyazici
+        Public Shared Sub yaz(ByVal datalar As List(Of datayapisi), ByVal dosya As String)
+            Dim turler() As String = {"Saatlik", "Minimum", "Maksimum", "Ortalama"}
+            Dim sl As New SLDocument()
+            sl.SetCellValue("A1", "Tarih")
+            sl.SetCellValue("B1", "Seviye")
+            sl.SetCellValue("C1", "Debi")
+            sl.SetCellValue("D1", "Tür")
+            Dim tarihstil As SLStyle = sl.CreateStyle()
+            tarihstil.FormatCode = "dd.mm.yyyy hh:mm"
+            For i As Integer = 0 To datalar.Count - 1
+                sl.SetCellValue(i + 2, 1, datalar(i).tarih)
+                sl.SetCellStyle(i + 2, 1, tarihstil)
+                sl.SetCellValue(i + 2, 2, datalar(i).seviye)
+                sl.SetCellValue(i + 2, 3, datalar(i).debi)
+                sl.SetCellValue(i + 2, 4, turler(datalar(i).turu))
+            Next
+            sl.SaveAs(dosya)
+        End Sub
+    End Class
 End Class

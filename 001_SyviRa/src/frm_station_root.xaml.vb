@@ -7,7 +7,7 @@ Imports System.IO.Path
 
 Partial Public Class Window1
     ''' <summary>
-    ''' The XAML grid is empty, so this window shows nothing beyond its frame.
+    ''' Hosts the station-folder browser page_station_root.
     ''' </summary>
     Public Sub New()
 

@@ -111,6 +111,47 @@ Partial Public Class frmip
         Close()
     End Sub
 
+    ''' <summary>
+    ''' Saves the fields into ipdata. A window opened without an entry (no = -1) adds a new one; an
+    ''' opened entry is stored back by its ip, which the window shows read-only.
+    ''' </summary>
+    Private Sub VLinkButton2_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles VLinkButton2.MouseLeftButtonUp
+        Dim yeni As Boolean = ipdata Is Nothing
+        If yeni Then ipdata = New Ip_Data_Type
+        ipdata.AltId = txtaltid.Text
+        ipdata.ip = txtipadi.Text
+        ipdata.bilgi = txtbilgi.Text
+        ipdata.port = TextBox1.Text
+        ipdata.LimTuru = cblim.Text
+        ipdata.debiakimdosyasi = txthqdos.Text
+        ipdata.Enlem = txtenlem.Text
+        ipdata.Boylam = txtboylam.Text
+        ipdata.ResimKonumu = txtresim.Text
+        ipdata.KayitSistemi = tabpage.SelectedIndex
+        ipdata.sqlname = cbsqlserver.SelectedItem
+        ipdata.webserviceurl = txtwebserviceurl.Text
+        If rbdpem.IsChecked Then
+            ipdata.limnigrafdatakayitformat = "0"
+        ElseIf rbdsiagi.IsChecked Then
+            ipdata.limnigrafdatakayitformat = "1"
+        ElseIf rbdsibaraj.IsChecked Then
+            ipdata.limnigrafdatakayitformat = "2"
+        ElseIf rbdsibaraj2.IsChecked Then
+            ipdata.limnigrafdatakayitformat = "3"
+        End If
+        ipdata.otokayit = cbcotomatikkayit.IsChecked.ToString
+        ipdata.yenileme = cbcotomatikyenileme.IsChecked.ToString
+        ipdata.yenilemesiklik = txtyenilemesikligi.Text
+        ipdata.otokayitsiklik = cbkayitsikligi.Text
+        ipdata.clientmaksalarm = cbcotomatikalarm.IsChecked.ToString
+        If no = -1 And yeni Then
+            Ip_Data_Ekle_Sil(ipdata)
+        Else
+            SetIPDataWithIp(ipdata.ip, ipdata)
+        End If
+        Close()
+    End Sub
+
     Private Sub cbgunsonuard_Checked(sender As Object, e As RoutedEventArgs) Handles cbgunsonuard.Checked
 
     End Sub

@@ -492,6 +492,18 @@ Partial Public Class pemlimgeneldata
     End Sub
 
     ''' <summary>
+    ''' The same download as VelrerixLim.sagimyap, through a VelrerixLim on this device's address.
+    ''' </summary>
+    Private Sub sagimyap()
+        Try
+            sagimdata = New SagimEventTipi(Now, False, "", New VelrerixLim("", ipadress, port, "").SagimBloklariniAl(blokstart, blokend))
+        Catch ex As Exception
+            sagimdata = New SagimEventTipi(Now, True, ex.ToString, Nothing)
+        End Try
+        RaiseEvent EventLimnigrafıSagimBitti(Me, sagimdata)
+    End Sub
+
+    ''' <summary>
     ''' Returns at once; the outcome arrives later through EventLimnigrafBilgileriniAlindi.
     ''' </summary>
     Public Sub GetDatafromip()

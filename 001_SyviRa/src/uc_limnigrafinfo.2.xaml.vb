@@ -437,6 +437,7 @@ Partial Public Class uc_limnigrafinfo2
 
     Private Sub _mpemlim2014_4_rev1_samandirali_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim2014_4_rev1_samandirali.EventLimnigrafBilgileriniAlindi
         Me.Dispatcher.Invoke(Sub()
+                                 Veri_Getir(e)
 
                              End Sub)
     End Sub

@@ -8,11 +8,14 @@ Imports System.Windows.Media
 Partial Public Class uc_limnigrafinfo2
     Inherits UserControl
 
+    Dim sysdurdu As Boolean = False
+    Dim IsMeasuring As Boolean = False
+
     ''' <summary>
-    ''' Each tick returns at once while sysdurdu or IsMeasuring is True; otherwise all work runs on
-    ''' a new thread, and the handler does not wait for it.
+    ''' Each reading returns at once while sysdurdu or IsMeasuring is True; otherwise all work runs
+    ''' on the dispatcher from a new thread, and the handler does not wait for it.
     ''' </summary>
-    Private Sub guncelle_tick(sender As Object, e As EventArgs)
+    Private Sub guncelle_tick(sender As Object, e As EventTipi)
         If sysdurdu = True Then
             Exit Sub
         End If
@@ -21,14 +24,14 @@ Partial Public Class uc_limnigrafinfo2
             Exit Sub
         End If
 
-        ' A fresh thread is created on every tick that passes the checks above, so nothing here
-        ' stops two runs from overlapping if one takes longer than the tick interval.
-        Dim _thread As New System.Threading.Thread(Sub()
+        ' A fresh thread is created on every reading that passes the checks above; it hands the
+        ' work to the dispatcher, which runs one reading's work after another.
+        Dim _thread As New System.Threading.Thread(Sub() Dispatcher.Invoke(Sub()
             Try
 
                 ' When _Error is True nothing is shown, logged or requested, and DurumEvent is not
                 ' raised.
-                If _Error = False Then
+                If e._Error = False Then
 
                     isFirstConnected = True
 
@@ -424,7 +427,7 @@ Partial Public Class uc_limnigrafinfo2
             Catch ex As Exception
 
             End Try
-        End Sub)
+        End Sub))
         _thread.Start()
     End Sub
 

@@ -428,133 +428,20 @@ Partial Public Class uc_limnigrafinfo2
 
     ''' <summary>
     ''' Dispatcher.Invoke runs the body on the UI thread and blocks the raising thread until it
-    ''' finishes. Exit Sub inside the lambda leaves only the lambda.
+    ''' finishes. Class l does the work.
     ''' </summary>
     Private Sub _mdata_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim08.EventLimnigrafBilgileriniAlindi
         'connectoda tamamlandı sinyalini aldık
         Me.Dispatcher.Invoke(Sub()
-
-            If ipdata Is Nothing Then Exit Sub
-            If e.olay <> 1 Then Exit Sub
-
-            If e.olay = 1 Then
-
-                If e.lim IsNot Nothing Then
-
-                    If e.lim.rsats_bilgi IsNot Nothing Then
-                        lblistasyonno.Content = e.lim.rsats_bilgi.analizor_calistirma
-                        lblekbilgi.Content = ""
-                    End If
-                    ' If e.tarih is empty, the label keeps its old text, and the background check
-                    ' below uses the previously shown date. A passing date check or non-empty data
-                    ' clears the overlay. Only missing data together with a failing date check
-                    ' darkens it, with alpha 220.
-                    If e.tarih <> Nothing Then
-                        lbltarihsaat.Content = CDate(e.tarih).ToString("yyyy/MM/dd HH:mm:ss")
-                        lblekbilgi.Content = ""
-                    End If
-                    'Yukarıdaki if deki işlemler kullanılırken tarih yoksa alarm kabul ediliyordu.
-
-                    If tarihkontrol(lbltarihsaat.Content) = True Then
-                        Me.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
-                    ElseIf e.data <> vbNullString Then
-                        Me.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
-                    ElseIf e.data = vbNullString Then
-                        Me.Background = New SolidColorBrush(Color.FromArgb(220, 0, 0, 0))
-                    End If
-                    e.lim.CanAlarmState()
-                End If
-
-            End If
-
+            Call New l With {.eh = e, .ei = Me}.islem()
         End Sub)
 
     End Sub
 
     'Sağım durumunu güncelliyor.
     Private Sub _mpemlim08_EventLimnigrafıSagimBitti(ByVal sender As Object, ByVal e As SagimEventTipi) Handles _mpemlim08.EventLimnigrafıSagimBitti
-        ' Reports a finished sağım only once per lim. It exits unless pemlim_StTimer and
-        ' sagimubildirboolean are True and sagimubildir is still False. It sets sagimubildir
-        ' before building the record, so a repeated event is ignored even if the record fails.
         Me.Dispatcher.Invoke(Sub()
-
-
-            If e.olay = 1 Then
-
-                'sağım durumunu kontrol edildi.
-
-                If Not e.timer Is Nothing Then
-                    'sağım süresi bitti.
-                    If IntUserLevel.pemlim_StTimer = False Then Exit Sub
-                    If e.lim.sagimubildirboolean = False Then Exit Sub
-                    If e.lim.sagimubildir = True Then Exit Sub
-
-                    Try
-
-                        e.lim.sagimubildir = True
-                        Dim sypncList As New velrerix_LimSync
-                        sypncList.usern = e.lim.rsats_bilgi.adi
-                        sypncList.zamans = Now
-
-                        Dim scnda, minut, saats As Integer
-                        scnda = e.timer.zamani
-                        minut = 0
-                        saats = 0
-
-                        ' Seconds are split into h:m:s without zero padding, so 3725 gives
-                        ' "(1:2:5)".
-                        If scnda >= 60 Then
-                            minut = scnda \ 60
-                            scnda = scnda Mod 60
-                        End If
-
-                        If minut >= 60 Then
-                            saats = minut \ 60
-                            minut = minut Mod 60
-                        End If
-
-                        Dim sure As String = "(" & saats & ":" & minut & ":" & scnda & ")"
-
-                        sypncList.namess = e.timer.topsagisure
-                        sypncList.detay = e.lim.rsats_bilgi.agno & " ağırlığı " & sure & " sayılmıştır."
-                        sypncList.reel1 = 511.0
-                        sypncList.guplem = e.lim.rsats_bilgi.agno
-
-                        Dim tarih As String = e.lim.tarih
-                        Dim v1 As Double = e.lim.eklenen_sut_15_4
-
-                        Dim sypyncDtst As New velrerix_LmDTST
-                        Dim syncDstTblRow As velrerix_LmDTST.velrerix_LmDTSTRow
-
-                        syncDstTblRow = sypyncDtst.Tables("velrerix_LmDTST").NewRow
-
-                        syncDstTblRow.Tarih = tarih
-                        syncDstTblRow.Agir = Math.Round(v1, My.Settings.DigitValue)
-                        syncDstTblRow.ip = e.lim.rsats_bilgi.Ip
-                        syncDstTblRow.Cihaz = -1
-
-                        ' idcihazturu is set only for LimTuru 0–5. Other types leave the column at
-                        ' its default.
-                        If ipdata.LimTuru = 0 Then
-                            syncDstTblRow.idcihazturu = 0
-                        ElseIf ipdata.LimTuru = 1 Then
-                            syncDstTblRow.idcihazturu = 1
-                        ElseIf ipdata.LimTuru = 2 Then
-                            syncDstTblRow.idcihazturu = 2
-                        ElseIf ipdata.LimTuru = 3 Then
-                            syncDstTblRow.idcihazturu = 3
-                        ElseIf ipdata.LimTuru = 4 Then
-                            syncDstTblRow.idcihazturu = 4
-                        ElseIf ipdata.LimTuru = 5 Then
-                            syncDstTblRow.idcihazturu = 5
-                        End If
-                        sypyncDtst.Tables("velrerix_LmDTST").Rows.Add(syncDstTblRow)
-                        sypyncDtst.AcceptChanges()
-
-                    Catch ex As Exception
-                    End Try
-                End If
-            End If
+            Call New m With {.ek = e, .el = Me}.islem()
         End Sub)
     End Sub
 
@@ -562,113 +449,27 @@ Partial Public Class uc_limnigrafinfo2
 
         'connectoda tamamlandı sinyalini aldık
         Me.Dispatcher.Invoke(Sub()
-
-            If ipdata Is Nothing Then Exit Sub
-            'veriler geliyor diye ekrandaki veriler değişiyor. ve ekranı etkili bir şekilde kullanmayı sağlıyor
-            If e.olay <> 1 Then Exit Sub
-            Dim limm As VelrerixLim
-
-
-            If e.olay = 1 Then
-
-                If e.lim IsNot Nothing Then
-                    ' CType throws InvalidCastException if e.lim is not a VelrerixLim.
-                    limm = CType(e.lim, VelrerixLim)
-                    If limm IsNot Nothing Then
-                        If limm.rsats_bilgi IsNot Nothing Then
-                            lblistasyonno.Content = limm.rsats_bilgi.analizor_calistirma
-                            lblekbilgi.Content = ""
-                        End If
-                        If limm.tarih <> Nothing Then
-                            lbltarihsaat.Content = CDate(limm.tarih).ToString("yyyy/MM/dd HH:mm:ss")
-                            lblekbilgi.Content = ""
-                        End If
-
-                        ' Same background rule as the VelrerixLim handler: a passing date or non-empty
-                        ' data clears the overlay, and only when both fail does it darken.
-                        If tarihkontrol(lbltarihsaat.Content) = True Then
-                            Me.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
-                        ElseIf e.data <> vbNullString Then
-                            Me.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
-                        ElseIf e.data = vbNullString Then
-                            Me.Background = New SolidColorBrush(Color.FromArgb(220, 0, 0, 0))
-                        End If
-
-                        limm.CanAlarmState()
-                    End If
-                End If
-
-            End If
-
-
+            Call New n With {.en = e, .eo = Me}.ep()
         End Sub)
 
 
     End Sub
 
     ''' <summary>
-    ''' This handler only updates the labels. It does not check ipdata, change the background or
-    ''' call CanAlarmState. It queues at Normal priority and still waits for completion.
+    ''' Class p does the work. It queues at Normal priority and waits for completion.
     ''' </summary>
     Private Sub _mpemlim14_2_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim2014_2.EventLimnigrafBilgileriniAlindi
 
         'connectoda tamamlandı sinyalini aldık
         Me.Dispatcher.Invoke(DispatcherPriority.Normal, New Action(Sub()
-
-
-            If e.olay <> 1 Then Exit Sub
-
-            If e.olay = 1 Then
-
-                If e.lim IsNot Nothing Then
-
-                    If e.lim.rsats_bilgi IsNot Nothing Then
-                        lblistasyonno.Content = e.lim.rsats_bilgi.analizor_calistirma
-                        lblekbilgi.Content = ""
-                    End If
-                    If e.lim.tarih <> Nothing Then
-                        lbltarihsaat.Content = CDate(e.lim.tarih).ToString("yyyy/MM/dd HH:mm:ss")
-                        lblekbilgi.Content = ""
-                    End If
-
-                End If
-
-            End If
-
+            Call New p With {.eq = e, .er = Me}.et()
         End Sub))
 
 
     End Sub
 
     Private Sub _mpemlim2014_3_basincli_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim2014_3_basincli.EventLimnigrafBilgileriniAlindi
-
-
-        'connectoda tamamlandı sinyalini aldık
-        Me.Dispatcher.Invoke(Sub()
-
-            If ipdata Is Nothing Then Exit Sub
-            'veriler geliyor diye ekrandaki veriler değişiyor. ve ekranı etkili bir şekilde kullanmayı sağlıyor
-            If e.olay <> 1 Then Exit Sub
-
-            If e.olay = 1 Then
-
-                If e.lim IsNot Nothing Then
-
-                    If e.lim.rsats_bilgi IsNot Nothing Then
-                        lblistasyonno.Content = e.lim.rsats_bilgi.analizor_calistirma
-                        lblekbilgi.Content = ""
-                    End If
-                    If e.lim.tarih <> Nothing Then
-                        lbltarihsaat.Content = CDate(e.lim.tarih).ToString("yyyy/MM/dd HH:mm:ss")
-                        lblekbilgi.Content = ""
-                    End If
-
-
-                End If
-
-            End If
-
-        End Sub)
+        guncelle_tick(sender, e)
 
 
     End Sub

@@ -168,20 +168,33 @@ Partial Public Class uc_limnigrafinfo2
     End Sub
     ''' <summary>
     ''' Appends str to "&lt;Bolge&gt;-&lt;StationName&gt;_KOT.dat" in a per-region folder under
-    ''' appklasoru, creating the folder if needed. Every error is ignored.
+    ''' appklasoru, creating the folder if needed and writing the header first when the file is
+    ''' new. Every error is ignored.
     ''' </summary>
     Sub dataesitle(str As String)
         Try
             Dim dosyasi As String
 
-            Dim yol As String = My.Settings.appklasoru & "\" & _mpemlim2014_2.pemliminfo.Bolge & "\"
+            Dim yol As String = My.Settings.appklasoru & "\" & DosyaAdiParcasi(_mpemlim2014_2.pemliminfo.Bolge) & "\"
 
             If Not (System.IO.Directory.Exists(yol)) Then
                 System.IO.Directory.CreateDirectory(yol)
             End If
 
-            dosyasi = yol & _mpemlim2014_2.pemliminfo.Bolge & "-" & _mpemlim2014_2.pemliminfo.StationName & "_KOT.dat"
+            dosyasi = yol & DosyaAdiParcasi(_mpemlim2014_2.pemliminfo.Bolge) & "-" & DosyaAdiParcasi(_mpemlim2014_2.pemliminfo.StationName) & "_KOT.dat"
             dosyasi = Invalidpathtemizle(dosyasi)
+            If Not (System.IO.File.Exists(dosyasi)) Then
+                Dim vardosyaicerik As String = ""
+                vardosyaicerik += "Dosya: " & dosyasi & vbNewLine
+                vardosyaicerik += "Tarih: " & Now.ToString & vbNewLine
+                vardosyaicerik += "Yazılım: Pemsantaş Hidro Server " & My.Application.Info.Version.ToString & vbNewLine
+                vardosyaicerik += "İstasyon No: " & _mpemlim2014_2.pemliminfo.StationNo & vbNewLine
+                vardosyaicerik += "İstasyon Adı: " & _mpemlim2014_2.pemliminfo.StationName & vbNewLine
+                vardosyaicerik += "Suyun Adı: " & _mpemlim2014_2.pemliminfo.WaterName & vbNewLine
+                vardosyaicerik += "Lim Kayit Aralik: " & _mpemlim2014_2.pemliminfo.RecordInterval.ToString & vbNewLine
+                vardosyaicerik += vbNewLine & "TARIH       SAAT      SEVIYE(cm)  " & vbNewLine
+                System.IO.File.AppendAllText(dosyasi, vardosyaicerik)
+            End If
 
             System.IO.File.AppendAllText(dosyasi, str)
 
@@ -389,6 +402,55 @@ Partial Public Class uc_limnigrafinfo2
         ' finishes, so the controls can be updated even when the event is raised on another
         ' thread.
         Dispatcher.Invoke(New KontrokDegistirDelegate(AddressOf Kontrol_Degistir), {e})
+
+    End Sub
+    Delegate Sub KontrokDegistirDelegate(ByVal e As EventTipi)
+    Private Sub Kontrol_Degistir(ByVal e As EventTipi)
+        LimnigrafBilgileriGoster(e)
+    End Sub
+
+    ''' <summary>
+    ''' This handler touches no controls, only the _KOT.dat file, so it is not marshalled to the
+    ''' dispatcher.
+    ''' </summary>
+    Private Sub _mpemlim2014_2_EventLimnigrafYaniSagimBitti(sender As Object, e As SagimEventTipi) Handles _mpemlim2014_2.EventLimnigrafYaniSagimBitti
+        If e._Error = False Then
+            Dim str As String = ""
+            If e.basbilgiler.Substring(0, 6) = "error:" Then
+            Else
+                Try
+                    Dim sa As Integer = e.bassat.Substring(0, 2)
+                    Dim da As Integer = e.bassat.Substring(3, 2)
+                    Dim ks As String = ""
+                    ' Index 0 and 1 are skipped. The clock advances by e.dk before each sample, so
+                    ' with bassat "08:00" and dk 15 the first line is 08:15:00.
+                    For i As Integer = 2 To e.bytes.Length - 1 Step 2
+                        da += e.dk
+                        If da >= 60 Then
+                            sa += 1
+                            da -= 60
+                        End If
+                        ks = ""
+                        If sa < 10 Then
+                            ks += "0"
+                        End If
+                        ks += sa & ":"
+
+                        If da < 10 Then
+                            ks += "0"
+                        End If
+                        ks += da & ":00"
+                        ' Each sample is a byte pair added to Kot. For example, bytes 1 and 10
+                        ' with Kot 0 give 265, written as 265 / 100.
+                        Dim sev As Integer = CInt(_mpemlim2014_2.pemliminfo.Kot + e.bytes(i) * 255 + e.bytes(i + 1))
+                        str += e.tar & "  " & ks & "  " & sev / 100 & vbNewLine
+                    Next
+                    dataesitle(str)
+                Catch ex As Exception
+
+                End Try
+            End If
+        End If
 
     End Sub
 

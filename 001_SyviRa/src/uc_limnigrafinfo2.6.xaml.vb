@@ -105,6 +105,14 @@ Partial Public Class uc_limnigrafinfo2
 
         info.Show()
     End Sub
+    ''' <summary>
+    ''' The notes window saves iprenk and ipnot, so the station's data is reloaded and the
+    ''' background applied again.
+    ''' </summary>
+    Private Sub ipbilgigit(sender As Object, e As EventArgs)
+        ipdataguncelle(genel.GetIPData(ipdata.ip))
+        ArkaPlanYenile()
+    End Sub
     Private Sub imgaktar_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles imgaktar.MouseLeftButtonUp
         Try
             If ipdata.KayitDatads <> "" Then
@@ -212,6 +220,7 @@ Partial Public Class uc_limnigrafinfo2
     Private Sub _mpemlim2017_samandirali_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim2017_samandirali.EventLimnigrafBilgileriniAlindi
 
         Dispatcher.Invoke(Sub()
+                              Call New BilgiIslemci With {.olay = e, .kontrol = Me}.Isle()
 
                           End Sub)
     End Sub

@@ -1,7 +1,7 @@
 Imports System.Windows.Threading
 Imports System.Windows.Controls
 
-Public Class uc_simple_busy
+Public Class uc_busy_indicator
 
 
     Dim cnt As Grid
