@@ -45,4 +45,47 @@ Public Class Anaform
             x.tip1 = True
         End If
     End Sub
+
+    Private satırlar() As String, satır As Integer
+
+    ''' <summary>
+    ''' Saves the last opened water-year table (yıllık.Metin) to a text file the user names.
+    ''' </summary>
+    Private Sub DışaAktarToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DışaAktarToolStripMenuItem.Click
+        Dim y = Application.OpenForms.OfType(Of yıllık)().LastOrDefault()
+        Dim sfd As New SaveFileDialog With {.Filter = "Metin Dosyası|*.txt|Bütün Dosyalar|*.*"}
+        If y IsNot Nothing AndAlso sfd.ShowDialog = Windows.Forms.DialogResult.OK Then
+            My.Computer.FileSystem.WriteAllText(sfd.FileName, y.Metin, False)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Prints the last opened water-year table through a print preview.
+    ''' </summary>
+    Private Sub ÇıktıAlToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ÇıktıAlToolStripMenuItem.Click
+        Dim y = Application.OpenForms.OfType(Of yıllık)().LastOrDefault()
+        If y Is Nothing Then Exit Sub
+        satırlar = Split(y.Metin, vbCrLf)
+        Dim pd As New Printing.PrintDocument
+        AddHandler pd.BeginPrint, Sub() satır = 0
+        AddHandler pd.PrintPage, AddressOf Sayfa
+        Dim ppd As New PrintPreviewDialog
+        ppd.Document = pd
+        ppd.ShowDialog()
+    End Sub
+
+    Private Sub Sayfa(ByVal sender As Object, ByVal e As Printing.PrintPageEventArgs)
+        Dim f As New Font("Courier New", 9)
+        Dim y As Single = e.MarginBounds.Top
+        Do While satır < satırlar.Length AndAlso y + f.GetHeight(e.Graphics) <= e.MarginBounds.Bottom
+            e.Graphics.DrawString(satırlar(satır), f, Brushes.Black, e.MarginBounds.Left, y)
+            y += f.GetHeight(e.Graphics)
+            satır += 1
+        Loop
+        e.HasMorePages = satır < satırlar.Length
+    End Sub
+
+    Private Sub ÇıkışToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ÇıkışToolStripMenuItem.Click
+        Close()
+    End Sub
 End Class
