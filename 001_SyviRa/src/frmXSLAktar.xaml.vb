@@ -229,16 +229,18 @@ Partial Public Class frmXSLAktar
         Dim dialog As New Microsoft.Win32.SaveFileDialog
         dialog.Filter = "Excel (*.xlsx)|*.xlsx"
         If dialog.ShowDialog = True Then
-            xlsyazici.yaz(datalar, dialog.FileName)
+            xlsyazici.yaz(datalar, dialog.FileName, If(rbyillik.IsChecked, 2, If(rbgunsonu.IsChecked, 1, 0)))
         End If
     End Sub
 
     ''' <summary>
     ''' Writes the rows apart from the window, one row each under a header: date, level, discharge
-    ''' and kind (turu 0 to 3).
+    ''' and kind (turu 0 to 3). aktarim is the chosen Aktarım Türü: 0 (Saatlik ve Gün Sonu, or none)
+    ''' every row, 1 (Gün Sonu) the day rows (turu 1 to 3), 2 (Yıllık) the day's mean (turu 3).
     ''' </summary>
     Public Class xlsyazici
-        Public Shared Sub yaz(ByVal datalar As List(Of datayapisi), ByVal dosya As String)
+        Public Shared Sub yaz(ByVal datalar As List(Of datayapisi), ByVal dosya As String, ByVal aktarim As Integer)
+            datalar = datalar.FindAll(Function(d) aktarim = 0 OrElse d.turu = 3 OrElse (aktarim = 1 AndAlso d.turu > 0))
             Dim turler() As String = {"Saatlik", "Minimum", "Maksimum", "Ortalama"}
             Dim sl As New SLDocument()
             sl.SetCellValue("A1", "Tarih")

@@ -16,14 +16,20 @@ Partial Public Class frm_dsidatagrafik
     End Structure
 
     ''' <summary>
-    ''' Reads the reading lines as frmXSLAktar does: date at 0, time at 11, level from 23. Max and Min
-    ''' lines, headers and lines that won't parse are left out. x is the reading time as an OLE date.
+    ''' Reads the reading lines as frmXSLAktar does: date at 0, time at 11, level from 23. A live
+    ''' line ("PC : date  time   Lim : date  time   level   ...") is read from the recorder's date
+    ''' after "Lim : ", up to the end of its level. Max and Min lines, headers and lines that won't
+    ''' parse are left out. x is the reading time as an OLE date.
     ''' </summary>
     Function oku(ByVal ds As String) As List(Of data)
         Dim liste As New List(Of data)
         If System.IO.File.Exists(ds) Then
             For Each satir As String In System.IO.File.ReadAllLines(ds)
                 Try
+                    If satir.IndexOf("Lim : ") <> -1 Then
+                        satir = satir.Substring(satir.IndexOf("Lim : ") + 6)
+                        satir = satir.Substring(0, 23) & satir.Substring(23).Split(" "c)(0)
+                    End If
                     If satir.IndexOf("Max") = -1 And satir.IndexOf("Min") = -1 Then
                         liste.Add(New data With {.x = CDate(satir.Substring(0, 10) & satir.Substring(11, 11)).ToOADate, .deger = CDbl(satir.Substring(23))})
                     End If

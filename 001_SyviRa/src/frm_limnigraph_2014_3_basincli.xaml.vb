@@ -19,6 +19,8 @@ Public Class frm_limnigraph_2014_3_basincli
         ' The reading asks for the sample count of this interval; a station without one is read
         ' as 15 minutes.
         cbaralik.SelectedItem = If(Araliklar.Contains(cihaz.ipdata.otokayitsiklik), cihaz.ipdata.otokayitsiklik, "15")
+        ' Lim_Sagim_Yap has no serial path, so over a serial port the hour-range download is not offered.
+        If cihaz.ipdata.isSerial Then pnlsagimaralik.Visibility = Visibility.Collapsed
     End Sub
 
     Private Sub cbaralik_SelectionChanged(sender As Object, e As SelectionChangedEventArgs) Handles cbaralik.SelectionChanged

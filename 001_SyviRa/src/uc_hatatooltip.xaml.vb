@@ -1,5 +1,5 @@
 ''' <summary>
-''' The error list shown in a station panel's tooltip.
+''' The control that a station panel (uc_limnigrafinfo2) declares as uc_tiphata.
 ''' </summary>
 Public Class uc_hatatooltip
 End Class

@@ -168,8 +168,7 @@ Partial Public Class uc_limnigrafinfo2
     End Sub
     ''' <summary>
     ''' Appends str to "&lt;Bolge&gt;-&lt;StationName&gt;_KOT.dat" in a per-region folder under
-    ''' appklasoru, creating the folder if needed and writing the header first when the file is
-    ''' new. Every error is ignored.
+    ''' appklasoru, creating the folder if needed. Every error is ignored.
     ''' </summary>
     Sub dataesitle(str As String)
         Try
@@ -183,18 +182,6 @@ Partial Public Class uc_limnigrafinfo2
 
             dosyasi = yol & DosyaAdiParcasi(_mpemlim2014_2.pemliminfo.Bolge) & "-" & DosyaAdiParcasi(_mpemlim2014_2.pemliminfo.StationName) & "_KOT.dat"
             dosyasi = Invalidpathtemizle(dosyasi)
-            If Not (System.IO.File.Exists(dosyasi)) Then
-                Dim vardosyaicerik As String = ""
-                vardosyaicerik += "Dosya: " & dosyasi & vbNewLine
-                vardosyaicerik += "Tarih: " & Now.ToString & vbNewLine
-                vardosyaicerik += "Yazılım: Pemsantaş Hidro Server " & My.Application.Info.Version.ToString & vbNewLine
-                vardosyaicerik += "İstasyon No: " & _mpemlim2014_2.pemliminfo.StationNo & vbNewLine
-                vardosyaicerik += "İstasyon Adı: " & _mpemlim2014_2.pemliminfo.StationName & vbNewLine
-                vardosyaicerik += "Suyun Adı: " & _mpemlim2014_2.pemliminfo.WaterName & vbNewLine
-                vardosyaicerik += "Lim Kayit Aralik: " & _mpemlim2014_2.pemliminfo.RecordInterval.ToString & vbNewLine
-                vardosyaicerik += vbNewLine & "TARIH       SAAT      SEVIYE(cm)  " & vbNewLine
-                System.IO.File.AppendAllText(dosyasi, vardosyaicerik)
-            End If
 
             System.IO.File.AppendAllText(dosyasi, str)
 

@@ -106,11 +106,10 @@ Partial Public Class uc_limnigrafinfo2
         info.Show()
     End Sub
     ''' <summary>
-    ''' The notes window saves iprenk and ipnot, so the station's data is reloaded and the
-    ''' background applied again.
+    ''' The notes window edits this panel's own ipdata (iprenk, ipnot), so only the background
+    ''' is applied again.
     ''' </summary>
     Private Sub ipbilgigit(sender As Object, e As EventArgs)
-        ipdataguncelle(genel.GetIPData(ipdata.ip))
         ArkaPlanYenile()
     End Sub
     Private Sub imgaktar_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles imgaktar.MouseLeftButtonUp

@@ -470,7 +470,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
 
 
                     If str2.Substring(111, 1) = "-" Then
-                        pemliminfo.Esel = -CSng(str2.Substring(112, 5))
+                        pemliminfo.Esel = str2.Substring(112, 5)
                     Else
                         pemliminfo.Esel = str2.Substring(111, 5)
                     End If

@@ -1119,9 +1119,10 @@ Public Class velrerix_lim_2015_1_Samandirali
                     pemliminfo.Smsgondermezamani = cv.Substring(107, 2)
 
                     Dim bu As String = cv.Substring(111, 5)
-                    ' A leading "-" at column 111 makes the five characters after it negative.
+                    ' With a "-" at column 111 the five characters after it are read; the last is the
+                    ' field's own trailing "-", which the conversion takes as the sign.
                     If cv.Substring(111, 1) = "-" Then
-                        pemliminfo.Esel = -CSng(cv.Substring(112, 5))
+                        pemliminfo.Esel = CSng(cv.Substring(112, 5))
                     Else
                         pemliminfo.Esel = CSng(cv.Substring(111, 5))
                     End If

@@ -1100,10 +1100,11 @@ Public Class velrerix_lim_2017_samandirali
                 pemliminfo.Aku = str.Substring(103, 3)
                 pemliminfo.Smsgondermezamani = str.Substring(107, 2)
                 Dim eselstr As String = str.Substring(111, 5)
-                ' A leading minus makes Esel negative. Unlike the
+                ' With a leading minus the five characters after it are read; the last is the field's
+                ' own trailing "-", which the conversion takes as the sign. Unlike the
                 ' TCP path, the temperatures below are stored without the conversion above 128.
                 If str.Substring(111, 1) = "-" Then
-                    pemliminfo.Esel = -CSng(str.Substring(112, 5))
+                    pemliminfo.Esel = str.Substring(112, 5)
                 Else
                     pemliminfo.Esel = str.Substring(111, 5)
                 End If

@@ -1,6 +1,6 @@
 ' Stands in for Microsoft.Research.DynamicDataDisplay.ChartPlotter, VerticalAxisTitle and LineGraph of
 ' DynamicDataDisplay: the plotter is a grid that holds its line graphs, and each graph draws its points as a polyline
-' stretched over the plotter.
+' in the x and y range that all the plotter's lines share.
 Imports Microsoft.Research.DynamicDataDisplay.DataSources
 
 Public Class ChartPlotter
@@ -27,14 +27,22 @@ Public Class LineGraph
         _dataSource = dataSource
         _linePen = linePen
         ToolTip = description
-        AddHandler dataSource.DataChanged, Sub(s, e) InvalidateVisual()
+        AddHandler dataSource.DataChanged, Sub(s, e) Plotter.ForEach(Sub(g) g.InvalidateVisual())
     End Sub
+
+    ''' <summary>The line graphs of the plotter this one is in (itself alone outside a plotter).</summary>
+    Private ReadOnly Property Plotter As List(Of LineGraph)
+        Get
+            Return If(TryCast(Parent, ChartPlotter)?.Children.OfType(Of LineGraph)().ToList(), New List(Of LineGraph) From {Me})
+        End Get
+    End Property
 
     Protected Overrides Sub OnRender(ByVal dc As DrawingContext)
         Dim points As List(Of Point) = _dataSource.GetPoints().ToList()
+        Dim all As List(Of Point) = Plotter.SelectMany(Function(g) g._dataSource.GetPoints()).ToList()
         If points.Count < 2 Then Exit Sub
-        Dim minX As Double = points.Min(Function(p) p.X), maxX As Double = points.Max(Function(p) p.X)
-        Dim minY As Double = points.Min(Function(p) p.Y), maxY As Double = points.Max(Function(p) p.Y)
+        Dim minX As Double = all.Min(Function(p) p.X), maxX As Double = all.Max(Function(p) p.X)
+        Dim minY As Double = all.Min(Function(p) p.Y), maxY As Double = all.Max(Function(p) p.Y)
         Dim sx As Double = ActualWidth / If(maxX > minX, maxX - minX, 1)
         Dim sy As Double = ActualHeight / If(maxY > minY, maxY - minY, 1)
         For i As Integer = 1 To points.Count - 1

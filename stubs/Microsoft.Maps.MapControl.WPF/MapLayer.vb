@@ -1,5 +1,6 @@
 ' Stands in for Microsoft.Maps.MapControl.WPF.MapLayer of the Bing Maps WPF control: a panel that places each
-' child at its Position on the map it sits in; children without a Position fill the layer.
+' child with its top-left corner at its Position on the map it sits in (a Pushpin with its bottom centre, so that it
+' points at the spot); children without a Position fill the layer.
 Public Class MapLayer
     Inherits Panel
 
@@ -43,9 +44,9 @@ Public Class MapLayer
             If konum Is Nothing Or map Is Nothing Then
                 child.Arrange(New Rect(finalSize))
             Else
-                ' The child is centred on its location.
                 Dim p As Point = map.LocationToViewportPoint(konum)
-                child.Arrange(New Rect(New Point(p.X - child.DesiredSize.Width / 2, p.Y - child.DesiredSize.Height / 2), child.DesiredSize))
+                If TypeOf child Is Pushpin Then p.Offset(-child.DesiredSize.Width / 2, -child.DesiredSize.Height)
+                child.Arrange(New Rect(p, child.DesiredSize))
             End If
         Next
         Return finalSize

@@ -1,5 +1,5 @@
 ' Stands in for Microsoft.Maps.MapControl.WPF.Pushpin of the Bing Maps WPF control: a round marker drawn in its
-' Background, placed on the map at Location.
+' Background, placed on the map with its bottom centre at Location.
 Public Class Pushpin
     Inherits ContentControl
 

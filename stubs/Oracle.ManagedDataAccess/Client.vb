@@ -129,13 +129,14 @@ Namespace Global.Oracle.ManagedDataAccess.Client
             Return Regex.Replace(metin, "^" & tirnak & "(-?\d+),(\d+)" & tirnak & "$", tirnak & "$1.$2" & tirnak)
         End Function
 
-        ' Text goes untyped, so PostgreSQL reads it as the column's type, as Oracle converts it.
+        ' Text goes untyped, so PostgreSQL reads it as the column's type, as Oracle converts it. An
+        ' empty string goes as NULL, as Oracle reads it.
         Private Function PostgreKomut() As NpgsqlCommand
             Dim k As New NpgsqlCommand(sql, baglanti.Baglanti)
             For Each p In Parameters
                 If p.Direction = ParameterDirection.Output Then Continue For
-                Dim np As New NpgsqlParameter(p.ParameterName.TrimStart(":"c), If(p.Value, DBNull.Value))
-                If TypeOf p.Value Is String Then
+                Dim np As New NpgsqlParameter(p.ParameterName.TrimStart(":"c), If(p.Value Is Nothing OrElse "".Equals(p.Value), DBNull.Value, p.Value))
+                If TypeOf np.Value Is String Then
                     np.NpgsqlDbType = NpgsqlDbType.Unknown
                     np.Value = OndalikNokta(p.Value, "")
                 End If

@@ -29,12 +29,18 @@ Public Class GenelTests
             genel.Ip_Data_Ekle_Sil(Istasyon("127.0.0.1"))
             genel.Ip_Data_Ekle_Sil(Istasyon("127.0.0.2"))
             genel.Ip_Data_Ekle_Sil(Istasyon("127.0.0.3"))
+            genel.Ip_Data_Ekle_Sil(Istasyon("127.0.0.4"))
             Assert.True(File.Exists(Path.Combine(klasor, dosya)))
             genel.Ip_Data_Ekle_Sil(Istasyon("127.0.0.9"), 1)
+            ' frmip and frm_ip_istasyon_bilgi edit by ip; frm_iplist deletes by the stored index.
+            Dim duzelt = Istasyon("127.0.0.3")
+            duzelt.bilgi = "Yeni"
+            genel.SetIPDataWithIp("127.0.0.3", duzelt)
             genel.Ip_Data_Ekle_Sil(Nothing, 0)
+            genel.Ip_Data_Ekle_Sil(Nothing, 2)
             Dim ls = genel.Ip_Data_Oku()
             Assert.Equal({"127.0.0.9", "127.0.0.3"}, ls.Select(Function(x) x.ip).ToArray())
-            Assert.Equal("B 127.0.0.3", ls(1).bilgi)
+            Assert.Equal("Yeni", ls(1).bilgi)
             Assert.Equal("m-2014-1 Limnigraf Basınçlı.", ls(1).LimTuru)
         Finally
             SyviRa.My.MySettings.Default.txtmodu = False

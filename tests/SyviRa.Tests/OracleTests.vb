@@ -13,11 +13,7 @@ Public Class OracleTests
     Public Sub New()
         Calistir("DROP TABLE IF EXISTS ISTASYON, OLCUMLER, ANLIKOLCUMLER; DROP SEQUENCE IF EXISTS ISTASYON_SEQ, OLCUMLER_SEQ, ANLIKOLCUMLER_SEQ")
         operations.lstSQLIstasyonlar.Clear()
-        operations.lstSQLDatabase.Clear()
-        For Each conn In operations.lstOracleSqlClient.Values
-            conn.Close()
-        Next
-        operations.lstOracleSqlClient.Clear()
+        genel.apppath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "syvira-oracle-" & Guid.NewGuid().ToString("N"))).FullName
     End Sub
 
     Private Shared Function Calistir(sql As String) As Object
@@ -30,13 +26,12 @@ Public Class OracleTests
         End Try
     End Function
 
-    ' The tables made, and the database registered as the program's list holds it.
+    ' The tables made, and the database saved as frm_sql_database saves it (sqllist.xml), then
+    ' read and opened by the program's own refresh.
     Private Sub Kur()
         operations.CreateDatabaseTableSQLWithstring(baglanti, 2, New operations.TestSQLData)
-        operations.lstSQLDatabase.Add(New sql_data_type With {.name = "test", .connection = baglanti, .type = "2", .isTested = True})
-        Dim conn As New OracleConnection(baglanti)
-        conn.Open()
-        operations.lstOracleSqlClient.Add("test", conn)
+        genel.DatabaseListKaydet(New List(Of sql_data_type) From {New sql_data_type With {.name = "test", .connection = baglanti, .type = "2", .isTested = True}})
+        operations.RefreshSQLDatabaseler()
     End Sub
 
     <Fact>
@@ -57,16 +52,20 @@ Public Class OracleTests
         Assert.False(sonuc.IsTableIstasyon)
     End Sub
 
+    ' A station saved without a latitude (frmip leaves it "") is stored with ENLEM NULL, as Oracle
+    ' takes an empty string.
     <Fact>
     Public Sub IstasyonBirKezEklenirSonraBulunur()
         Kur()
+        ip.Enlem = ""
         Dim ilk = operations.Get_Sql_Istasyon(ip, ist)
         Assert.Equal(1, ilk.SQL_ID)
         Assert.Same(ilk, operations.Get_Sql_Istasyon(ip, ist))
         operations.lstSQLIstasyonlar.Clear()
         Assert.Equal(1, operations.Get_Sql_Istasyon(ip, ist).SQL_ID)
         Assert.Equal(1L, CLng(Calistir("SELECT COUNT(*) FROM ISTASYON")))
-        Assert.Equal(39.92D, CDec(Calistir("SELECT ENLEM FROM ISTASYON")))
+        Assert.Equal(DBNull.Value, Calistir("SELECT ENLEM FROM ISTASYON"))
+        Assert.Equal(32.85D, CDec(Calistir("SELECT BOYLAM FROM ISTASYON")))
     End Sub
 
     <Fact>
