@@ -432,7 +432,8 @@ Partial Public Class uc_limnigrafinfo2
                         Dim sev As Integer = CInt(_mpemlim2014_2.pemliminfo.Kot + e.bytes(i) * 255 + e.bytes(i + 1))
                         str += e.tar & "  " & ks & "  " & sev / 100 & vbNewLine
                     Next
-                    dataesitle(str)
+                    ' A download with no samples leaves no empty file, whose last line p.et could not read.
+                    If str <> "" Then dataesitle(str)
                 Catch ex As Exception
 
                 End Try
