@@ -882,42 +882,49 @@ New Action(
     End Sub
 
     ''' <summary>
+    ''' The _KOT.dat lines of a model-2 download: one "date  HH:mm:00  level" line a sample, in metres.
+    ''' </summary>
+    Friend Shared Function KotSatirlari(ByVal e As SagimEventTipi, ByVal kot As Single) As String
+        Dim str As String = ""
+        Dim sa As Integer = e.bassat.Substring(0, 2)
+        Dim da As Integer = e.bassat.Substring(3, 2)
+        Dim ks As String = ""
+        ' Index 0 and 1 are skipped. The clock advances by e.dk before each sample, so
+        ' with bassat "08:00" and dk 15 the first line is 08:15:00.
+        For i As Integer = 2 To e.bytes.Length - 1 Step 2
+            da += e.dk
+            If da >= 60 Then
+                sa += 1
+                da -= 60
+            End If
+            ks = ""
+            If sa < 10 Then
+                ks += "0"
+            End If
+            ks += sa & ":"
+
+            If da < 10 Then
+                ks += "0"
+            End If
+            ks += da & ":00"
+            ' Each sample is a byte pair added to Kot. For example, bytes 1 and 10
+            ' with Kot 0 give 265, written as 265 / 100.
+            Dim sev As Integer = CInt(kot + e.bytes(i) * 255 + e.bytes(i + 1))
+            str += e.tar & "  " & ks & "  " & sev / 100 & vbNewLine
+        Next
+        Return str
+    End Function
+
+    ''' <summary>
     ''' This handler touches no controls, only the _KOT.dat file, so it is not marshalled to the
     ''' dispatcher.
     ''' </summary>
     Private Sub _mpemlim2014_2_EventLimnigrafYaniSagimBitti(sender As Object, e As SagimEventTipi) Handles _mpemlim2014_2.EventLimnigrafYaniSagimBitti
         If e._Error = False Then
-            Dim str As String = ""
             If e.basbilgiler.Substring(0, 6) = "error:" Then
             Else
                 Try
-                    Dim sa As Integer = e.bassat.Substring(0, 2)
-                    Dim da As Integer = e.bassat.Substring(3, 2)
-                    Dim ks As String = ""
-                    ' Index 0 and 1 are skipped. The clock advances by e.dk before each sample, so
-                    ' with bassat "08:00" and dk 15 the first line is 08:15:00.
-                    For i As Integer = 2 To e.bytes.Length - 1 Step 2
-                        da += e.dk
-                        If da >= 60 Then
-                            sa += 1
-                            da -= 60
-                        End If
-                        ks = ""
-                        If sa < 10 Then
-                            ks += "0"
-                        End If
-                        ks += sa & ":"
-
-                        If da < 10 Then
-                            ks += "0"
-                        End If
-                        ks += da & ":00"
-                        ' Each sample is a byte pair added to Kot. For example, bytes 1 and 10
-                        ' with Kot 0 give 265, written as 265 / 100.
-                        Dim sev As Integer = CInt(_mpemlim2014_2.pemliminfo.Kot + e.bytes(i) * 255 + e.bytes(i + 1))
-                        str += e.tar & "  " & ks & "  " & sev / 100 & vbNewLine
-                    Next
-                    dataesitle(str)
+                    dataesitle(KotSatirlari(e, _mpemlim2014_2.pemliminfo.Kot))
                 Catch ex As Exception
 
                 End Try

@@ -402,36 +402,10 @@ Partial Public Class uc_limnigrafinfo2
     ''' </summary>
     Private Sub _mpemlim2014_2_EventLimnigrafYaniSagimBitti(sender As Object, e As SagimEventTipi) Handles _mpemlim2014_2.EventLimnigrafYaniSagimBitti
         If e._Error = False Then
-            Dim str As String = ""
             If e.basbilgiler.Substring(0, 6) = "error:" Then
             Else
                 Try
-                    Dim sa As Integer = e.bassat.Substring(0, 2)
-                    Dim da As Integer = e.bassat.Substring(3, 2)
-                    Dim ks As String = ""
-                    ' Index 0 and 1 are skipped. The clock advances by e.dk before each sample, so
-                    ' with bassat "08:00" and dk 15 the first line is 08:15:00.
-                    For i As Integer = 2 To e.bytes.Length - 1 Step 2
-                        da += e.dk
-                        If da >= 60 Then
-                            sa += 1
-                            da -= 60
-                        End If
-                        ks = ""
-                        If sa < 10 Then
-                            ks += "0"
-                        End If
-                        ks += sa & ":"
-
-                        If da < 10 Then
-                            ks += "0"
-                        End If
-                        ks += da & ":00"
-                        ' Each sample is a byte pair added to Kot. For example, bytes 1 and 10
-                        ' with Kot 0 give 265, written as 265 / 100.
-                        Dim sev As Integer = CInt(_mpemlim2014_2.pemliminfo.Kot + e.bytes(i) * 255 + e.bytes(i + 1))
-                        str += e.tar & "  " & ks & "  " & sev / 100 & vbNewLine
-                    Next
+                    Dim str As String = uc_limnigrafinfo.KotSatirlari(e, _mpemlim2014_2.pemliminfo.Kot)
                     ' A download with no samples leaves no empty file, whose last line p.et could not read.
                     If str <> "" Then dataesitle(str)
                 Catch ex As Exception
