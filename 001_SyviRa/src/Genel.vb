@@ -328,24 +328,28 @@ a:
         ' File number 1 is fixed and also used by istanimyaz and Get_Debi, so these calls must
         ' not overlap.
         FileOpen(1, ds, OpenMode.Input, OpenAccess.Read)
-        FileSystem.Input(1, istasyon.istn)
-        FileSystem.Input(1, istasyon.suadi)
-        FileSystem.Input(1, istasyon.ista)
-        FileSystem.Input(1, istasyon.bolge)
-        FileSystem.Input(1, istasyon.acilistarihi)
-        FileSystem.Input(1, istasyon.kot)
-        FileSystem.Input(1, istasyon.yagisalani)
-        FileSystem.Input(1, istasyon.kordinat)
-        FileSystem.Input(1, istasyon.istnot)
-        FileSystem.Input(1, istasyon.telefon)
-        FileSystem.Input(1, istasyon.telefondis)
-        FileSystem.Input(1, istasyon.modemhq)
-        FileSystem.Input(1, istasyon.havza)
-        FileSystem.Input(1, istasyon.sifre)
-        ' kot and yagisalani are stored times 100: 12345 on disk reads as 123.45.
-        istasyon.kot = istasyon.kot / 100
-        istasyon.yagisalani = istasyon.yagisalani / 100
-        FileClose(1)
+        Try
+            FileSystem.Input(1, istasyon.istn)
+            FileSystem.Input(1, istasyon.suadi)
+            FileSystem.Input(1, istasyon.ista)
+            FileSystem.Input(1, istasyon.bolge)
+            FileSystem.Input(1, istasyon.acilistarihi)
+            FileSystem.Input(1, istasyon.kot)
+            FileSystem.Input(1, istasyon.yagisalani)
+            FileSystem.Input(1, istasyon.kordinat)
+            FileSystem.Input(1, istasyon.istnot)
+            FileSystem.Input(1, istasyon.telefon)
+            FileSystem.Input(1, istasyon.telefondis)
+            FileSystem.Input(1, istasyon.modemhq)
+            FileSystem.Input(1, istasyon.havza)
+            FileSystem.Input(1, istasyon.sifre)
+            ' kot and yagisalani are stored times 100: 12345 on disk reads as 123.45.
+            istasyon.kot = istasyon.kot / 100
+            istasyon.yagisalani = istasyon.yagisalani / 100
+        Finally
+            ' Closed on a failed read too, so that the next FileOpen on number 1 does not fail.
+            FileClose(1)
+        End Try
         Return istasyon
     End Function
     Public Shared Sub istanimyaz(ByVal ds As String, ByVal istasyon As istasyontanim)
@@ -378,6 +382,7 @@ a:
             istasyon.yagisalani = istasyon.yagisalani / 100
             FileClose(1)
         Catch ex As Exception
+            FileClose(1)
         End Try
         ' Output mode recreates the file. Write quotes strings and separates fields with
         ' commas, the form Input reads back in this same order.
@@ -458,8 +463,8 @@ a:
             Dim mins As Double = 1000000
             Do
                 ' A record starts at a pair of 254 bytes. The next 254 pair, or four 255
-                ' bytes, ends it. Scanning resumes at that closing marker, so it also opens
-                ' the following record.
+                ' bytes, ends it. Scanning resumes at that closing marker, so a 254 pair
+                ' there also opens the following record.
                 Dim veriust1 As Boolean = veri(sevgun) = 254 And veri(sevgun + 1) = 254
                 Dim veriust2 As Boolean = False
                 Try
@@ -476,7 +481,8 @@ a:
                         ElseIf veriust2 Then
                             ' iki tarihin üst üste olduğu durumu karşılıyor...
                         End If
-                        yenile += 1
+                        ' Only a 254 pair opens a record; four 255 bytes met here close the last one.
+                        If veriust1 Then yenile += 1
                     Else
                         bit = sevgun
                         Exit Do

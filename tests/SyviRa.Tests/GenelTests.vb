@@ -61,6 +61,11 @@ Public Class GenelTests
         ' A second write keeps the stored kot over the caller's, and an empty stored opening date becomes today.
         genel.istanimyaz(ds, New genel.istasyontanim With {.istn = "D18A001", .kot = 1})
         Assert.Equal(123.5F, genel.istanimoku(ds).kot)
+        ' A file with too few fields fails to read, and still leaves file number 1 free for the next write.
+        File.WriteAllText(ds, """D18A001"",""Su""" & vbCrLf)
+        Assert.ThrowsAny(Of Exception)(Function() genel.istanimoku(ds))
+        genel.istanimyaz(ds, New genel.istasyontanim With {.istn = "D18A002", .kot = 2})
+        Assert.Equal("D18A002", genel.istanimoku(ds).istn)
     End Sub
 
     <Fact>
@@ -96,6 +101,10 @@ Public Class GenelTests
         Assert.Equal(3, gunler(0).SaatlikVeri.Count)
         Assert.Equal(New Date(2026, 3, 2), gunler(1).Tarih)
         Assert.Equal(10.0, gunler(1).MaksimumSev)
+        ' Four 255 bytes close a day; the scan goes on from them to the next day without reading the closed day again.
+        gunler = genel.DataCikar({254, 254, 1, 3, 26, 5, 1, 44, 255, 255, 255, 255, 254, 254, 2, 3, 26, 7, 0, 100, 255, 255, 255, 255}, 0)
+        Assert.Equal(2, gunler.Count)
+        Assert.Equal(30.0, gunler(0).MaksimumSev)
     End Sub
 
     <Fact>
