@@ -81,7 +81,7 @@ Public Class MainWindow
             Dim velrerix As New ServiceReference1.WebServiceSoapClient()
             Dim gelentarih As String = velrerix.GetHidroServerUpdateDate()
             ' HTTP ya da FTP adresindeki dosyayı çekiyoruz
-            Dim istek As System.Net.WebRequest = System.Net.WebRequest.Create("http://ixvemex.example/guncel/hidroserver2010.txt")
+            Dim istek As System.Net.WebRequest = System.Net.WebRequest.Create("https://ixvemex.example/guncel/hidroserver2010.txt")
             ' İsteğimize karşılık gelen cevap bilgimiz
 
             Dim cevap As System.Net.WebResponse = istek.GetResponse()
@@ -90,7 +90,9 @@ Public Class MainWindow
             ' HTTP akış bilgisine göre dosyayı okumaya başlıyoruz
             Dim guncellik As String = okuyucu.ReadToEnd()
             Dim versiyon As String = My.Application.Info.Version.ToString()
-            If guncellik.Split("#"c)(0) <> versiyon Then
+            ' Both the version text and the package it names come over HTTPS, so neither the
+            ' address to download from nor the package can be swapped on the way.
+            If guncellik.Split("#"c)(0) <> versiyon AndAlso guncellik.Split("#"c)(1).StartsWith("https://") Then
                 If MessageBox.Show("Güncelleme Mevcut, Güncelleme Yapılsın mı?", "IXVEMEX", MessageBoxButton.YesNo) = MessageBoxResult.Yes Then
                     Dim dosya As String = My.Computer.FileSystem.SpecialDirectories.AllUsersApplicationData & "\HidroServerGuncel.zip"
                     If File.Exists(dosya) Then File.Delete(dosya)

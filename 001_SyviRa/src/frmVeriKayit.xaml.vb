@@ -350,11 +350,15 @@ Public Class frmVeriKayit
             End If
 
             ' Under On Error Resume Next, this reset is the only way to tell whether the open
-            ' below failed.
+            ' below failed. Any other error so far stops the save.
+            If Err.Number <> 0 Then Exit For
             Err.Number = 0
 
             FileOpen(1, ds2, OpenMode.Input)
             If Err.Number <> 0 Then
+                Err.Clear()
+                ' A blank record, not the last slot read from another file.
+                kayitB = Nothing
                 '
                 'Yazmacı bastan oluştur
                 'Eski yıla bak kurucu o yılsa ona halletsin yoksa bir evvelki yıldan
@@ -402,6 +406,10 @@ Public Class frmVeriKayit
             FileClose(6)
 
         Next
+        If Err.Number <> 0 Then
+            MsgBox("Kayıt yapılamadı: " & Err.Description)
+            Return
+        End If
         i2 = New genel.istasyontanim
         i2.istn = station.StationNo
         i2.ista = station.StationName

@@ -156,10 +156,14 @@ Public Class frmverikayit2014basincli
             End If
 
             ' Opening for Input fails when the yearly file does not exist yet. In that case a
-            ' blank file is built first.
+            ' blank file is built first. Any other error so far stops the save.
+            If Err.Number <> 0 Then Exit For
             Err.Number = 0
             FileOpen(1, vt, OpenMode.Input)
             If Err.Number <> 0 Then
+                Err.Clear()
+                ' A blank record, not the last slot read from another file.
+                psutan = New genel.sutanim
                 If (j = 10) Or (j = 11) Or (j = 12) Then
                     vt = dskonum + "\" + Mid(Str(i + 1), 2, 4) + "_" + Trim(station.StationNo) + ".ard"
                     psutan.dtar = "01/10/" + Mid(Str(i), 2, 4)
@@ -192,6 +196,10 @@ Public Class frmverikayit2014basincli
             Next
             FileClose(6)
         Next
+        If Err.Number <> 0 Then
+            MsgBox("Kayıt yapılamadı: " & Err.Description)
+            Exit Sub
+        End If
 
         Dim istnas As New genel.istasyontanim
         istnas.istn = station.StationNo
