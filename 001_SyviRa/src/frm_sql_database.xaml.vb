@@ -105,7 +105,7 @@ Public Class frm_sql_database
         str = str & "Is Table ISTASYON ON DATABASE : " & tp.IsTableIstasyon.ToString & vbNewLine
         str = str & "Is Table OLCUMLER ON DATABASE : " & tp.IsTableOlcumler.ToString & vbNewLine
         str = str & "Is Table ANLIKOLCUMLER ON DATABASE : " & tp.IsTableAnlikOlcumler.ToString & vbNewLine
-        ' When the connection fails, Tag and the button colour keep their earlier values.
+        ' A failed connection clears the tested state, as missing tables do.
         If tp.IsConnected Then
             ' Missing tables clear the tested state and show the Create Tables button.
             If tp.IsTableIstasyon = False Or tp.IsTableOlcumler = False Or tp.IsTableAnlikOlcumler = False Then
@@ -118,6 +118,9 @@ Public Class frm_sql_database
 
 
             End If
+        Else
+            btntestsqlcon.Background = Nothing
+            btntestsqlcon.Tag = False
         End If
         LogaEkle("Test Result : " & str)
     End Sub
