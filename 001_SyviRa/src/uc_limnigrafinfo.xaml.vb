@@ -126,8 +126,7 @@ Public Class uc_limnigrafinfo
             ' On the tick where itime reaches clientyenidendenemetime, a new connect attempt is
             ' made.
             If itime > My.Settings.clientyenidendenemetime - 1 Then
-                ' deneme grows only when clientyenidendenemetime is 0, and every successful read
-                ' resets it to 0.
+                ' deneme grows with each attempt, and every successful read resets it to 0.
                 If deneme > 1 Then
                     ' c1 is added once; adding an element that already has a parent throws.
                     If anagrid.Children.IndexOf(c1) = -1 Then
@@ -146,9 +145,7 @@ Public Class uc_limnigrafinfo
                     iplus = 0
                     Exit Sub
                 End If
-                If My.Settings.clientyenidendenemetime = 0 Then
-                    deneme += 1
-                End If
+                deneme += 1
                 itime = 0
                 yenile()
             End If
@@ -214,6 +211,7 @@ Public Class uc_limnigrafinfo
                       dispatcheralarmTimer.Start()
                   Else
                       Me.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
+                      dispatcheralarmTimer.Stop()
                   End If
               End If
               Me.lblmin.Content = "cm.   min,maks:  (" & _mpemlim08.AlarmLevelMin & "~" & _mpemlim08.AlarmLevelMax & ") "
@@ -561,6 +559,9 @@ New Action(
     End Sub
     Private Sub lblistasyonno_MouseLeftButtonUp(sender As Object, e As MouseButtonEventArgs) Handles lblistasyonno.MouseLeftButtonUp
         Dim path2 As String = ""
+        ' The folder comes from the 2008 model's station number; other device types leave
+        ' _mpemlim08 Nothing.
+        If _mpemlim08 Is Nothing Then Exit Sub
         Try
             ' Folders are nested by the part of StationNo before the first "-". For example,
             ' "D12-034" gives Sagimlar\D12\D12-034\.
@@ -597,6 +598,7 @@ New Action(
                    dispatcheralarmTimer.Start()
                Else
                    Me.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
+                   dispatcheralarmTimer.Stop()
                End If
            End If
            Me.lblmin.Content = "cm.   min,maks:  (" & _mpemlim14.pemliminfo.AlarmLevelMin & "~" & _mpemlim14.pemliminfo.AlarmLevelMax & ") "
@@ -671,6 +673,7 @@ New Action(
                   dispatcheralarmTimer.Start()
               Else
                   Me.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
+                  dispatcheralarmTimer.Stop()
               End If
           End If
           Me.lblmin.Content = "cm.   min,maks:  (" & _mpemlim2014_2.pemliminfo.AlarmLevelMin & "~" & _mpemlim2014_2.pemliminfo.AlarmLevelMax & ") "
@@ -924,7 +927,10 @@ New Action(
             If e.basbilgiler.Substring(0, 6) = "error:" Then
             Else
                 Try
-                    dataesitle(KotSatirlari(e, _mpemlim2014_2.pemliminfo.Kot))
+                    Dim str As String = KotSatirlari(e, _mpemlim2014_2.pemliminfo.Kot)
+                    ' A download with no samples writes nothing, so a new file never ends with its
+                    ' header line, whose time the read handler above could not parse.
+                    If str <> "" Then dataesitle(str)
                 Catch ex As Exception
 
                 End Try
