@@ -79,9 +79,13 @@ Namespace My
                         s_WindowBeingCreated = New Global.System.Collections.Hashtable
                     End If
                     ' Marks the type before the constructor runs, so any re-entry during New T
-                    ' hits the check above.
+                    ' hits the check above. The mark is cleared once the constructor is done.
                     s_WindowBeingCreated.Add(GetType(T), Nothing)
-                    Return New T
+                    Try
+                        Return New T
+                    Finally
+                        s_WindowBeingCreated.Remove(GetType(T))
+                    End Try
                 Else
                     Return Instance
                 End If
