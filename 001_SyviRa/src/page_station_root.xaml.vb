@@ -16,10 +16,6 @@ Public Class page_station_root
         ' An empty path leaves the page and the saved setting unchanged.
         If (path <> "") Then
             StationRootPath = path
-            ' The root is saved to settings before the folder is read, so it is restored on the
-            ' next load.
-            My.Settings.selectedstationroot = StationRootPath
-            My.Settings.Save()
             Dim istanimv As String = path + "\genel.tan"
             ' A missing or unreadable genel.tan clears the fields and turns the button into
             ' "Oluştur". A readable one fills them and shows "Kaydet".
@@ -40,7 +36,14 @@ Public Class page_station_root
             End Try
             txtrootpath.Text = StationRootPath
             txtdizintitle.Text = StationRootPath
-            Dim Foldernames() As String = Directory.GetDirectories(StationRootPath)
+            Dim Foldernames() As String
+            Try
+                Foldernames = Directory.GetDirectories(StationRootPath)
+            Catch ex As Exception
+                ' A missing or unreadable folder is reported and not saved as the root.
+                MessageBox.Show("Klasör açılamadı: " + StationRootPath)
+                Return
+            End Try
             Dim pathvs As New List(Of UCListExplorerViewer.PathType)
             Dim i As Integer
             For i = 0 To Foldernames.Length - 1
@@ -69,6 +72,10 @@ Public Class page_station_root
                 End If
             Next
             ucfileslist.Review(pathvsfile)
+            ' The root is saved to settings once its folder has been read, so it is restored on
+            ' the next load.
+            My.Settings.selectedstationroot = StationRootPath
+            My.Settings.Save()
         End If
     End Sub
     Private Sub page_station_root_Loaded(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Me.Loaded
