@@ -8,13 +8,14 @@ Public Class uc_busy_indicator
     Dim dispatcherTimer As DispatcherTimer
     Dim strinf As String = "Lütfen Bekleyiniz"
     ''' <summary>
-    ''' A WPF element can have only one parent, so it is removed from the previous Grid before being
-    ''' added to the new one.
+    ''' A WPF element can have only one parent, so it is removed from the previous Grid, or from the
+    ''' same Grid, before being added.
     ''' </summary>
     Public Function ShowThis(ByVal _cnt As Grid, Optional ByVal strinfo As String = "Lütfen Bekleyiniz.") As Boolean
         If cnt Is _cnt Then
             'neden yine yaptım'
             'biliyorum bir anlamı olmamalı'
+            cnt.Children.Remove(Me)
         ElseIf Not cnt Is Nothing Then
             Try
                 cnt.Children.Remove(Me)
