@@ -25,8 +25,12 @@ Public Class frm_lim_manuel_baglanti
         If (checklim.IsChecked = True) Then
             ' Serial mode handles only index 7; any other selection opens nothing.
             If (cblim.SelectedIndex = 7) Then
-                ' With no serial ports present, indexing the empty name array throws; otherwise
-                ' the first port found is always used.
+                ' With no serial ports present a message is shown; otherwise the first port found
+                ' is always used.
+                If System.IO.Ports.SerialPort.GetPortNames().Length = 0 Then
+                    MessageBox.Show("En az bir tane rs232 çıkışına ihtiyacınız var.")
+                    Return
+                End If
                 Dim serialport = System.IO.Ports.SerialPort.GetPortNames()(0)
                 Dim val_samandirali As New Ip_Data_Type
                 val_samandirali.ip = "Serial Port"
@@ -40,7 +44,11 @@ Public Class frm_lim_manuel_baglanti
         Else
             ' In IP mode, indices 5 and above open nothing.
             If (cblim.SelectedIndex = 0) Then
-                ' CType throws when the port text is empty or not a whole number.
+                ' An empty or non-numeric port is refused with a message, since CType would throw.
+                If Not IsNumeric(txtport.Text) Then
+                    MessageBox.Show("Lütfen geçerli bir port numarası giriniz.")
+                    Return
+                End If
                 Dim frm As New frm_limnigraph_com(New VelrerixLim("", txtipadi.Text, CType(txtport.Text(), Integer), ""))
                 frm.ShowDialog()
             ElseIf (cblim.SelectedIndex = 1) Then
