@@ -420,12 +420,15 @@ Partial Public Class uc_limnigrafinfo2
                     End If
 
                     ' DurumEvent is skipped only when an exception is raised outside the inner
-                    ' file-writing Try; those exceptions are swallowed below.
+                    ' file-writing Try; those exceptions are logged and shown below.
                     RaiseEvent Durum(Me, True)
                 Else
                 End If
             Catch ex As Exception
-
+                genel.errlogadd("m2014-3-Basınçlı limnigraf iletişim " & _mpemlim2014_3_basincli.ipdata.ip & "  " & ex.ToString)
+                lblistasyonno.Content = "Err:Limnigraf Bilgileri Alındı."
+                lblistasyonadi.Content = "Limnigraf bilgileri Tanımlanamadı."
+                HataYenile("İletişim gerçekleşti fakat Limnigraf bilgilerinde hata algılandı." & vbCrLf & "Hatayı tekrar kurulum yaparak halledebilirsiniz." & vbCrLf & "Hatanın tekrar etmesi halinde." & vbCrLf & "Lütfen durumu PEMSANTAŞ yetkililerine bildiriniz...", True)
             End Try
         End Sub))
         _thread.Start()
