@@ -83,10 +83,11 @@ L100:
                 End If
             Next
             If bulundu = False Then
-                ' Stops the panel's timer and detaches the handler before dropping it, so a
-                ' removed panel no longer triggers rebuilds.
+                ' Stops the panel's timer, detaches the handler and takes it out of the grid
+                ' before dropping it, so a removed panel no longer triggers rebuilds or shows.
                 lstdic(i).baglantitimergorevi(uc_limnigrafinfo2.TimerDurumlari.LimDurdur)
                 RemoveHandler lstdic(i).Durum, AddressOf Limdurumguncelledi
+                gridlst.Children.Remove(lstdic(i))
                 lstdic.RemoveAt(i)
                 GoTo L100
             End If
