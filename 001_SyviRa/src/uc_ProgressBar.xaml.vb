@@ -34,14 +34,16 @@ Public Class uc_ProgressBar
 
     Sub refreshboyutlar()
         Try
-            ' Width per unit times value: ActualWidth 200, range 0 to 1, value 0.25 gives 50.
+            ' Width per unit times the value's distance from MinValue: ActualWidth 200, range 0
+            ' to 1, value 0.25 gives 50; range 10 to 20, value 15 gives 100.
+            ' A value left below a MinValue set later gives an empty bar, not a negative width.
             Dim oran = ActualWidth / (MaxValue - MinValue)
-            Dim pac = oran * _prgvalue
+            Dim pac = Math.Max(0, oran * (_prgvalue - MinValue))
             ProgressGrid.Width = pac
             ProgressGrid.Background = Me.Foreground
         Catch ex As Exception
             Dim oran = Width / (MaxValue - MinValue)
-            Dim pac = oran * _prgvalue
+            Dim pac = Math.Max(0, oran * (_prgvalue - MinValue))
             ProgressGrid.Width = pac
             ProgressGrid.Background = Me.Foreground
         End Try
