@@ -51,7 +51,7 @@ Partial Public Class uc_limnigrafinfo2
                     ' Recovery applies only when the gauge hour is before 6 and the file is dated
                     ' the day before LimDate. This branch has no Try, so a non-numeric e.ds throws
                     ' out of the handler.
-                    If _mpemlim2014_3_basincli.pemliminfo.LimDate.Hour < 6 And _mpemlim2014_3_basincli.pemliminfo.LimDate.Year = CInt(yil) And _mpemlim2014_3_basincli.pemliminfo.LimDate.Month = CInt(ay) And (_mpemlim2014_3_basincli.pemliminfo.LimDate.Day - 1) = CInt(gun) Then
+                    If _mpemlim2014_3_basincli.pemliminfo.LimDate.Hour < 6 And _mpemlim2014_3_basincli.pemliminfo.LimDate.AddDays(-1).Year = CInt(yil) And _mpemlim2014_3_basincli.pemliminfo.LimDate.AddDays(-1).Month = CInt(ay) And _mpemlim2014_3_basincli.pemliminfo.LimDate.AddDays(-1).Day = CInt(gun) Then
 
                         ' Copies the raw download, then overwrites the first two pairs with the
                         ' pair at raw bytes 4-5. The first two readings therefore repeat the
@@ -258,7 +258,7 @@ Partial Public Class uc_limnigrafinfo2
                         Dim yil As String = "20" + e.ds.Substring(0, 2)
                         Dim ay As String = e.ds.Substring(2, 2)
                         Dim gun As String = e.ds.Substring(4, 2)
-                        If _mpemlim2014_3_basincli.pemliminfo.LimDate.Hour < 6 And _mpemlim2014_3_basincli.pemliminfo.LimDate.Year = CInt(yil) And _mpemlim2014_3_basincli.pemliminfo.LimDate.Month = CInt(ay) And (_mpemlim2014_3_basincli.pemliminfo.LimDate.Day - 1) = CInt(gun) Then
+                        If _mpemlim2014_3_basincli.pemliminfo.LimDate.Hour < 6 And _mpemlim2014_3_basincli.pemliminfo.LimDate.AddDays(-1).Year = CInt(yil) And _mpemlim2014_3_basincli.pemliminfo.LimDate.AddDays(-1).Month = CInt(ay) And _mpemlim2014_3_basincli.pemliminfo.LimDate.AddDays(-1).Day = CInt(gun) Then
 
                             ReDim e.bytes(_mpemlim2014_3_basincli.rawbytes.Length - 1)
                             baslangic_index = 4

@@ -38,7 +38,7 @@ Partial Public Class uc_limnigrafinfo2
                         Dim mgunv As String = e.ds.Substring(4, 2)
                         ' Only a download before 06:00 whose file date is the day before LimDate
                         ' reuses rawbytes. Any other missing-card case gets a zero-filled buffer.
-                        If _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.Hour < 6 And _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.Year = CInt(mgun) And _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.Month = CInt(mayv) And _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.Day - 1 = CInt(mgunv) Then
+                        If _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.Hour < 6 And _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.AddDays(-1).Year = CInt(mgun) And _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.AddDays(-1).Month = CInt(mayv) And _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.AddDays(-1).Day = CInt(mgunv) Then
 
                             ReDim e.bytes(_mpemlim2014_4_rev1_samandirali.rawbytes.Length - 1)
                             baslangic = 4

@@ -51,7 +51,7 @@ Partial Public Class uc_limnigrafinfo2
                         ' Raw bytes are used only when the logger is read before 06:00 and ds is
                         ' dated the day before LimDate. And evaluates every part, so a non-numeric
                         ' ds throws here.
-                        If _mpemlim2015_1_samandirali.pemliminfo.LimDate.Hour < 6 And _mpemlim2015_1_samandirali.pemliminfo.LimDate.Year = CInt(yil) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.Month = CInt(ay) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.Day - 1 = CInt(gun) Then
+                        If _mpemlim2015_1_samandirali.pemliminfo.LimDate.Hour < 6 And _mpemlim2015_1_samandirali.pemliminfo.LimDate.AddDays(-1).Year = CInt(yil) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.AddDays(-1).Month = CInt(ay) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.AddDays(-1).Day = CInt(gun) Then
                             ReDim e.bytes(_mpemlim2015_1_samandirali.rawbytes.Length - 1)
                             index = 4
                             kot = 0
@@ -257,7 +257,7 @@ Partial Public Class uc_limnigrafinfo2
                             Dim ay As String = e.ds.Substring(2, 2)
                             Dim gun As String = e.ds.Substring(4, 2)
 
-                            If _mpemlim2015_1_samandirali.pemliminfo.LimDate.Hour < 6 And _mpemlim2015_1_samandirali.pemliminfo.LimDate.Year = CInt(yil) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.Month = CInt(ay) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.Day - 1 = CInt(gun) Then
+                            If _mpemlim2015_1_samandirali.pemliminfo.LimDate.Hour < 6 And _mpemlim2015_1_samandirali.pemliminfo.LimDate.AddDays(-1).Year = CInt(yil) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.AddDays(-1).Month = CInt(ay) And _mpemlim2015_1_samandirali.pemliminfo.LimDate.AddDays(-1).Day = CInt(gun) Then
                                 ReDim e.bytes(_mpemlim2015_1_samandirali.rawbytes.Length - 1)
                                 index_byte = 4
                                 kot = 0
