@@ -204,9 +204,10 @@ Partial Public Class uc_limnigrafinfo2
                             End Try
 
                             If verilerdizi.IndexOf("Min") <> -1 Then
-                                ' This branch resumes at 23:59 of the day before the summary date,
-                                ' not of the summary date itself.
+                                ' As in the branch above, this resumes at 23:59 of the summarised
+                                ' day, so that day is not written again.
                                 sonveri = CDate(verilerdizi.Substring(5, 10) + " 00:00:00")
+                                sonveri = sonveri.AddDays(1)
                                 sonveri = sonveri.AddMinutes(-1)
                             Else
                                 If ipdata.limnigrafdatakayitformat = "2" Then

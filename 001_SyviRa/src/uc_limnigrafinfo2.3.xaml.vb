@@ -170,10 +170,9 @@ Partial Public Class uc_limnigrafinfo2
                                 End If
                             else
                                 if sonuc.indexof("Min") <> -1 then
-                                    ' Unlike the branch above, no day is added. The cutoff is
-                                    ' 23:59 of the day before, so the summarised day can be
-                                    ' accepted again.
-                                    lastereveningtime = CDate(sonuc.Substring(5, 10) & " 00:00:00").AddMinutes(-1)
+                                    ' As in the branch above, the cutoff is 23:59 of the
+                                    ' summarised day, so that day is not written again.
+                                    lastereveningtime = CDate(sonuc.Substring(5, 10) & " 00:00:00").AddDays(1).AddMinutes(-1)
                                 else
                                     if ipdata.limnigrafdatakayitformat = "2" then
                                         Try

@@ -199,10 +199,9 @@ Partial Public Class uc_limnigrafinfo2
                                     End Try
                                 End If
                             ElseIf sonzamanstr.IndexOf("Min") <> -1 Then
-                                ' From sondatasor the cutoff is 23:59 of the day before the
-                                ' summary date, so readings from midnight of that date onwards are
-                                ' written.
-                                sonzaman = CDate(sonzamanstr.Substring(5, 10) & " 00:00:00").AddMinutes(-1)
+                                ' As from sondatasor3 above, the cutoff is 23:59 of the summary
+                                ' date, so that summarised day is not written again.
+                                sonzaman = CDate(sonzamanstr.Substring(5, 10) & " 00:00:00").AddDays(1).AddMinutes(-1)
                             Else
                                 If ipdata.limnigrafdatakayitformat = "2" Then
 
