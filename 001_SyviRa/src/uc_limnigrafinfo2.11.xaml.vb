@@ -160,6 +160,7 @@ Partial Public Class uc_limnigrafinfo2
                                 If Not Directory.Exists(My.Settings.appklasoru & "\AnlikData\") Then
                                     Directory.CreateDirectory(My.Settings.appklasoru & "\AnlikData\")
                                 End If
+                                If ipdata.limnigrafdatakayitformat = "" Then ipdata.limnigrafdatakayitformat = "0"
                                 If ipdata.limnigrafdatakayitformat = "0" Then
                                     ' Formats 0 and 1 use the same paths. Only format 2 puts the
                                     ' record file under a BOLGE_ folder and creates that folder.
@@ -177,7 +178,6 @@ Partial Public Class uc_limnigrafinfo2
                                 End If
                                 limnigrafdatadosyasi = Invalidpathtemizle(limnigrafdatadosyasi)
                                 constr = Invalidpathtemizle(constr)
-                                If ipdata.limnigrafdatakayitformat = "" Then ipdata.limnigrafdatakayitformat = "0"
 
                                 ' The header is written only when the file is new; each reading
                                 ' after that is appended.

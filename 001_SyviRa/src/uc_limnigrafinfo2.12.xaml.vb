@@ -61,6 +61,7 @@ Partial Public Class uc_limnigrafinfo2
                             Try
                                 If Not Directory.Exists(My.Settings.appklasoru) Then Directory.CreateDirectory(My.Settings.appklasoru)
                                 If Not Directory.Exists(My.Settings.appklasoru & "\AnlikData\") Then Directory.CreateDirectory(My.Settings.appklasoru & "\AnlikData\")
+                                If fb.ipdata.limnigrafdatakayitformat = "" Then fb.ipdata.limnigrafdatakayitformat = "0"
                                 If fb.ipdata.limnigrafdatakayitformat = "0" Then
                                     anlikDosya = My.Settings.appklasoru & "\AnlikData\" & fb._mpemlim2014_4_samandirali.pemliminfo.StationNo & "-" & fb._mpemlim2014_4_samandirali.pemliminfo.StationName & ".txt"
                                     kayitDosya = My.Settings.appklasoru & fb._mpemlim2014_4_samandirali.pemliminfo.StationNo & ".txt"
@@ -75,7 +76,6 @@ Partial Public Class uc_limnigrafinfo2
                                 ' because the station number and name are embedded in them.
                                 anlikDosya = genel.Invalidpathtemizle(anlikDosya)
                                 kayitDosya = genel.Invalidpathtemizle(kayitDosya)
-                                If fb.ipdata.limnigrafdatakayitformat = "" Then fb.ipdata.limnigrafdatakayitformat = "0"
                                 ' The header is written only when the file is created, so each
                                 ' instant file gets one header. Its level column reads cm for
                                 ' format "0" and m for "1" or "2".

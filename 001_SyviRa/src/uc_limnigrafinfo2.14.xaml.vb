@@ -134,6 +134,9 @@ Partial Public Class uc_limnigrafinfo2
                                 Try
                                     If Not Directory.Exists(My.Settings.appklasoru) Then Directory.CreateDirectory(My.Settings.appklasoru)
                                     If Not Directory.Exists(My.Settings.appklasoru & "\AnlikData\") Then Directory.CreateDirectory(My.Settings.appklasoru & "\AnlikData\")
+                                    ' An empty format counts as "0" for the paths, the header
+                                    ' and the data line.
+                                    If kontrol.ipdata.limnigrafdatakayitformat = "" Then kontrol.ipdata.limnigrafdatakayitformat = "0"
                                     ' Formats 0 and 1 share the same file paths. Format 2
                                     ' keeps its record file in a region folder with a _KOT.dat
                                     ' name.
@@ -151,9 +154,6 @@ Partial Public Class uc_limnigrafinfo2
                                     anlikDosya = genel.Invalidpathtemizle(anlikDosya)
                                     kontrol.ipdata.AnlikDatads = anlikDosya
                                     kayitDosya = genel.Invalidpathtemizle(kayitDosya)
-                                    ' The default is applied after the paths above are chosen.
-                                    ' It affects the header and the data line from here on.
-                                    If kontrol.ipdata.limnigrafdatakayitformat = "" Then kontrol.ipdata.limnigrafdatakayitformat = "0"
                                     ' The header is written only when the file is new. After
                                     ' that, each reading appends one line.
                                     If Not File.Exists(anlikDosya) Then
