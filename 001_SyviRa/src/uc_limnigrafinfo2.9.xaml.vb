@@ -175,6 +175,7 @@ Partial Public Class uc_limnigrafinfo2
                                 tarih = Now.ToShortDateString()
                             Else
                                 simdiDk = 1439
+                                bitis = "23:59"
                             End If
                         Else
                             Try
@@ -200,7 +201,7 @@ Partial Public Class uc_limnigrafinfo2
                             Catch ex As Exception
                             End Try
                         End If
-                        baslangic = sonVeri.Substring(12, 5)
+                        baslangic = Format(sonDk \ 60, "00") & ":" & Format(sonDk Mod 60, "00")
                         If CDbl(siklik) = 1 Then
                             If simdiDk - sonDk < 480 Then
                                 er._mpemlim2014_2.Lim_Sagim_Yap(dosyaAdi, baslangic, bitis, siklik, tarih)
