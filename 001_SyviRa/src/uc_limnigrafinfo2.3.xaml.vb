@@ -16,8 +16,8 @@ Partial Public Class uc_limnigrafinfo2
 
     Private Sub _mpemlim2014_4_rev1_samandirali_EventLimnigrafYaniSagimBitti2(ByVal sender As Object, ByVal e As SagimEventTipi) Handles _mpemlim2014_4_rev1_samandirali.EventLimnigrafYaniSagimBitti2
         Try
-            ' Nothing happens when e._Error is set. Exceptions in the database path end silently
-            ' at the outer Catch, and only the text path logs them.
+            ' Nothing happens when e._Error is set. Exceptions in the database path end at the
+            ' outer Catch, which logs them; the text path logs its own.
             If e._Error = False Then
 
                 If ipdata.KayitSistemi = "1" Then
@@ -394,7 +394,7 @@ Partial Public Class uc_limnigrafinfo2
 
             End If
         Catch ex As Exception
-
+            genel.errlogadd("m2014-4-Şamandıralı_rev1 limnigraf sağım " & ipdata.ip & "  " & ex.ToString)
         End Try
 
     End Sub

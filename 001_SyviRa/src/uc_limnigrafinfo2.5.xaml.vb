@@ -7,8 +7,8 @@ Partial Public Class uc_limnigrafinfo2
 
 
     ''' <summary>
-    ''' Runs when a logger read finishes and does nothing when e._Error is set. The outer Catch is
-    ''' empty, so failures outside the inner Try blocks end the handler silently.
+    ''' Runs when a logger read finishes and does nothing when e._Error is set. Failures outside
+    ''' the inner Try blocks end the handler and are logged by the outer Catch.
     ''' </summary>
     Private Sub _mpemlim2015_1_samandirali_samandirali_EventLimnigrafYaniSagimBitti2(ByVal sender As Object, ByVal e As SagimEventTipi) Handles _mpemlim2015_1_samandirali.EventLimnigrafYaniSagimBitti2
         Try
@@ -68,7 +68,7 @@ Partial Public Class uc_limnigrafinfo2
                             ' The buffer is zero-filled, so every reading comes out as 0 m. For
                             ' example, otokayitsiklik 10 gives an upper bound of 2880/10+2 = 290,
                             ' which is 291 bytes. A zero interval makes CInt overflow, and the
-                            ' outer Try then ends the handler without a message.
+                            ' outer Try then ends the handler with only a log entry.
                             ReDim e.bytes(CInt((2880 / CInt(_mpemlim2015_1_samandirali.ipdata.otokayitsiklik)) + 2))
                             index = 2
                             kot = 0
@@ -495,6 +495,7 @@ Partial Public Class uc_limnigrafinfo2
                 End If
             End If
         Catch ex As Exception
+            genel.errlogadd("m2015-1-Şamandıralı_rev1 limnigraf sağım " & ipdata.ip & "  " & ex.ToString)
         End Try
     End Sub
 
