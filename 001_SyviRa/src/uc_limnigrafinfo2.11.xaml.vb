@@ -289,13 +289,14 @@ Partial Public Class uc_limnigrafinfo2
                                 End If
                                 If ipdata.limnigrafdatakayitformat = "0" Then
 
-                                    ' Format 0 writes Level as is. Formats 1 and 2 write two
-                                    ' decimals with a comma separator, so 1.5 becomes "1,50".
+                                    ' Format 0 writes Level in whole centimetres, as its header
+                                    ' says. Formats 1 and 2 write two decimals with a comma
+                                    ' separator, so 1.5 becomes "1,50".
                                     File.AppendAllText(limnigrafdatadosyasi,
                                 _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.ToShortDateString & "  " &
                                 _mpemlim2014_4_rev1_samandirali.pemliminfo.LimDate.ToLongTimeString &
                                 "   " &
-                                _mpemlim2014_4_rev1_samandirali.pemliminfo.Level & vbNewLine)
+                                CInt(_mpemlim2014_4_rev1_samandirali.pemliminfo.Level * 100) & vbNewLine)
 
 
                                 ElseIf ipdata.limnigrafdatakayitformat = "1" Then

@@ -173,11 +173,11 @@ Partial Public Class uc_limnigrafinfo2
                                     End If
                                 End If
                                 If fb.ipdata.limnigrafdatakayitformat = "0" Then
-                                    File.AppendAllText(anlikDosya, fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToShortDateString() & "  " & fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToLongTimeString() & "   " & fb._mpemlim2014_4_samandirali.pemliminfo.Level & vbCrLf)
+                                    File.AppendAllText(anlikDosya, fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToShortDateString() & "  " & fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToLongTimeString() & "   " & CInt(fb._mpemlim2014_4_samandirali.pemliminfo.Level * 100) & vbCrLf)
                                 ElseIf fb.ipdata.limnigrafdatakayitformat = "1" Then
                                     ' The level is formatted with two decimals and any dot is
                                     ' replaced by a comma, so 1.5 is written as "1,50". Format "0"
-                                    ' writes Level unformatted.
+                                    ' writes it in whole centimetres, as its header says.
                                     File.AppendAllText(anlikDosya, fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToShortDateString() & "  " & fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToLongTimeString() & "   " & String.Format("{0:0.00}", fb._mpemlim2014_4_samandirali.pemliminfo.Level).Replace(".", ",") & vbCrLf)
                                 ElseIf fb.ipdata.limnigrafdatakayitformat = "2" Then
                                     File.AppendAllText(anlikDosya, fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToShortDateString() & "  " & fb._mpemlim2014_4_samandirali.pemliminfo.LimDate.ToLongTimeString() & "   " & String.Format("{0:0.00}", fb._mpemlim2014_4_samandirali.pemliminfo.Level).Replace(".", ",") & vbCrLf)

@@ -244,11 +244,11 @@ Partial Public Class uc_limnigrafinfo2
                                         End If
                                     End If
                                     ' Formats 1 and 2 write the level with two decimals and a
-                                    ' comma, so 1.5 becomes "1,50". Format 0 and any other
-                                    ' value write CStr(Level), which follows the current
-                                    ' culture.
+                                    ' comma, so 1.5 becomes "1,50". Format 0 writes it in whole
+                                    ' centimetres, as its header says. Any other value writes
+                                    ' CStr(Level), which follows the current culture.
                                     If kontrol.ipdata.limnigrafdatakayitformat = "0" Then
-                                        File.AppendAllText(anlikDosya, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString() & "   Lim : " & genel.GetTarih(kontrol._mpemlim2017_samandirali.pemliminfo.LimDate) & "  " & kontrol._mpemlim2017_samandirali.pemliminfo.LimDate.ToLongTimeString() & "   " & CStr(kontrol._mpemlim2017_samandirali.pemliminfo.Level) & "   Su: " & kontrol._mpemlim2017_samandirali.pemliminfo.SuSicakligi & " C  Hava: " & kontrol._mpemlim2017_samandirali.pemliminfo.HavaSicakligi & " C   Aku: " & kontrol._mpemlim2017_samandirali.pemliminfo.Aku & " Volt" & vbCrLf)
+                                        File.AppendAllText(anlikDosya, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString() & "   Lim : " & genel.GetTarih(kontrol._mpemlim2017_samandirali.pemliminfo.LimDate) & "  " & kontrol._mpemlim2017_samandirali.pemliminfo.LimDate.ToLongTimeString() & "   " & CStr(CInt(kontrol._mpemlim2017_samandirali.pemliminfo.Level * 100)) & "   Su: " & kontrol._mpemlim2017_samandirali.pemliminfo.SuSicakligi & " C  Hava: " & kontrol._mpemlim2017_samandirali.pemliminfo.HavaSicakligi & " C   Aku: " & kontrol._mpemlim2017_samandirali.pemliminfo.Aku & " Volt" & vbCrLf)
                                     ElseIf kontrol.ipdata.limnigrafdatakayitformat = "1" Then
                                         File.AppendAllText(anlikDosya, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString() & "   Lim : " & genel.GetTarih(kontrol._mpemlim2017_samandirali.pemliminfo.LimDate) & "  " & kontrol._mpemlim2017_samandirali.pemliminfo.LimDate.ToLongTimeString() & "   " & String.Format("{0:0.00}", kontrol._mpemlim2017_samandirali.pemliminfo.Level).Replace(".", ",") & "   Su: " & kontrol._mpemlim2017_samandirali.pemliminfo.SuSicakligi & " C  Hava: " & kontrol._mpemlim2017_samandirali.pemliminfo.HavaSicakligi & " C   Aku: " & kontrol._mpemlim2017_samandirali.pemliminfo.Aku & " Volt" & vbCrLf)
                                     ElseIf kontrol.ipdata.limnigrafdatakayitformat = "2" Then
