@@ -22,7 +22,8 @@ Public Class Anaform
         If ListBox1.Items.Count = 2 Then
             ListBox1.SelectedIndex = 1
             ' Appends a backslash so the path has the same form as the menu handlers pass.
-            tanım.yenile(My.Computer.FileSystem.CurrentDirectory + "\")
+            ' The definitions come from the file's own folder, as when the menu opens it.
+            tanım.yenile(IO.Path.GetDirectoryName(IO.Path.GetFullPath(ListBox1.Text)) + "\")
             Me.Text = My.Computer.FileSystem.CurrentDirectory
             yıllık.tip1 = False
             yıllık.dosya = ListBox1.Text
