@@ -185,8 +185,11 @@ Partial Public Class uc_limnigrafinfo2
                                 End If
 
                                 ' aradosya is the same AnlikData file in every format; only
-                                ' aradosya2 changes. An unknown format, including "", leaves both
-                                ' paths empty.
+                                ' aradosya2 changes. An empty format counts as "0"; any other
+                                ' unknown format leaves both paths empty.
+                                If (ipdata.limnigrafdatakayitformat = "") Then
+                                    ipdata.limnigrafdatakayitformat = "0"
+                                End If
                                 If ipdata.limnigrafdatakayitformat = "0" Then
                                     aradosya = My.Settings.appklasoru & "\AnlikData\" & _mpemlim2014_3_basincli.pemliminfo.StationNo & "-" & _mpemlim2014_3_basincli.pemliminfo.StationName & ".txt"
                                     aradosya2 = My.Settings.appklasoru & _mpemlim2014_3_basincli.pemliminfo.StationNo & ".txt"
@@ -209,11 +212,6 @@ Partial Public Class uc_limnigrafinfo2
                                 ipdata.AnlikDatads = aradosya
                                 aradosya2 = genel.Invalidpathtemizle(aradosya2)
 
-                                ' This default only affects the header and log-line choices below;
-                                ' both paths were already chosen above.
-                                If (ipdata.limnigrafdatakayitformat = "") Then
-                                    ipdata.limnigrafdatakayitformat = "0"
-                                End If
 
                                 ' The header is written only when the file does not yet exist.
                                 ' Format "0" labels the level column cm and the others m, matching
@@ -377,11 +375,11 @@ Partial Public Class uc_limnigrafinfo2
 
                                 End If
 
-                                ' Format "0" writes Seviye with its default text. The other
-                                ' formats write two decimals with any dot replaced by a comma, so
-                                ' 1.5 becomes "1,50".
+                                ' Format "0" writes Seviye in whole centimetres, as its header
+                                ' says. The other formats write two decimals with any dot
+                                ' replaced by a comma, so 1.5 becomes "1,50".
                                 If ipdata.limnigrafdatakayitformat = "0" Then
-                                    System.IO.File.AppendAllText(aradosya, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString & "   Lim : " & genel.GetTarih(_mpemlim2014_3_basincli.pemliminfo.LimDate) & "  " & _mpemlim2014_3_basincli.pemliminfo.LimDate.ToLongTimeString & "   " & Seviye & "   Kot: " & _mpemlim2014_3_basincli.pemliminfo.Kot & "   Sensor: " & _mpemlim2014_3_basincli.pemliminfo.Esel & "   Su: " & _mpemlim2014_3_basincli.pemliminfo.SuSicakligi & " C  Hava: " & _mpemlim2014_3_basincli.pemliminfo.HavaSicakligi & " C   Aku: " & _mpemlim2014_3_basincli.pemliminfo.Aku & " Volt" & vbNewLine)
+                                    System.IO.File.AppendAllText(aradosya, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString & "   Lim : " & genel.GetTarih(_mpemlim2014_3_basincli.pemliminfo.LimDate) & "  " & _mpemlim2014_3_basincli.pemliminfo.LimDate.ToLongTimeString & "   " & CInt(Seviye * 100) & "   Kot: " & _mpemlim2014_3_basincli.pemliminfo.Kot & "   Sensor: " & _mpemlim2014_3_basincli.pemliminfo.Esel & "   Su: " & _mpemlim2014_3_basincli.pemliminfo.SuSicakligi & " C  Hava: " & _mpemlim2014_3_basincli.pemliminfo.HavaSicakligi & " C   Aku: " & _mpemlim2014_3_basincli.pemliminfo.Aku & " Volt" & vbNewLine)
                                 ElseIf ipdata.limnigrafdatakayitformat = "1" Then
                                     System.IO.File.AppendAllText(aradosya, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString & "   Lim : " & genel.GetTarih(_mpemlim2014_3_basincli.pemliminfo.LimDate) & "  " & _mpemlim2014_3_basincli.pemliminfo.LimDate.ToLongTimeString & "   " & String.Format("{0:0.00}", Seviye).Replace(".", ",") & "   Kot: " & _mpemlim2014_3_basincli.pemliminfo.Kot & "   Sensor: " & _mpemlim2014_3_basincli.pemliminfo.Esel & "   Su: " & _mpemlim2014_3_basincli.pemliminfo.SuSicakligi & " C  Hava: " & _mpemlim2014_3_basincli.pemliminfo.HavaSicakligi & " C   Aku: " & _mpemlim2014_3_basincli.pemliminfo.Aku & " Volt" & vbNewLine)
                                 ElseIf ipdata.limnigrafdatakayitformat = "2" Or ipdata.limnigrafdatakayitformat = "3" Then

@@ -166,6 +166,9 @@ Partial Public Class uc_limnigrafinfo2
                                     If System.IO.Directory.Exists(My.Settings.appklasoru) = False Then IO.Directory.CreateDirectory(My.Settings.appklasoru)
                                     If System.IO.Directory.Exists(My.Settings.appklasoru & "\AnlikData\") = False Then IO.Directory.CreateDirectory(My.Settings.appklasoru & "\AnlikData\")
 
+                                    ' An empty format counts as "0" for the paths, the header
+                                    ' and the line written below.
+                                    If Me.ipdata.limnigrafdatakayitformat = "" Then Me.ipdata.limnigrafdatakayitformat = "0"
                                     If Me.ipdata.limnigrafdatakayitformat = "0" Then
                                         sonkayit = My.Settings.appklasoru & "\AnlikData\" & _mpemlim2015_1_samandirali.pemliminfo.StationNo & "-" & _mpemlim2015_1_samandirali.pemliminfo.StationName & ".txt"
                                         sondataNotfull = My.Settings.appklasoru & _mpemlim2015_1_samandirali.pemliminfo.StationNo & ".txt"
@@ -192,9 +195,6 @@ Partial Public Class uc_limnigrafinfo2
                                     Me.ipdata.AnlikDatads = sonkayit
 
                                     sondataNotfull = genel.Invalidpathtemizle(sondataNotfull)
-                                    ' From here on, an empty format counts as "0" for the
-                                    ' header and for the line written below.
-                                    If Me.ipdata.limnigrafdatakayitformat = "" Then Me.ipdata.limnigrafdatakayitformat = "0"
 
                                     ' The header is written only when the file is new. Later
                                     ' readings only append to it.
@@ -314,8 +314,10 @@ Partial Public Class uc_limnigrafinfo2
 
                                     End If
 
+                                    ' Format "0" writes the level in whole centimetres, as its
+                                    ' header says.
                                     If Me.ipdata.limnigrafdatakayitformat = "0" Then
-                                        System.IO.File.AppendAllText(sonkayit, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString & "   Lim : " & genel.GetTarih(_mpemlim2015_1_samandirali.pemliminfo.LimDate) & "  " & _mpemlim2015_1_samandirali.pemliminfo.LimDate.ToLongTimeString & "   " & _mpemlim2015_1_samandirali.pemliminfo.Level & "   Su: " & _mpemlim2015_1_samandirali.pemliminfo.SuSicakligi & " C  Hava: " & _mpemlim2015_1_samandirali.pemliminfo.HavaSicakligi & " C   Aku: " & _mpemlim2015_1_samandirali.pemliminfo.Aku & " Volt" & vbCrLf)
+                                        System.IO.File.AppendAllText(sonkayit, "PC : " & genel.GetTarih(Now) & "  " & Now.ToLongTimeString & "   Lim : " & genel.GetTarih(_mpemlim2015_1_samandirali.pemliminfo.LimDate) & "  " & _mpemlim2015_1_samandirali.pemliminfo.LimDate.ToLongTimeString & "   " & CInt(_mpemlim2015_1_samandirali.pemliminfo.Level * 100) & "   Su: " & _mpemlim2015_1_samandirali.pemliminfo.SuSicakligi & " C  Hava: " & _mpemlim2015_1_samandirali.pemliminfo.HavaSicakligi & " C   Aku: " & _mpemlim2015_1_samandirali.pemliminfo.Aku & " Volt" & vbCrLf)
                                     ElseIf Me.ipdata.limnigrafdatakayitformat = "1" Then
                                         ' The level is written with two decimals and a comma
                                         ' separator, whatever the current culture. For
