@@ -179,10 +179,12 @@ Partial Public Class uc_limnigrafinfo2
                                             Dim filename As String = ""
                                             filename = My.Settings.appklasoru & "\BOLGE_" & _mpemlim2014_4_rev1_samandirali.pemliminfo.Bolge & "\" & _mpemlim2014_4_rev1_samandirali.pemliminfo.Bolge & "-" & _mpemlim2014_4_rev1_samandirali.pemliminfo.StationName & ".dat"
                                             ' In format "2" the Max/Min lines go to the separate
-                                            ' .dat file written below. Its date is used, and the
-                                            ' last data line is the fallback if that read fails.
+                                            ' .dat file written below, which live reads don't
+                                            ' write, so its date is not where the data ends. The
+                                            ' cutoff is the last data line, as for the other
+                                            ' formats and in the 2014-3 panel.
                                             Dim sonuc2 = sondatasor4(filename)
-                                            lastereveningtime = CDate(sonuc2.Substring(5, 10) & " 00:00:00").AddMinutes(-1)
+                                            lastereveningtime = CDate(sonuc.Substring(0, 10) & sonuc.Substring(11, 11))
 
                                         Catch ex As Exception
                                             lastereveningtime = CDate(sonuc.Substring(0, 10) & sonuc.Substring(11, 11))

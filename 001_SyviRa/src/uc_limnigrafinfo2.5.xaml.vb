@@ -212,10 +212,11 @@ Partial Public Class uc_limnigrafinfo2
 
                                         Dim sonzamanstr_dat As String = sondatasor4(filepath_dat)
 
-                                        ' Format 2 keeps its summaries in the separate .dat file.
-                                        ' The cutoff is 23:59 before the date in that file, and if
-                                        ' that read fails the last data line is used.
-                                        sonzaman = CDate(sonzamanstr_dat.Substring(5, 10) & " 00:00:00").AddMinutes(-1)
+                                        ' Format 2 keeps its summaries in the separate .dat file,
+                                        ' which live reads don't write, so its date is not where
+                                        ' the data ends. The cutoff is the last data line, as for
+                                        ' the other formats and in the 2014-3 panel.
+                                        sonzaman = CDate(sonzamanstr.Substring(0, 10) & sonzamanstr.Substring(11, 11))
 
                                     Catch ex As Exception
                                         sonzaman = CDate(sonzamanstr.Substring(0, 10) & sonzamanstr.Substring(11, 11))
