@@ -334,7 +334,7 @@ Public Class velrerix_lim_2014_2
                     Dim bytedata2(dc.Length - 27) As Byte
                     ev15.basbilgiler = System.Text.Encoding.ASCII.GetString(dc, 0, 25)
                     Array.Copy(dc, 26, bytedata2, 0, bytedata2.Length)
-                    Dim str As String = System.Text.Encoding.ASCII.GetString(bytedata2, 0, 25)
+                    Dim str As String = System.Text.Encoding.ASCII.GetString(bytedata2, 0, Math.Min(25, bytedata2.Length))
                     Dim str2 As String = ConvertBytetoString(dc)
                     ev15.bytes = bytedata2 : ev15.bassat = sagimbassaat : ev15.bitsat = sagimbitsaat : ev15.dk = sagimdk : ev15.ds = sagimds : ev15.tar = tar
                     denemesayisi -= 1

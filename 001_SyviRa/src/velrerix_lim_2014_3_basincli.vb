@@ -20,7 +20,7 @@ Public Class velrerix_lim_2014_3_basincli
     Public Event EventLimnigrafKuruldu(ByVal sender As Object, ByVal e As EventTipi)
 
     ''' <summary>
-    ''' Raised on success and on failure alike, with the error flag False on both transports.
+    ''' Raised on success and on failure alike; the error flag is True when the listing failed.
     ''' </summary>
     Public Event EventLimnigrafFiles(ByVal sender As Object, ByVal e As EventTipi)
 
@@ -311,7 +311,7 @@ Public Class velrerix_lim_2014_3_basincli
                 End Try
                 Call socketbagla()
             End If
-            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
+            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
 
         End Try
     End Sub
@@ -768,14 +768,12 @@ Public Class velrerix_lim_2014_3_basincli
                         RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, evt.basbilgiler, Nothing))
                     End If
                     ' Reply layout: a 25-byte header, one skipped byte, then the payload from
-                    ' offset 26. A 1025-byte reply gives a 999-byte payload. The read below needs
-                    ' a payload of at least 25 bytes, so at least 51 in total; otherwise the error
-                    ' event is raised.
+                    ' offset 26. A 1025-byte reply gives a 999-byte payload.
                     Dim newbytes(bytestosend.Length - 27) As Byte
 
                     evt.basbilgiler = System.Text.Encoding.ASCII.GetString(bytestosend, 0, 25)
                     Array.Copy(bytestosend, 26, newbytes, 0, newbytes.Length)
-                    Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, 25)
+                    Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, Math.Min(25, newbytes.Length))
 
                     Dim sonuc As String = ConvertBytetoString(bytestosend)
 
@@ -900,7 +898,7 @@ Public Class velrerix_lim_2014_3_basincli
 
                 evt.basbilgiler = System.Text.Encoding.ASCII.GetString(bytestosend, 0, 25)
                 Array.Copy(bytestosend, 26, newbytes, 0, newbytes.Length)
-                Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, 25)
+                Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, Math.Min(25, newbytes.Length))
 
                 Dim sonuc As String = ConvertBytetoString(bytestosend)
 
@@ -1290,7 +1288,7 @@ Public Class velrerix_lim_2014_3_basincli
 
                 Dim tmsayisi As Integer = 0
                 ' Read timeouts are counted over the whole loop, not in a row; the third one ends
-                ' it. If nothing arrived, the conversion throws and the event is still raised.
+                ' it. If nothing arrived, the conversion throws and the error event is raised.
                 Do
                     Dim bytestosend2(0 To 2048) As Byte
                     Try
@@ -1326,7 +1324,7 @@ Public Class velrerix_lim_2014_3_basincli
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
             End If
         Catch ex As Exception
-            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
+            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
         End Try
     End Sub
 
@@ -1423,7 +1421,7 @@ Public Class velrerix_lim_2014_3_basincli
 
                 evt.basbilgiler = System.Text.Encoding.ASCII.GetString(recieivedBuffer, 0, 25)
                 Array.Copy(recieivedBuffer, 26, newbytes, 0, newbytes.Length)
-                Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, 25)
+                Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, Math.Min(25, newbytes.Length))
 
                 Dim sonuc As String = ConvertBytetoString(recieivedBuffer)
 

@@ -235,9 +235,8 @@ Public Class velrerix_lim_2014_4_samandirali
                 End Try
                 socketbagla()
             End If
-            ' Raised with the error flag False, the same as on success. files keeps its earlier
-            ' value.
-            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
+            ' Raised with the error flag True; files keeps its earlier value.
+            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
         End Try
     End Sub
     Private Sub _Lim_Bilgileri_Kur()
@@ -499,7 +498,7 @@ Public Class velrerix_lim_2014_4_samandirali
                     Dim sagimbytes(bytes.Length - 26 - 1) As Byte
                     sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                     Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
-                    Dim gg As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, 25)
+                    Dim gg As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                     Dim s As String = ConvertBytetoString(bytes)
                     sc.bytes = sagimbytes
@@ -611,7 +610,7 @@ Public Class velrerix_lim_2014_4_samandirali
                 Dim sagimbytes(bytes.Length - 26 - 1) As Byte
                 sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                 Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
-                Dim gg As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, 25)
+                Dim gg As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                 Dim s As String = ConvertBytetoString(bytes)
                 sc.bytes = sagimbytes

@@ -231,7 +231,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 End Try
                 socketbagla()
             End If
-            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
+            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
         End Try
     End Sub
     Private Sub _Lim_Bilgileri_Kur()
@@ -573,7 +573,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                     sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(rb, 0, 25)
 
                     Array.Copy(rb, 26, bt, 0, bt.Length)
-                    Dim str2 As String = System.Text.Encoding.ASCII.GetString(bt, 0, 25)
+                    Dim str2 As String = System.Text.Encoding.ASCII.GetString(bt, 0, Math.Min(25, bt.Length))
 
                     Dim str As String = ConvertBytetoString(rb)
 
@@ -695,7 +695,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(rb, 0, 25)
 
                 Array.Copy(rb, 26, bt, 0, bt.Length)
-                Dim str2 As String = System.Text.Encoding.ASCII.GetString(bt, 0, 25)
+                Dim str2 As String = System.Text.Encoding.ASCII.GetString(bt, 0, Math.Min(25, bt.Length))
 
                 Dim str3 As String = ConvertBytetoString(rb)
 

@@ -743,7 +743,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                     Dim nby(by.Length - 27) As Byte
                     ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
                     Array.Copy(by, 26, nby, 0, nby.Length)
-                    Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, 25)
+                    Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, Math.Min(25, nby.Length))
 
                     Dim lm As String = ConvertBytetoString(by)
 
@@ -862,9 +862,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Dim nby(by.Length - 27) As Byte
                 ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
                 Array.Copy(by, 26, nby, 0, nby.Length)
-                ' Reading 25 bytes from nby needs a reply of at least 51 bytes. A shorter reply
-                ' ends in the catch and a failure event.
-                Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, 25)
+                Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, Math.Min(25, nby.Length))
 
                 Dim lm As String = ConvertBytetoString(by)
 
@@ -1202,7 +1200,7 @@ Public Class velrerix_lim_2015_1_Samandirali
             End If
 
         Catch ex As Exception
-            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now))
+            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True))
         End Try
     End Sub
 
@@ -1289,7 +1287,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Dim nby(bytes.Length - 27) As Byte
                 ss.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                 Array.Copy(bytes, 26, nby, 0, nby.Length)
-                Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, 25)
+                Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, Math.Min(25, nby.Length))
 
                 Dim lm As String = ConvertBytetoString(bytes)
 

@@ -671,7 +671,7 @@ Public Class velrerix_lim_2017_samandirali
                     Dim rsagim(rbuffer.Length - 25 - 1 - 1) As Byte
                     data.basbilgiler = System.Text.Encoding.ASCII.GetString(rbuffer, 0, 25)
                     Array.Copy(rbuffer, 26, rsagim, 0, rsagim.Length)
-                    Dim x_rsagim As String = System.Text.Encoding.ASCII.GetString(rsagim, 0, 25)
+                    Dim x_rsagim As String = System.Text.Encoding.ASCII.GetString(rsagim, 0, Math.Min(25, rsagim.Length))
 
 
                     str = ConvertBytetoString(rbuffer)
@@ -785,8 +785,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim data As New SagimEventTipi(Now, False, "", Nothing)
                 ' Reply layout: bytes 0-24 are the header text (basbilgiler), byte 25 is skipped,
                 ' and bytes 26 to the end are the measurements. For example, a 100-byte reply
-                ' gives a 74-byte rsagim. The 25-byte preview of rsagim throws on shorter data, so
-                ' a reply under 51 bytes ends in the error event.
+                ' gives a 74-byte rsagim.
                 If rbuffer.Length < 25 Then
                     data.basbilgiler = System.Text.Encoding.ASCII.GetString(rbuffer)
                     RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, data.basbilgiler, Nothing))
@@ -798,7 +797,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim rsagim(rbuffer.Length - 25 - 1 - 1) As Byte
                 data.basbilgiler = System.Text.Encoding.ASCII.GetString(rbuffer, 0, 25)
                 Array.Copy(rbuffer, 26, rsagim, 0, rsagim.Length)
-                Dim x_rsagim As String = System.Text.Encoding.ASCII.GetString(rsagim, 0, 25)
+                Dim x_rsagim As String = System.Text.Encoding.ASCII.GetString(rsagim, 0, Math.Min(25, rsagim.Length))
 
 
                 Dim str As String = ConvertBytetoString(rbuffer)
@@ -1194,7 +1193,7 @@ Public Class velrerix_lim_2017_samandirali
             End If
 
         Catch ex As Exception
-            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
+            RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
         End Try
     End Sub
 
@@ -1282,7 +1281,7 @@ Public Class velrerix_lim_2017_samandirali
                 Dim rsagim(totalbytes.Length - 25 - 1 - 1) As Byte
                 data.basbilgiler = System.Text.Encoding.ASCII.GetString(totalbytes, 0, 25)
                 Array.Copy(totalbytes, 26, rsagim, 0, rsagim.Length)
-                Dim x_rsagim As String = System.Text.Encoding.ASCII.GetString(rsagim, 0, 25)
+                Dim x_rsagim As String = System.Text.Encoding.ASCII.GetString(rsagim, 0, Math.Min(25, rsagim.Length))
 
 
                 Dim str As String = ConvertBytetoString(totalbytes)
