@@ -57,6 +57,9 @@ Public Class velrerix_lim_2014
         Try
 
             denemesayisi = 0
+            If tcpsocket IsNot Nothing Then
+                tcpsocket.Dispose()
+            End If
             tcpsocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             tcpsocket.Connect(ipdata.ip, CInt(ipdata.port))
             connected = True
@@ -74,7 +77,7 @@ Public Class velrerix_lim_2014
             End If
 
 
-            ' If connecting failed, this call raises no event at all.
+            ' If connecting failed, the failure event is raised.
             If connected Then
                 Thread.Sleep(1000)
                 Dim yazibyt() As Byte = ConvertStringtoByte("DATA:" + Convert.ToChar(13) + Convert.ToChar(10))
@@ -122,6 +125,8 @@ Public Class velrerix_lim_2014
                 ' Success undoes this call's increment, so the count grows only on failed
                 ' attempts.
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception

@@ -56,8 +56,10 @@ Public Class velrerix_lim_2014_2
         sagimbitsaat = bitsaat
         sagimdk = dk
         tar = _tar
-        ' Unlike the other starters, this one does not abort the previous worker; its reference is
-        ' simply replaced.
+        Try
+            thisthread.Abort()
+        Catch ex As Exception
+        End Try
         thisthread = New System.Threading.Thread(AddressOf _Lim_Sagim_Yap)
         thisthread.Start()
     End Sub
@@ -88,6 +90,9 @@ Public Class velrerix_lim_2014_2
             Dim str As String = ""
             denemesayisi = 0
             Try
+                If tcpsocket IsNot Nothing Then
+                    tcpsocket.Dispose()
+                End If
                 tcpsocket = New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
                 tcpsocket.Connect(ipdata.ip, ipdata.port)
                 str += "Socket Bağlandı." & vbNewLine
@@ -136,7 +141,7 @@ Public Class velrerix_lim_2014_2
             If connected = False Or denemesayisi > 2 Then
                 socketbagla()
             End If
-            ' If the connection cannot be made, the worker ends without raising any event.
+            ' If the connection cannot be made, the worker raises the failure event.
             If connected = True Then
                 System.Threading.Thread.Sleep(1000)
                 Dim bytedata() As Byte = System.Text.Encoding.ASCII.GetBytes("FILES:")
@@ -154,6 +159,8 @@ Public Class velrerix_lim_2014_2
                 files = str
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             ' After more than two failed exchanges the socket is closed and reopened before the
@@ -209,6 +216,8 @@ Public Class velrerix_lim_2014_2
                 Dim str2 = ConvertBytetoString(dc)
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -284,6 +293,8 @@ Public Class velrerix_lim_2014_2
                 pemliminfo.RecordInterval = str.Substring(130, 1) : pemliminfo.Smsgondermezamani = str.Substring(132, 8)
                 RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, False, ""))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -340,6 +351,8 @@ Public Class velrerix_lim_2014_2
                     denemesayisi -= 1
                     RaiseEvent EventLimnigrafYaniSagimBitti(Me, ev15)
                 End If
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then

@@ -221,8 +221,12 @@ Public Class velrerix_lim_2014_3_basincli
             Dim str As String = ""
             denemesayisi = 0
 
+            If tcpsocket IsNot Nothing Then
+                tcpsocket.Dispose()
+            End If
             tcpsocket = New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
             tcpsocket.Connect(ipdata.ip, CInt(ipdata.port))
+            tcpsocket.ReceiveTimeout = 12000
             str = str & "Socket Bağlandı." & vbNewLine
             connected = True
         Catch ex As Exception
@@ -299,6 +303,8 @@ Public Class velrerix_lim_2014_3_basincli
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
                 denemesayisi = denemesayisi - 1
 
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception
@@ -340,13 +346,15 @@ Public Class velrerix_lim_2014_3_basincli
                                                                     tcpsocket.Send(sendbytes)
                                                                 End If
                                                             End Sub))
+                denemesayisi = denemesayisi + 1
                 rc = tcpsocket.Receive(bytes, bytes.Length, Net.Sockets.SocketFlags.None)
                 ReDim Preserve bytes(rc - 1)
                 Dim sonuc As String
                 sonuc = ConvertBytetoString(bytes)
-                denemesayisi = denemesayisi + 1
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 denemesayisi = denemesayisi - 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception
@@ -410,6 +418,7 @@ Public Class velrerix_lim_2014_3_basincli
                                                                     tcpsocket.Send(sendbytes)
                                                                 End If
                                                             End Sub))
+                denemesayisi = denemesayisi + 1
                 rc = tcpsocket.Receive(bytes, bytes.Length, Net.Sockets.SocketFlags.None)
                 ReDim Preserve bytes(rc - 1)
                 Dim sonuc As String
@@ -443,9 +452,10 @@ Public Class velrerix_lim_2014_3_basincli
                 ReDim Preserve bytes(rc - 1)
 
                 sonuc = ConvertBytetoString(bytes)
-                denemesayisi = denemesayisi + 1
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 denemesayisi = denemesayisi - 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
 
@@ -526,8 +536,7 @@ Public Class velrerix_lim_2014_3_basincli
                 End If
                 denemesayisi = denemesayisi + 1
                 ' Chunks are appended until tosend2 bytes are collected or the peer closes
-                ' (Receive returns 0). No receive timeout is set on the socket, so until then this
-                ' waits.
+                ' (Receive returns 0). A Receive that waits past the socket's ReceiveTimeout throws.
                 Do While (True)
 
                     rc = tcpsocket.Receive(bytestosend, bytestosend.Length, Net.Sockets.SocketFlags.None)
@@ -701,6 +710,8 @@ Public Class velrerix_lim_2014_3_basincli
                 End Try
                 RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, False, ""))
                 denemesayisi = denemesayisi - 1
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception
@@ -788,6 +799,8 @@ Public Class velrerix_lim_2014_3_basincli
 
                 End If
 
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
 
         Catch ex As Exception
@@ -910,6 +923,8 @@ Public Class velrerix_lim_2014_3_basincli
                 evt.tar = tar
                 denemesayisi = denemesayisi - 1
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, evt)
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -1063,6 +1078,8 @@ Public Class velrerix_lim_2014_3_basincli
                 Dim sonuc As String
                 sonuc = sp.ReadExisting
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
@@ -1101,6 +1118,8 @@ Public Class velrerix_lim_2014_3_basincli
                 Dim sonuc As String
                 sonuc = sp.ReadExisting
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
@@ -1268,6 +1287,8 @@ Public Class velrerix_lim_2014_3_basincli
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
                 End Try
 
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception
@@ -1322,6 +1343,8 @@ Public Class velrerix_lim_2014_3_basincli
                 Dim str2 As String = ConvertBytetoString(recieivedBuffer)
                 files = str2
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
@@ -1433,6 +1456,8 @@ Public Class velrerix_lim_2014_3_basincli
                 evt.tar = tar
                 denemesayisi = denemesayisi - 1
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, evt)
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
         Catch ex As Exception
             RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))

@@ -93,20 +93,27 @@ Public Class velrerix_lim_2014_4_samandirali
             Me.sagimbitsaat = bitsaat
             Me.sagimdk = dk
             Me.tar = _tar
+            Try
+                thisthread.Abort()
+            Catch ex As Exception
+
+            End Try
             thisthread = New Threading.Thread(AddressOf _Lim_Sagim_Yap_Yeni)
             thisthread.Start()
         End If
 
     End Sub
-    ''' <summary>
-    ''' Unlike the other starters, this one does not abort a worker that is already running.
-    ''' </summary>
     Public Sub Lim_Sagim_Yap(ByVal ds As String, ByVal bsaat As String, ByVal bitsaat As String, ByVal dk As String, ByVal _tar As String)
         Me.sagimds = ds
         Me.sagimbassaat = bsaat
         Me.sagimbitsaat = bitsaat
         Me.sagimdk = dk
         Me.tar = _tar
+        Try
+            thisthread.Abort()
+        Catch ex As Exception
+
+        End Try
         thisthread = New Threading.Thread(AddressOf _Lim_Sagim_Yap)
         thisthread.Start()
     End Sub
@@ -146,8 +153,12 @@ Public Class velrerix_lim_2014_4_samandirali
             Dim rapor As String = ""
 
             denemesayisi = 0
+            If tcpsocket IsNot Nothing Then
+                tcpsocket.Dispose()
+            End If
             tcpsocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             tcpsocket.Connect(Me.ipdata.ip, Me.ipdata.port)
+            tcpsocket.ReceiveTimeout = 12000
 
             rapor &= "Socket Bağlandı." & vbCrLf
             Me.connected = True
@@ -226,6 +237,8 @@ Public Class velrerix_lim_2014_4_samandirali
                 Me.files = str
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -292,6 +305,8 @@ Public Class velrerix_lim_2014_4_samandirali
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -434,6 +449,8 @@ Public Class velrerix_lim_2014_4_samandirali
                 Me.pemliminfo.Smsgondermezamani = (str.Substring(132, 8))
                 RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, False, ""))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -510,6 +527,8 @@ Public Class velrerix_lim_2014_4_samandirali
                     denemesayisi -= 1
                     RaiseEvent EventLimnigrafYaniSagimBitti(Me, sc)
                 End If
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -621,6 +640,8 @@ Public Class velrerix_lim_2014_4_samandirali
                 sc.tar = Me.tar
                 denemesayisi -= 1
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, sc)
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then

@@ -101,6 +101,10 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
             sagimbitsaat = bitsaat
             sagimdk = dk
             tar = _tar
+            Try
+                thisthread.Abort()
+            Catch ex As Exception
+            End Try
             thisthread = New System.Threading.Thread(AddressOf _Lim_Sagim_Yap_Yeni)
             thisthread.Start()
         End If
@@ -113,6 +117,10 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
         sagimbitsaat = bitsaat
         sagimdk = dk
         tar = _tar
+        Try
+            thisthread.Abort()
+        Catch ex As Exception
+        End Try
         thisthread = New System.Threading.Thread(AddressOf _Lim_Sagim_Yap)
         thisthread.Start()
     End Sub
@@ -144,16 +152,20 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
     End Function
     ''' <summary>
     ''' Opens a fresh socket on each call and resets the failure counter. A failed Connect is
-    ''' swallowed and only leaves connected False. The callers then skip their exchange and raise no
-    ''' event.
+    ''' swallowed and only leaves connected False. The callers then skip their exchange and raise
+    ''' their failure event.
     ''' </summary>
     Private Sub socketbagla()
         Try
             Dim str As String = ""
             denemesayisi = 0
+            If tcpsocket IsNot Nothing Then
+                tcpsocket.Dispose()
+            End If
             tcpsocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
 
             tcpsocket.Connect(ipdata.ip, ipdata.port)
+            tcpsocket.ReceiveTimeout = 12000
             str += "Socket Bağlandı." + vbCrLf
             connected = True
 
@@ -221,6 +233,8 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
 
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception
@@ -282,6 +296,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 New Action(Sub() If tcpsocket.Connected Then tcpsocket.Send(b)))
                 ' Each part waits for one reply before the next is sent, so KUR2, KUR3 and KUR4
                 ' reach the device in that order. The replies are not inspected.
+                denemesayisi += 1
                 rtsayisi = tcpsocket.Receive(rb, rb.Length, SocketFlags.None)
                 Array.Resize(rb, rtsayisi)
                 Dim str As String = ConvertBytetoString(rb)
@@ -301,9 +316,10 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 rtsayisi = tcpsocket.Receive(rb, rb.Length, SocketFlags.None)
                 Array.Resize(rb, rtsayisi)
                 str = ConvertBytetoString(rb)
-                denemesayisi += 1
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception
@@ -494,6 +510,8 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 denemesayisi -= 1
 
 
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             ' The socket is closed and reopened here only after more than two failed exchanges.
@@ -588,6 +606,8 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
 
                 End If
 
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
 
 
@@ -707,6 +727,8 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 sagimevent.tar = tar
                 denemesayisi -= 1
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, sagimevent)
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
 
 

@@ -142,9 +142,12 @@ Public Class velrerix_lim_2015_1_Samandirali
         sagimbitsaat = bitsaat
         sagimdk = dk
         tar = _tar
-        ' This local thread is not stored in the field, so a later request does not abort a
-        ' running download, and the download does not abort other requests.
-        Dim thisthread As Threading.Thread
+        ' Like the other starters, the running worker is aborted so that only one uses the socket.
+        Try
+            thisthread.Abort()
+        Catch ex As Exception
+
+        End Try
         If ipdata.isSerial = True Then
             thisthread = New Threading.Thread(AddressOf SeriPort_SagimYap)
         Else
@@ -185,8 +188,12 @@ Public Class velrerix_lim_2015_1_Samandirali
         Try
             Dim log As String = ""
             denemesayisi = 0
+            If tcpsocket IsNot Nothing Then
+                tcpsocket.Dispose()
+            End If
             tcpsocket = New System.Net.Sockets.Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             tcpsocket.Connect(ipdata.ip, ipdata.port)
+            tcpsocket.ReceiveTimeout = 12000
             log += "Socket Bağlandı." + vbNewLine
             ' NoDelay sends short commands immediately instead of holding them for Nagle batching.
             tcpsocket.NoDelay = True
@@ -280,6 +287,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now))
                 denemesayisi -= 1
 
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -317,14 +326,16 @@ Public Class velrerix_lim_2015_1_Samandirali
 
                 ' One reply is read and not examined. Success is raised whenever no exception
                 ' occurs.
+                denemesayisi += 1
                 uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                 Array.Resize(by, uzunluk)
                 Dim lm As String = ConvertBytetoString(by)
 
-                denemesayisi += 1
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -400,6 +411,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                                                                     tcpsocket.Send(tr)
                                                                 End If
                                                             End Sub))
+                denemesayisi += 1
                 uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                 Array.Resize(by, uzunluk)
                 Dim lm As String = ConvertBytetoString(by)
@@ -426,10 +438,11 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Array.Resize(by, uzunluk)
                 lm = ConvertBytetoString(by)
 
-                denemesayisi += 1
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -511,9 +524,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                 denemesayisi += 1
                 Dim bytes() As Byte = Nothing
                 Dim pt As Integer
-                ' The read stops once at least bekleme bytes have arrived or the peer closes. This
-                ' method sets no timeout, so Receive uses whatever ReceiveTimeout the socket
-                ' already has.
+                ' The read stops once at least bekleme bytes have arrived or the peer closes. A
+                ' Receive that waits longer than the socket's ReceiveTimeout throws.
                 While True
                     uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                     If uzunluk <= 0 Then
@@ -685,6 +697,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                 ' A parse error is handled by the inner catch, so the counter is still lowered.
                 ' Only send or receive failures count toward a reconnect.
                 denemesayisi -= 1
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True))
             End If
 
         Catch ex As Exception
@@ -757,6 +771,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                     RaiseEvent EventLimnigrafYaniSagimBitti(Me, ss)
 
                 End If
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -874,6 +890,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                 ss.tar = tar
                 denemesayisi -= 1
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ss)
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -998,6 +1016,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Thread.Sleep(200)
                 Dim stis As String = sp.ReadExisting
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True))
             End If
         Catch ex As Exception
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True))
@@ -1037,6 +1057,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Thread.Sleep(200)
                 Dim stis As String = sp.ReadExisting
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True))
             End If
 
         Catch ex As Exception
@@ -1144,6 +1166,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                     genel.errlogadd("Serial Port Lim 2015 datasi : ###" + ds + "### hata : " + ex.ToString)
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True))
                 End Try
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True))
             End If
 
         Catch ex As Exception
@@ -1197,6 +1221,8 @@ Public Class velrerix_lim_2015_1_Samandirali
 
                 files = lm
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now))
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True))
             End If
 
         Catch ex As Exception
@@ -1301,6 +1327,8 @@ Public Class velrerix_lim_2015_1_Samandirali
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ss)
 
 
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True))
             End If
 
         Catch ex As Exception

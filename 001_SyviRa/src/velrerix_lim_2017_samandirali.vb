@@ -104,8 +104,8 @@ Public Class velrerix_lim_2017_samandirali
     End Sub
     ''' <summary>
     ''' An empty ds does not contact the device. It reports "nop" at once with the rawbytes left by
-    ''' the last info read. Otherwise the parameters are handed over through instance fields to a
-    ''' thread that is not kept in thisthread, so later calls do not abort it.
+    ''' the last info read. Otherwise the running worker is aborted and the parameters are handed
+    ''' over through instance fields to a new thread kept in thisthread.
     ''' </summary>
     Sub Lim_Sagim_Yap_Yeni(ds As String, bsaat As String, bitsaat As String, dk As String, _tar As String)
         If ds = "" Then
@@ -125,6 +125,11 @@ Public Class velrerix_lim_2017_samandirali
             sagimbitsaat = bitsaat
             sagimdk = dk
             tar = _tar
+            Try
+                thisthread.Abort()
+            Catch ex As Exception
+
+            End Try
             Dim newthread As System.Threading.Thread
             If ipdata.isSerial = True Then
                 newthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf SeriPort_SagimYap))
@@ -132,6 +137,7 @@ Public Class velrerix_lim_2017_samandirali
                 newthread = New System.Threading.Thread(New System.Threading.ThreadStart(AddressOf _Lim_Sagim_Yap_Yeni))
             End If
             newthread.Start()
+            thisthread = newthread
         End If
 
     End Sub
@@ -175,6 +181,7 @@ Public Class velrerix_lim_2017_samandirali
             End If
             tcpsocket = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
             tcpsocket.Connect(ipdata.ip, ipdata.port)
+            tcpsocket.ReceiveTimeout = 12000
             info = info & "Socket Bağlandı." & vbNewLine
             tcpsocket.NoDelay = True
             connected = True
@@ -277,6 +284,8 @@ Public Class velrerix_lim_2017_samandirali
                 files = str
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
                 denemesayisi = denemesayisi - 1
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -317,15 +326,17 @@ Public Class velrerix_lim_2017_samandirali
                                                           End Sub))
 
                 ' A single Receive with no content check; any reply, even an empty one, counts as
-                ' success. The call blocks until data arrives, the peer closes, or a
-                ' ReceiveTimeout set by an earlier call expires.
+                ' success. The call blocks until data arrives, the peer closes, or the socket's
+                ' ReceiveTimeout expires.
+                denemesayisi = denemesayisi + 1
                 rc = tcpsocket.Receive(rbuffer, rbuffer.Length, 0)
                 Array.Resize(rbuffer, rc)
                 Dim str As String = ConvertBytetoString(rbuffer)
-                denemesayisi = denemesayisi + 1
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 denemesayisi = denemesayisi - 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -394,6 +405,7 @@ Public Class velrerix_lim_2017_samandirali
 
                                                           End Sub))
 
+                denemesayisi = denemesayisi + 1
                 rc = tcpsocket.Receive(rbuffer, rbuffer.Length, SocketFlags.None)
                 Array.Resize(rbuffer, rc)
                 Dim str As String = ConvertBytetoString(rbuffer)
@@ -432,10 +444,11 @@ Public Class velrerix_lim_2017_samandirali
                 rc = tcpsocket.Receive(rbuffer, rbuffer.Length, SocketFlags.None)
                 Array.Resize(rbuffer, rc)
                 str = ConvertBytetoString(rbuffer)
-                denemesayisi = denemesayisi + 1
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 denemesayisi = denemesayisi - 1
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -530,8 +543,8 @@ Public Class velrerix_lim_2017_samandirali
                     Array.Resize(rbuffer, rc)
                     Array.Resize(totalbytes, prevLength + rc)
                     rbuffer.CopyTo(totalbytes, prevLength)
-                    ' Reading ends once the expected byte count is reached or the peer closes. No
-                    ' ReceiveTimeout is set on this path.
+                    ' Reading ends once the expected byte count is reached or the peer closes, or
+                    ' throws when the socket's ReceiveTimeout expires.
                     If byte_count_to_read <= totalbytes.Length Then Exit While
 
 
@@ -611,6 +624,8 @@ Public Class velrerix_lim_2017_samandirali
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
                 End Try
                 denemesayisi = denemesayisi - 1
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             If denemesayisi > 2 Then
@@ -685,6 +700,8 @@ Public Class velrerix_lim_2017_samandirali
                     denemesayisi = denemesayisi - 1
                     RaiseEvent EventLimnigrafYaniSagimBitti(Me, data)
                 End If
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
 
         Catch ex As Exception
@@ -811,6 +828,8 @@ Public Class velrerix_lim_2017_samandirali
                 denemesayisi = denemesayisi - 1
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, data)
 
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
 
         Catch ex As Exception
@@ -932,7 +951,7 @@ Public Class velrerix_lim_2017_samandirali
 
     Private Sub SeriPort_LimKur5()
         Try
-            ' If the port cannot be opened, no event is raised at all.
+            ' If the port cannot be opened, the failure event is raised.
             If SeriPortAc() = True Then
 
                 'cihaza baslik bilgisini gonder
@@ -948,6 +967,8 @@ Public Class velrerix_lim_2017_samandirali
 
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
@@ -989,6 +1010,8 @@ Public Class velrerix_lim_2017_samandirali
                 Dim str As String = sp.ReadExisting()
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
         Catch ex As Exception
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
@@ -1131,6 +1154,8 @@ Public Class velrerix_lim_2017_samandirali
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
                 End Try
 
+            Else
+                RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
             End If
 
 
@@ -1190,6 +1215,8 @@ Public Class velrerix_lim_2017_samandirali
                 files = str
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, False, ""))
 
+            Else
+                RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True, ""))
             End If
 
         Catch ex As Exception
@@ -1295,6 +1322,8 @@ Public Class velrerix_lim_2017_samandirali
                 denemesayisi = denemesayisi - 1
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, data)
 
+            Else
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If
 
 
