@@ -331,7 +331,6 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Array.Resize(by, uzunluk)
                 Dim lm As String = ConvertBytetoString(by)
 
-
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
                 denemesayisi -= 1
             Else
@@ -437,7 +436,6 @@ Public Class velrerix_lim_2015_1_Samandirali
                 uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                 Array.Resize(by, uzunluk)
                 lm = ConvertBytetoString(by)
-
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
                 denemesayisi -= 1
