@@ -112,12 +112,15 @@ Public Class CihazHataTests
         ' An interval the class does not list makes it take the first chunk as the whole reply.
         Dim lim As New velrerix_lim_2014_3_basincli(Adres(CType(d.LocalEndpoint, IPEndPoint).Port, "2"))
         kapatilacak.Insert(0, AddressOf lim.Dispose)
-        lim.Lim_Bilgileri_Al()
-        Dim ilk = d.AcceptSocket()
-        kapatilacak.Add(AddressOf ilk.Close)
+        Dim ilk As Socket = Nothing
         Dim b(99) As Byte
-        ilk.Receive(b)
-        ilk.Send(Text.Encoding.ASCII.GetBytes("-OK"))
+        Assert.NotNull(Bekle(Of EventTipi)(lim, "EventLimnigrafBilgileriniAlindi", 10, Sub()
+                                                                                          lim.Lim_Bilgileri_Al()
+                                                                                          ilk = d.AcceptSocket()
+                                                                                          ilk.Receive(b)
+                                                                                          ilk.Send(Text.Encoding.ASCII.GetBytes("-OK"))
+                                                                                      End Sub))
+        kapatilacak.Add(AddressOf ilk.Close)
         lim.Lim_Sagim_Yap("260305", "00:00", "01:00", "15", "05.03.2026")
         Assert.True(ilk.Poll(10000000, SelectMode.SelectRead), "ilk bağlantı açık kaldı")
         Assert.Equal(0, ilk.Receive(b))
