@@ -73,8 +73,7 @@ Public Class frm_limnigraph_2015_Samandirali_1
 
     Private Sub cihaz_EventLimnigrafFiles(sender As Object, e As EventTipi) Handles cihaz.EventLimnigrafFiles
         Me.Dispatcher.Invoke(New Action(Sub()
-                                            DosyaGoster(lstdosyalar, cihaz.files)
-                                            lbldurum.Content = "Dosyalar alındı: " & Now.ToString
+                                            DosyaGoster(lstdosyalar, lbldurum, e, cihaz.files)
                                         End Sub))
     End Sub
 

@@ -33,9 +33,14 @@ Public Module frm_limnigraph_ortak
     End Sub
 
     ''' <summary>
-    ''' The FILES reply, one name a line; the line that repeats the command is left out.
+    ''' The FILES reply, one name a line; the line that repeats the command is left out. A failed
+    ''' listing keeps the list shown before and says so.
     ''' </summary>
-    Public Sub DosyaGoster(ByVal lst As ListBox, ByVal files As String)
+    Public Sub DosyaGoster(ByVal lst As ListBox, ByVal lbl As Label, ByVal e As EventTipi, ByVal files As String)
+        If e._Error Then
+            lbl.Content = "Dosyalar alınamadı. " & e._ErrorMessage
+            Return
+        End If
         Dim liste As New List(Of String)
         If files IsNot Nothing Then
             For Each s As String In files.Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
@@ -43,6 +48,7 @@ Public Module frm_limnigraph_ortak
             Next
         End If
         lst.ItemsSource = liste
+        lbl.Content = "Dosyalar alındı: " & Now.ToString
     End Sub
 
     ''' <summary>
