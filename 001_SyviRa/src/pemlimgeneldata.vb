@@ -286,10 +286,10 @@ Partial Public Class pemlimgeneldata
             value.value = value.value * 10
 
             Dim str As String = ""
-            If value.value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value.value \ 256))
+            str &= Convert.ToChar(CByte(value.value \ 256))
             ' The low byte is the remainder: 300/256 = 1.171875, minus 1, times 256 gives 44.
-            If (value.value / 256 - value.value \ 256) * 256 <> 0 Then str &= Convert.ToChar(CByte(((value.value / 256) - (value.value \ 256)) * 256))
-            degerdegis(rawdata, 252, 2, str)
+            str &= Convert.ToChar(CByte(((value.value / 256) - (value.value \ 256)) * 256))
+            degerdegis(rawdata, 251, 2, str)
         End Set
     End Property
     Public Property MaxLevel() As levelType
@@ -305,9 +305,9 @@ Partial Public Class pemlimgeneldata
             value.value = value.value * 10
 
             Dim str As String = ""
-            If value.value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value.value \ 256))
-            If (value.value / 256 - value.value \ 256) * 256 <> 0 Then str &= Convert.ToChar(CByte(value.value / 256 - (value.value \ 256) * 256))
-            degerdegis(rawdata, 254, 2, str)
+            str &= Convert.ToChar(CByte(value.value \ 256))
+            str &= Convert.ToChar(CByte(((value.value / 256) - (value.value \ 256)) * 256))
+            degerdegis(rawdata, 253, 2, str)
 
         End Set
     End Property
@@ -322,8 +322,8 @@ Partial Public Class pemlimgeneldata
         End Get
         Set(value As Integer)
             Dim str As String = ""
-            If value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value \ 256))
-            If (value / 256 - value \ 256) * 256 <> 0 Then str &= Convert.ToChar(CByte(value / 256 - (value \ 256) * 256))
+            str &= Convert.ToChar(CByte(value \ 256))
+            str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
 
             degerdegis(rawdata, 41, 2, str)
         End Set
@@ -344,15 +344,13 @@ Partial Public Class pemlimgeneldata
             ' Values above 6553.5 make CByte throw on the high byte, outside the Try below.
             value = value * 10
             Dim str As String = ""
-            If value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value \ 256))
+            str &= Convert.ToChar(CByte(value \ 256))
             degerdegis(rawdata, 68, 1, str)
 
             str = ""
             Try
 
-                If ((value / 256) - (value \ 256)) * 256 <> 0 Then
-                    str &= Convert.ToChar(CByte(value / 256 - (value \ 256) * 256))
-                End If
+                str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
             Catch ex As Exception
                 str &= Convert.ToChar(CByte(&HFF))
 
@@ -370,8 +368,8 @@ Partial Public Class pemlimgeneldata
             ' Offsets 70–71, in tenths; negative values or values above 6553.5 make CByte throw.
             value = value * 10
             Dim str As String = ""
-            If value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value \ 256))
-            If (value / 256 - value \ 256) * 256 <> 0 Then str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
+            str &= Convert.ToChar(CByte(value \ 256))
+            str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
             degerdegis(rawdata, 70, 2, str)
         End Set
     End Property
@@ -391,8 +389,8 @@ Partial Public Class pemlimgeneldata
         Set(value As Double)
             value = value * 10
             Dim str As String = ""
-            If value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value \ 256))
-            If (value / 256 - value \ 256) * 256 <> 0 Then str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
+            str &= Convert.ToChar(CByte(value \ 256))
+            str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
             degerdegis(rawdata, 11, 2, str)
 
 
@@ -457,8 +455,8 @@ Partial Public Class pemlimgeneldata
         End Get
         Set(value As Integer)
             Dim str As String = ""
-            If value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value \ 256))
-            If (value / 256 - value \ 256) * 256 <> 0 Then str &= Convert.ToChar(CByte(value / 256 - (value \ 256) * 256))
+            str &= Convert.ToChar(CByte(value \ 256))
+            str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
             degerdegis(rawdata, 41, 2, str)
         End Set
 
@@ -474,8 +472,8 @@ Partial Public Class pemlimgeneldata
         End Get
         Set(ByVal value As Integer)
             Dim str As String = ""
-            If value \ 256 <> 0 Then str &= Convert.ToChar(CByte(value \ 256))
-            If (value / 256 - value \ 256) * 256 <> 0 Then str &= Convert.ToChar(CByte(value / 256 - (value \ 256) * 256))
+            str &= Convert.ToChar(CByte(value \ 256))
+            str &= Convert.ToChar(CByte(((value / 256) - (value \ 256)) * 256))
             degerdegis(rawdata, 13, 2, str)
 
 
