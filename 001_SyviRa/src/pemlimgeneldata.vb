@@ -584,6 +584,8 @@ Partial Public Class pemlimgeneldata
         Try
 
             Dim s_soc As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
+            s_soc.ReceiveTimeout = 30000
+            s_soc.SendTimeout = 30000
 
 
             s_soc.Connect(ipadress, port)
@@ -592,10 +594,6 @@ Partial Public Class pemlimgeneldata
             z = s_soc.Receive(serverdata)
             Array.Resize(serverdata, z)
             Dim str As String = ConvertBytetoString(serverdata)
-            ' These timeouts cover the send and the reply read below, not the greeting already
-            ' received.
-            s_soc.ReceiveTimeout = 30000
-            s_soc.SendTimeout = 30000
 
 
             Dim umut As Integer = str.Length
@@ -626,9 +624,9 @@ Partial Public Class pemlimgeneldata
                 End If
 
             Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
             s_soc.Close()
-            RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
         Catch ex As Exception
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
         End Try
@@ -636,8 +634,8 @@ Partial Public Class pemlimgeneldata
 
     End Sub
     ''' <summary>
-    ''' Sends the record like SetDatafromip, but through TcpClient and the default ANSI encoding,
-    ''' and reads no reply.
+    ''' Sends the record like SetDatafromip, but through TcpClient and the Latin-1 encoding, one
+    ''' byte a character, and reads no reply.
     ''' </summary>
     Public Sub SetDatafromip3()
         Try
@@ -658,14 +656,14 @@ Partial Public Class pemlimgeneldata
                     ServerResponse = ServerResponse.Substring(4)
                     Dim uzunluk As Integer = ServerResponse.Length
                     Dim str As String = Chr(254) & "KUR" & rawdata & "son" & vbCrLf
-                    Dim dat() As Byte = System.Text.Encoding.Default.GetBytes(str)
-                    ' Sets the lead byte to 0xFE regardless of what the default code page produced
-                    ' for Chr(254).
+                    Dim dat() As Byte = System.Text.Encoding.GetEncoding(28591).GetBytes(str)
+                    ' Sets the lead byte to 0xFE regardless of what Latin-1 made of Chr(254), which
+                    ' follows the machine's code page.
                     dat(0) = 254
                     mystream.Write(dat, 0, dat.Length)
-                    RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, False, ""))
+                    RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 Else
-                    RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
+                    RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
                 End If
 
             Else
@@ -683,7 +681,7 @@ Partial Public Class pemlimgeneldata
             End If
             myclient.Close()
         Catch ex As Exception
-            RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
+            RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
         End Try
     End Sub
 End Class
