@@ -520,6 +520,8 @@ Partial Public Class VelrerixLim
             Dim veri0() As Byte
             Dim veri0String As String
             Dim sockets As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
+            sockets.ReceiveTimeout = 120000
+            sockets.SendTimeout = 120000
             sockets.Connect(ipadress, port)
             ReDim veri0(2048)
             Dim incomingcount As Int32 = 0
@@ -527,8 +529,6 @@ Partial Public Class VelrerixLim
             ReDim Preserve veri0(incomingcount - 1)
             veri0String = ConvertBytetoString(veri0)
 
-            sockets.ReceiveTimeout = 120000
-            sockets.SendTimeout = 120000
             Dim veri0stringLength As Integer = veri0String.Length
             If veri0String.Substring(0, 4) = "BASI" Then
                 Dim loglength As Integer = rawdata.Length
@@ -555,9 +555,10 @@ Partial Public Class VelrerixLim
                         RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, "Limnigraf Kurulamadı."))
                     End If
                 End If
+            Else
+                RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
             End If
             sockets.Close()
-            RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
         Catch ex As Exception
             RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
         End Try
@@ -633,14 +634,14 @@ Partial Public Class VelrerixLim
                     dataString = dataString.Substring(4)
                     Dim loglength As Integer = dataString.Length
                     Dim tempstring As String = Chr(254) + "KUR" + rawdata + "son" + vbCr + vbLf
-                    Dim krutun() As Byte = System.Text.Encoding.Default.GetBytes(tempstring)
-                    ' Byte 0 is forced to 254 because Encoding.Default follows the machine's ANSI
-                    ' code page and might encode Chr(254) as a different byte.
+                    Dim krutun() As Byte = System.Text.Encoding.GetEncoding(28591).GetBytes(tempstring)
+                    ' Byte 0 is forced to 254 because Chr(254) follows the machine's ANSI code page
+                    ' and might not be the Latin-1 character 254.
                     krutun(0) = 254
                     mystream.Write(krutun, 0, krutun.Length)
-                    RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, False, ""))
+                    RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 Else
-                    RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
+                    RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
                 End If
             Else
                 If Not mystream.CanRead Then
@@ -656,7 +657,7 @@ Partial Public Class VelrerixLim
 
             my_tcp_client.Close()
         Catch ex As Exception
-            RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
+            RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))
         End Try
     End Sub
     ' IDisposable
