@@ -120,6 +120,7 @@ Partial Public Class VelrerixLim
 
         Refresh(str)
         _ip = ip
+        _tur = velrerix_lims.LimTurSorgula(limtur)
         ' Port 0 is treated as 80.
         If prt = 0 Then
             port = 80
@@ -138,7 +139,7 @@ Partial Public Class VelrerixLim
 
     Public ReadOnly Property LimTuru() As String
         Get
-            Return _ip
+            Return _tur
         End Get
     End Property
     Public ReadOnly Property ipadress() As String
