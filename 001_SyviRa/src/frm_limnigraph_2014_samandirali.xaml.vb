@@ -63,9 +63,7 @@ Public Class frm_limnigraph_2014_samandirali
     End Sub
 
     Private Sub cihaz_EventLimnigrafFiles(sender As Object, e As EventTipi) Handles cihaz.EventLimnigrafFiles
-        Me.Dispatcher.Invoke(New Action(Sub()
-                                            DosyaGoster(lstdosyalar, lbldurum, e, cihaz.files)
-                                        End Sub))
+        Me.Dispatcher.Invoke(New Action(Sub() DosyaGoster(lstdosyalar, lbldurum, e, cihaz.files)))
     End Sub
 
     Private Sub cihaz_EventLimnigrafYaniSagimBitti(sender As Object, e As SagimEventTipi) Handles cihaz.EventLimnigrafYaniSagimBitti, cihaz.EventLimnigrafYaniSagimBitti2

@@ -72,9 +72,7 @@ Public Class frm_limnigraph_2015_Samandirali_1
     End Sub
 
     Private Sub cihaz_EventLimnigrafFiles(sender As Object, e As EventTipi) Handles cihaz.EventLimnigrafFiles
-        Me.Dispatcher.Invoke(New Action(Sub()
-                                            DosyaGoster(lstdosyalar, lbldurum, e, cihaz.files)
-                                        End Sub))
+        Me.Dispatcher.Invoke(New Action(Sub() DosyaGoster(lstdosyalar, lbldurum, e, cihaz.files)))
     End Sub
 
     Private Sub cihaz_EventLimnigrafYaniSagimBitti(sender As Object, e As SagimEventTipi) Handles cihaz.EventLimnigrafYaniSagimBitti2

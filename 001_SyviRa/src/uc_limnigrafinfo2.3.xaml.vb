@@ -174,24 +174,10 @@ Partial Public Class uc_limnigrafinfo2
                                     ' summarised day, so that day is not written again.
                                     lastereveningtime = CDate(sonuc.Substring(5, 10) & " 00:00:00").AddDays(1).AddMinutes(-1)
                                 else
-                                    if ipdata.limnigrafdatakayitformat = "2" then
-                                        Try
-                                            Dim filename As String = ""
-                                            filename = My.Settings.appklasoru & "\BOLGE_" & _mpemlim2014_4_rev1_samandirali.pemliminfo.Bolge & "\" & _mpemlim2014_4_rev1_samandirali.pemliminfo.Bolge & "-" & _mpemlim2014_4_rev1_samandirali.pemliminfo.StationName & ".dat"
-                                            ' In format "2" the Max/Min lines go to the separate
-                                            ' .dat file written below, which live reads don't
-                                            ' write, so its date is not where the data ends. The
-                                            ' cutoff is the last data line, as for the other
-                                            ' formats and in the 2014-3 panel.
-                                            Dim sonuc2 = sondatasor4(filename)
-                                            lastereveningtime = CDate(sonuc.Substring(0, 10) & sonuc.Substring(11, 11))
-
-                                        Catch ex As Exception
-                                            lastereveningtime = CDate(sonuc.Substring(0, 10) & sonuc.Substring(11, 11))
-                                        End Try
-                                     else
-                                        lastereveningtime = CDate(sonuc.Substring(0, 10) & sonuc.Substring(11, 11))
-                                    end if
+                                    ' Format "2" keeps its Max/Min lines in the separate .dat
+                                    ' file, which live reads don't write, so in every format the
+                                    ' cutoff is the last data line, as in the 2014-3 panel.
+                                    lastereveningtime = CDate(sonuc.Substring(0, 10) & sonuc.Substring(11, 11))
                                 End If
                             End If
                         End If

@@ -203,28 +203,10 @@ Partial Public Class uc_limnigrafinfo2
                                 ' date, so that summarised day is not written again.
                                 sonzaman = CDate(sonzamanstr.Substring(5, 10) & " 00:00:00").AddDays(1).AddMinutes(-1)
                             Else
-                                If ipdata.limnigrafdatakayitformat = "2" Then
-
-                                    Try
-                                        Dim filepath_dat As String = ""
-                                        filepath_dat = My.Settings.appklasoru & "\BOLGE_" & _mpemlim2015_1_samandirali.pemliminfo.Bolge & "\" & _mpemlim2015_1_samandirali.pemliminfo.Bolge & "-" & _mpemlim2015_1_samandirali.pemliminfo.StationName & ".dat"
-
-
-                                        Dim sonzamanstr_dat As String = sondatasor4(filepath_dat)
-
-                                        ' Format 2 keeps its summaries in the separate .dat file,
-                                        ' which live reads don't write, so its date is not where
-                                        ' the data ends. The cutoff is the last data line, as for
-                                        ' the other formats and in the 2014-3 panel.
-                                        sonzaman = CDate(sonzamanstr.Substring(0, 10) & sonzamanstr.Substring(11, 11))
-
-                                    Catch ex As Exception
-                                        sonzaman = CDate(sonzamanstr.Substring(0, 10) & sonzamanstr.Substring(11, 11))
-                                    End Try
-
-                                Else
-                                    sonzaman = CDate(sonzamanstr.Substring(0, 10) & sonzamanstr.Substring(11, 11))
-                                End If
+                                ' Format 2 keeps its summaries in the separate .dat file, which
+                                ' live reads don't write, so in every format the cutoff is the last
+                                ' data line, as in the 2014-3 panel.
+                                sonzaman = CDate(sonzamanstr.Substring(0, 10) & sonzamanstr.Substring(11, 11))
                             End If
                         End If
 
