@@ -16,11 +16,11 @@ Public Class MainWindow
 
     Private WithEvents pgipitems As New Page_Ip_Items()
     Private WithEvents pgipstationitems As New Page_Ip_Station_Items()
-    Dim si As Integer = 0
+    Dim sayfa As Integer = 0
     Dim basstil As Integer = 0
 
     Public Sub anaformyenile(ByVal i As Integer)
-        si = i
+        sayfa = i
         Select Case i
             Case 0
                 anagrid.Children.Clear()
@@ -48,7 +48,7 @@ Public Class MainWindow
     Private Sub güncellemedenetleyeni()
         Try
             genel.errlogadd("Güncelleme denetimi başladı...")
-            Dim AkSdgr As String = System.Reflection.Assembly.GetExecutingAssembly().Location
+            Dim uygulamayolu As String = System.Reflection.Assembly.GetExecutingAssembly().Location
             Dim uygulamaklasoru As String = My.Application.Info.DirectoryPath
             Dim appadi As String = System.Reflection.Assembly.GetExecutingAssembly().Location.Substring(Reflection.Assembly.GetExecutingAssembly().Location.LastIndexOf("\") + 1)
 
@@ -122,10 +122,10 @@ Public Class MainWindow
         saatzamanlayici.Start()
         saattimer(Nothing, Nothing)
         If My.Settings.yazilimbaslangici = "1" Then
-            si = 0
+            sayfa = 0
         End If
         If My.Settings.yazilimbaslangici = "0" Then
-            si = 1
+            sayfa = 1
         End If
 
         Try
@@ -141,7 +141,7 @@ Public Class MainWindow
             Next
         Catch ex As Exception
         End Try
-        anaformyenile(si)
+        anaformyenile(sayfa)
         If Not System.IO.Directory.Exists(My.Settings.appklasoru) Then
             System.IO.Directory.CreateDirectory(My.Settings.appklasoru)
         End If
@@ -191,7 +191,7 @@ Public Class MainWindow
     End Sub
 
     Private Sub VLinkButton1_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles VLinkButton1.MouseLeftButtonUp
-        If si = 0 Then
+        If sayfa = 0 Then
             pgipitems.yenile()
         Else
 
@@ -222,19 +222,19 @@ Public Class MainWindow
     End Sub
     Private Sub mniplistesi_Click(sender As Object, e As RoutedEventArgs) Handles mniplistesi.Click
         My.Windows.frm_iplist.ShowDialog()
-        If si = 0 Then pgipitems.yenile()
-        If si = 1 Then pgipstationitems.yenile()
+        If sayfa = 0 Then pgipitems.yenile()
+        If sayfa = 1 Then pgipstationitems.yenile()
     End Sub
 
     Private Sub MenuItem3_Click(sender As Object, e As RoutedEventArgs) Handles MenuItem3.Click
         My.Windows.frmServerAyarlari.ShowDialog()
-        If si = 0 Then pgipitems.yenile()
-        If si = 1 Then pgipstationitems.yenile()
+        If sayfa = 0 Then pgipitems.yenile()
+        If sayfa = 1 Then pgipstationitems.yenile()
     End Sub
 
     Private Sub vlinkbtngnlayarlar_MouseLeftButtonUp(sender As Object, e As Input.MouseButtonEventArgs) Handles vlinkbtngnlayarlar.MouseLeftButtonUp
         My.Windows.frm_ayarlar.ShowDialog()
-        If si = 1 Then
+        If sayfa = 1 Then
 
         Else
 
@@ -247,7 +247,7 @@ Public Class MainWindow
 
     Private Sub mngenelayarlar_MouseLeftButtonUp(sender As Object, e As RoutedEventArgs) Handles mngenelayarlar.Click
         My.Windows.frm_ayarlar.ShowDialog()
-        If si = 1 Then
+        If sayfa = 1 Then
 
         Else
 
