@@ -23,11 +23,11 @@ Public Class frm_sql_databaseler
                 b.labaldatabaseinfo.Content = "ORACLE SQL SERVER DATABASE"
             End If
             AddHandler b.vlinkbtndurum.MouseLeftButtonUp, Sub()
-                                                              Dim asd = New frm_sql_database
-                                                              asd.item = bitem
+                                                              Dim frm = New frm_sql_database
+                                                              frm.item = bitem
                                                               ' Only Save sets DialogResult to True, so closing
                                                               ' the dialog leaves the list as it is.
-                                                              If (asd.ShowDialog()) Then
+                                                              If (frm.ShowDialog()) Then
 
                                                                   yenile()
                                                               End If
@@ -52,8 +52,8 @@ Public Class frm_sql_databaseler
  
     Private Sub VLinkButton2_MouseLeftButtonUp(sender As Object, e As Windows.Input.MouseButtonEventArgs) Handles VLinkButton2.MouseLeftButtonUp
         ' With no item set, the dialog opens in add mode.
-        Dim asd = New frm_sql_database
-        If (asd.ShowDialog()) Then
+        Dim frm = New frm_sql_database
+        If (frm.ShowDialog()) Then
             yenile()
         End If
 
