@@ -2,7 +2,7 @@ Imports System.Windows
 Imports Microsoft.Maps.MapControl.WPF
 
 Public Class frm_harita_ata
-    Dim c1 As New Microsoft.Maps.MapControl.WPF.Pushpin
+    Dim pin As New Microsoft.Maps.MapControl.WPF.Pushpin
 
     Public Sub New()
 
@@ -28,11 +28,11 @@ Public Class frm_harita_ata
         mymap.Children.Clear()
         Dim m As System.Windows.Point = e.GetPosition(mymap)
         Dim loc As Location = mymap.ViewportPointToLocation(m)
-        c1.Location = loc
-        mymap.Children.Add(c1)
+        pin.Location = loc
+        mymap.Children.Add(pin)
         ' The replace gives a comma decimal under any culture, e.g. 39.93 becomes 39,93.
-        Me.txtenlem.Text = c1.Location.Latitude.ToString.Replace(".", ",")
-        Me.txtboylam.Text = c1.Location.Longitude.ToString.Replace(".", ",")
+        Me.txtenlem.Text = pin.Location.Latitude.ToString.Replace(".", ",")
+        Me.txtboylam.Text = pin.Location.Longitude.ToString.Replace(".", ",")
 
     End Sub
 
