@@ -7,9 +7,9 @@ Partial Public Class Page_Ip_Items
         gridlst.Children.Clear()
 
         Dim xmlinput As String = apppath + "\SelectedIpList.xml"
-        Dim okunan2 As String = ""
-        If IO.File.Exists(xmlinput) Then okunan2 = IO.File.ReadAllText(xmlinput)
-        Dim ipls = okunan2.Split({"#"c})
+        Dim okunan As String = ""
+        If IO.File.Exists(xmlinput) Then okunan = IO.File.ReadAllText(xmlinput)
+        Dim ipls = okunan.Split({"#"c})
 
         Dim ipdb = Ip_Data_Oku()
         For i = 0 To ipdb.Count - 1
@@ -31,7 +31,7 @@ Partial Public Class Page_Ip_Items
     End Sub
     Private Sub VLinkButton2_MouseLeftButtonUp(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles VLinkButton2.MouseLeftButtonUp
 
-        Dim w As String = ""
+        Dim secilenler As String = ""
 
         ' Cleared so repeated clicks do not add the same items again.
         selecteditems.Clear()
@@ -41,7 +41,7 @@ Partial Public Class Page_Ip_Items
             Dim u = CType(con, uc_ip_select)
             If u.MeChecked Then
                 selecteditems.Add(u.Data)
-                w += u.Data.ip + "#"
+                secilenler += u.Data.ip + "#"
             End If
 
 
@@ -51,7 +51,7 @@ Partial Public Class Page_Ip_Items
             Dim xmlinput As String = apppath + "\SelectedIpList.xml"
             ' The file is overwritten only when something is chosen, so an empty selection keeps
             ' the earlier saved list.
-            IO.File.WriteAllText(xmlinput, w)
+            IO.File.WriteAllText(xmlinput, secilenler)
             RaiseEvent NextPageUpdate(Me, New EventArgs)
         Else
             MsgBox("En az 1 tane ip adresi seçmelisiniz.", MsgBoxStyle.Information)
