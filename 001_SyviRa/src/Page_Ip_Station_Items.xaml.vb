@@ -74,7 +74,7 @@ Public Class Page_Ip_Station_Items
         Next
 ' After RemoveAt the indices shift and the For bound is stale, so the scan restarts from the top
 ' after every removal.
-L100:
+EskiPanelAra:
         For i = 0 To lstdic.Count - 1
             Dim bulundu As Boolean = False
             For j = 0 To itms.Count - 1
@@ -89,7 +89,7 @@ L100:
                 RemoveHandler lstdic(i).Durum, AddressOf Limdurumguncelledi
                 gridlst.Children.Remove(lstdic(i))
                 lstdic.RemoveAt(i)
-                GoTo L100
+                GoTo EskiPanelAra
             End If
         Next
         ' Assigning the mode again reapplies grid visibility and, in Map mode, redraws the pins.
@@ -173,13 +173,13 @@ L100:
     Private Sub VLinkButton2_MouseLeftButtonUp(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles VLinkButton2.MouseLeftButtonUp
 ' Each pass removes index 0 and restarts, so the loop runs until the list is empty. Every timer is
 ' stopped before the next page is requested.
-L200:
+SiradakiPaneliKaldir:
         gridlst.Children.Clear()
         For j = 0 To lstdic.Count - 1
             lstdic(j).baglantitimergorevi(uc_limnigrafinfo2.TimerDurumlari.LimDurdur)
             RemoveHandler lstdic(j).Durum, AddressOf Limdurumguncelledi
             lstdic.RemoveAt(j)
-            GoTo L200
+            GoTo SiradakiPaneliKaldir
         Next
 
         RaiseEvent NextPageUpdate(Me, Nothing)
