@@ -119,8 +119,6 @@ EskiPanelAra:
         If sender Is Nothing Then
             Exit Sub
         Else
-            Dim panel As Object = sender
-            If panel Is Nothing Then Exit Sub
             Try
 
                 ' Removing and re-adding the item moves it to the end of the layer, so the hovered
@@ -139,8 +137,6 @@ EskiPanelAra:
         If sender Is Nothing Then
             Exit Sub
         Else
-            Dim panel As Object = sender
-            If panel Is Nothing Then Exit Sub
             Try
 
                 Dim hcontrol As uc_harita_limnigraf_connect_item = CType(sender.Tag, uc_harita_limnigraf_connect_item)
@@ -157,8 +153,6 @@ EskiPanelAra:
         If sender Is Nothing Then
             Exit Sub
         Else
-            Dim panel As Object = sender
-            If panel Is Nothing Then Exit Sub
             Try
 
                 Dim hcontrol As uc_harita_limnigraf_connect_item = CType(sender.Tag, uc_harita_limnigraf_connect_item)
