@@ -100,15 +100,15 @@ Partial Public Class frmXSLAktar
                     hqbl = False
                 End Try
             End If
-            Dim elli As Double = 0
+            Dim toplamseviye As Double = 0
             Dim topblmsay As Integer = 0
             Dim topblmbol As Double = 0
             Dim oncekiveri As New datayapisi
             Dim maxsev As Double = 0
             ' This high start lets the first hourly reading of a day become the minimum.
             Dim minsev As Double = 999999
-            Dim tkzmax As Date
-            Dim tkzmin As Date
+            Dim maxtarih As Date
+            Dim mintarih As Date
             Dim enyenigun As Boolean = True
             For i As Integer = 0 To satirlar.Length - 1
                 Try
@@ -132,13 +132,13 @@ Partial Public Class frmXSLAktar
                         ' keeps the earliest time for a repeated minimum.
                         If guncelveri.seviye >= maxsev Then
                             maxsev = guncelveri.seviye
-                            tkzmax = guncelveri.tarih
+                            maxtarih = guncelveri.tarih
                         End If
                         If guncelveri.seviye < minsev Then
                             minsev = guncelveri.seviye
-                            tkzmin = guncelveri.tarih
+                            mintarih = guncelveri.tarih
                         End If
-                        elli += guncelveri.seviye
+                        toplamseviye += guncelveri.seviye
                         topblmsay += 1
                     End If
                     If hqbl = True Then
@@ -157,7 +157,7 @@ Partial Public Class frmXSLAktar
                         If oncekiveri.turu = 0 Then
                             datalar.Add(guncelveri)
                             guncelveri.turu = 2
-                            guncelveri.tarih = tkzmax
+                            guncelveri.tarih = maxtarih
                             guncelveri.seviye = maxsev
                             Try
                                 If hqbl = True Then
@@ -168,7 +168,7 @@ Partial Public Class frmXSLAktar
                             End Try
                             datalar.Add(guncelveri)
                             guncelveri.turu = 1
-                            guncelveri.tarih = tkzmin
+                            guncelveri.tarih = mintarih
                             guncelveri.seviye = minsev
                             Try
                                 If hqbl = True Then
@@ -182,17 +182,17 @@ Partial Public Class frmXSLAktar
                     End If
                     oncekiveri = guncelveri
                     datalar.Add(guncelveri)
-                    ' A Min line closes the day. Readings 1.20, 1.30 and 1.40 give elli 3.90,
+                    ' A Min line closes the day. Readings 1.20, 1.30 and 1.40 give toplamseviye 3.90,
                     ' topblmsay 3 and an average of 1.30. With no hourly readings since the last
                     ' reset, 0/0 gives NaN, the lookup throws and discharge stays 0.
                     If guncelveri.turu = 1 Then
                         Dim gunlukveri As New datayapisi
                         gunlukveri.tarih = guncelveri.tarih
                         gunlukveri.turu = 3
-                        gunlukveri.seviye = elli / topblmsay
+                        gunlukveri.seviye = toplamseviye / topblmsay
                         Try
                             If hqbl = True Then
-                                gunlukveri.debi = hqveri.deger(CInt(elli / topblmsay * 100))
+                                gunlukveri.debi = hqveri.deger(CInt(toplamseviye / topblmsay * 100))
                             End If
                         Catch ex As Exception
 
@@ -201,7 +201,7 @@ Partial Public Class frmXSLAktar
                         datalar.Add(gunlukveri)
                         ' The reset has to follow the average, or the next day would add onto this
                         ' one.
-                        elli = 0
+                        toplamseviye = 0
                         topblmsay = 0
                         topblmbol = 0
                         maxsev = 0
