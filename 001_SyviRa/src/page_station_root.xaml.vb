@@ -191,10 +191,10 @@ LoopEntry:
                 rootyenile(StationRootPath)
             Else
                 Dim frm As New frm_SeriPortSet
-                Dim ds As Boolean? = frm.ShowDialog
+                Dim sonuc As Boolean? = frm.ShowDialog
                 ' ShowDialog returns a nullable Boolean, so a Nothing result counts as not
                 ' confirmed.
-                If (ds = True) Then
+                If (sonuc = True) Then
                     ' Rechecks the ports after the user confirms. This repeats for as long as the
                     ' confirmed port is not among the present ones.
                     GoTo LoopEntry
@@ -224,8 +224,8 @@ LoopEntry:
                 rootyenile(StationRootPath)
             Else
                 Dim frm As New frm_SeriPortSet
-                Dim ds As Boolean? = frm.ShowDialog
-                If (ds = True) Then
+                Dim sonuc As Boolean? = frm.ShowDialog
+                If (sonuc = True) Then
                     GoTo LoopEntry
                 Else
                     MessageBox.Show("İletişim Kurabilmeniz için lütfen bir port seçin.")
