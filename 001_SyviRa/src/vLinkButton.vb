@@ -14,7 +14,7 @@ Public Class vLinkButton
         Link
         LinkNoBrush
     End Enum
-    Dim bl As Boolean = False
+    Dim yuklendi As Boolean = False
     Public Property BlurColor As Color
     Public Property Mode As LinkButtonType
 
@@ -76,25 +76,25 @@ Public Class vLinkButton
     Private Sub vRadioLinkButton_Loaded(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
         ' Loaded can fire again after re-adding; the resting foreground is captured only the first
         ' time.
-        If bl = False Then
+        If yuklendi = False Then
             Cursor = Input.Cursors.Hand
-            bckground = Foreground
+            normalforeground = Foreground
             backgrounddegis(False)
-            bl = True
+            yuklendi = True
         End If
     End Sub
-    Dim bckground As Brush
+    Dim normalforeground As Brush
     Dim efect As New Effects.DropShadowEffect
     Private Sub vRadioLinkButton_MouseEnter(sender As System.Object, e As System.Windows.Input.MouseEventArgs) Handles Me.MouseEnter
         backgrounddegis(True)
     End Sub
 
     ''' <summary>
-    ''' The parameter bl hides the field bl; here it means glow on.
+    ''' The parameter parlak turns the glow on.
     ''' </summary>
-    Sub backgrounddegis(ByVal bl As Boolean)
+    Sub backgrounddegis(ByVal parlak As Boolean)
 
-        If bl Then
+        If parlak Then
             efect.BlurRadius = 7
             efect.ShadowDepth = 0
             efect.Direction = 0
@@ -111,11 +111,11 @@ Public Class vLinkButton
                 efect.Color = BlurColor
                 efect.Opacity = 50
                 Effect = efect
-                Foreground = bckground
+                Foreground = normalforeground
 
             Else
                 Effect = Nothing
-                Foreground = bckground
+                Foreground = normalforeground
             End If
 
         End If
