@@ -4,40 +4,40 @@ Imports System.Windows.Controls
 Public Class uc_busy_indicator
 
 
-    Dim cnt As Grid
+    Dim kapsayici As Grid
     Dim dispatcherTimer As DispatcherTimer
     Dim strinf As String = "Lütfen Bekleyiniz"
     ''' <summary>
     ''' A WPF element can have only one parent, so it is removed from the previous Grid, or from the
     ''' same Grid, before being added.
     ''' </summary>
-    Public Function ShowThis(ByVal _cnt As Grid, Optional ByVal strinfo As String = "Lütfen Bekleyiniz.") As Boolean
-        If cnt Is _cnt Then
+    Public Function ShowThis(ByVal _kapsayici As Grid, Optional ByVal strinfo As String = "Lütfen Bekleyiniz.") As Boolean
+        If kapsayici Is _kapsayici Then
             'neden yine yaptım'
             'biliyorum bir anlamı olmamalı'
-            cnt.Children.Remove(Me)
-        ElseIf Not cnt Is Nothing Then
+            kapsayici.Children.Remove(Me)
+        ElseIf Not kapsayici Is Nothing Then
             Try
-                cnt.Children.Remove(Me)
+                kapsayici.Children.Remove(Me)
             Catch ex As Exception
 
             End Try
         Else
 
         End If
-        cnt = _cnt
-        cnt.Children.Add(Me)
+        kapsayici = _kapsayici
+        kapsayici.Children.Add(Me)
         ' The new text appears on the next tick, up to one second later.
         strinf = strinfo
         dispatcherTimer.Start()
         Return True
     End Function
     ''' <summary>
-    ''' Only valid after ShowThis; otherwise cnt is Nothing.
+    ''' Only valid after ShowThis; otherwise kapsayici is Nothing.
     ''' </summary>
     Function CloseThis() As Boolean
         dispatcherTimer.Stop()
-        cnt.Children.Remove(Me)
+        kapsayici.Children.Remove(Me)
         Return True
     End Function
 
