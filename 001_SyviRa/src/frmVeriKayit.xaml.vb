@@ -220,12 +220,12 @@ Public Class frmVeriKayit
         Dim liste As New List(Of SutanimClass)
         Dim i1 As Integer = 0
         Dim sf As String = file
-        Dim ff As String
+        Dim raporyolu As String
         Try
             ' If station is Nothing, the report falls back to Sagimdata.txt.
-            ff = ds + "\" & Date.Now.Date.Day & "-" & Date.Now.Date.Month & "-" & Date.Now.Date.Year & "_" & Date.Now.Hour & "-" & Date.Now.Minute & " " & Trim(station.StationNo) & ".txt"
+            raporyolu = ds + "\" & Date.Now.Date.Day & "-" & Date.Now.Date.Month & "-" & Date.Now.Date.Year & "_" & Date.Now.Hour & "-" & Date.Now.Minute & " " & Trim(station.StationNo) & ".txt"
         Catch ex As Exception
-            ff = ds + "\Sagimdata.txt"
+            raporyolu = ds + "\Sagimdata.txt"
         End Try
 
         Try
@@ -252,7 +252,7 @@ Public Class frmVeriKayit
         ' If station is Nothing, the station header lines are left out of the report.
         Try
             Dim fstr As String = ""
-            fstr = fstr + "Dosya: " & ff & vbNewLine
+            fstr = fstr + "Dosya: " & raporyolu & vbNewLine
             fstr = fstr + "Tarih: " & Date.Now.ToString & vbNewLine
             fstr = fstr + "Yazılım: Pemsantaş Hidro Server " & My.Application.Info.Version.ToString & vbNewLine
             fstr = fstr + "İstasyon No: " & station.StationNo & vbNewLine
@@ -291,7 +291,7 @@ Public Class frmVeriKayit
         Next
 
 
-        IO.File.WriteAllText(ff, GenelYazi)
+        IO.File.WriteAllText(raporyolu, GenelYazi)
         dgv.ItemsSource = liste
 
     End Sub
@@ -302,7 +302,7 @@ Public Class frmVeriKayit
     Private Sub VLinkButton3_MouseLeftButtonUp(sender As System.Object, e As System.Windows.Input.MouseButtonEventArgs) Handles VLinkButton3.MouseLeftButtonUp
         On Error Resume Next
 
-        Dim i2 As genel.istasyontanim
+        Dim istasyon As genel.istasyontanim
 
 
         Dim Yil As Integer
@@ -410,11 +410,11 @@ Public Class frmVeriKayit
             MsgBox("Kayıt yapılamadı: " & Err.Description)
             Return
         End If
-        i2 = New genel.istasyontanim
-        i2.istn = station.StationNo
-        i2.ista = station.StationName
-        i2.suadi = station.WaterName
-        genel.istanimyaz(ds & "\genel.tan", i2)
+        istasyon = New genel.istasyontanim
+        istasyon.istn = station.StationNo
+        istasyon.ista = station.StationName
+        istasyon.suadi = station.WaterName
+        genel.istanimyaz(ds & "\genel.tan", istasyon)
         Process.Start(ds)
     End Sub
 
