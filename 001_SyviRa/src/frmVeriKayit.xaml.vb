@@ -219,7 +219,6 @@ Public Class frmVeriKayit
         Dim veri(131072) As Byte
         Dim liste As New List(Of SutanimClass)
         Dim i1 As Integer = 0
-        Dim sf As String = file
         Dim raporyolu As String
         Try
             ' If station is Nothing, the report falls back to Sagimdata.txt.
@@ -230,7 +229,7 @@ Public Class frmVeriKayit
 
         Try
 
-            FileOpen(3, sf, OpenMode.Binary, OpenAccess.Read)
+            FileOpen(3, file, OpenMode.Binary, OpenAccess.Read)
 
             Do
                 ' FileGet positions are 1-based, hence i1 + 1. The buffer holds at most 131073
@@ -333,8 +332,7 @@ Public Class frmVeriKayit
             kayitA.dmse = s.MaksimumSev
             kayitA.dnsa = s.MinumumSaat
             kayitA.dnse = s.MinumumSev
-            Dim dose As Single = s.Seviye
-            kayitA.dose = dose
+            kayitA.dose = s.Seviye
 
             Yil = kayitA.dtar.Year
             Ay2 = kayitA.dtar.Month

@@ -137,8 +137,7 @@ Public Class frmverikayit2014basincli
             _sutan.dmse = _suv.MaksimumSev
             _sutan.dnsa = _suv.MinumumSaat
             _sutan.dnse = _suv.MinumumSev
-            Dim _setmp As Single = _suv.Seviye
-            _sutan.dose = _setmp
+            _sutan.dose = _suv.Seviye
 
             i = _sutan.dtar.Year
             j = _sutan.dtar.Month
@@ -252,11 +251,9 @@ Public Class frmverikayit2014basincli
 
         If Saver.ShowDialog = True Then
             IO.File.AppendAllText(Saver.FileName, sonucstr)
-            Dim parts As String = Saver.FileName
             ' From here on, dskonum points to the folder that was chosen, so the yearly files and
             ' any later saves go there.
-            Dim result As String = parts.Substring(0, parts.LastIndexOf("\"))
-            dskonum = result
+            dskonum = Saver.FileName.Substring(0, Saver.FileName.LastIndexOf("\"))
             dgv.SelectAll()
             VLinkButton3_MouseLeftButtonUp(Nothing, Nothing)
         End If
