@@ -18,9 +18,7 @@ Partial Public Class frmhqtablosu
             rec.Initialize()
             FileGet(1, rec, 1)
             FileClose(1)
-            Dim dt(rec.deger.Length - 1) As data
             For i As Integer = 0 To rec.deger.Length - 1
-                dt(i).x = i
                 liste.Add(New data With {.x = i, .deger = rec.deger(i)})
                 ' The index is the level in cm, so item 25 shows the discharge at 25 cm.
                 lst.Items.Add(i & " cm  =  " & rec.deger(i) & " m^3/sn")
