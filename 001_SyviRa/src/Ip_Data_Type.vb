@@ -36,7 +36,7 @@ Public Class Ip_Data_Type
     ''' </summary>
     Public KayitDataKonum As String = ""
     Public AnlikKayitDataKonum As String = ""
-    Public AltId As String = CStr(0)
+    Public AltId As String = "0"
     Public KayitSistemi As String = "0"
     Public sqlname As String = ""
     Public webserviceurl As String
