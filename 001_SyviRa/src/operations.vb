@@ -146,21 +146,21 @@ Public Class operations
                 ' others. Only success matters; the count is discarded.
                 Try
                     Dim create_command As New OracleCommand("SELECT COUNT(*) FROM ISTASYON", conn)
-                    Dim sahismi As Integer = Convert.ToInt32(create_command.ExecuteScalar())
+                    create_command.ExecuteScalar()
                     retiData.IsTableIstasyon = True
                 Catch ex As Exception
                     retiData.IsTableIstasyon = False
                 End Try
                 Try
                     Dim create_command As New OracleCommand("SELECT COUNT(*) FROM OLCUMLER", conn)
-                    Dim sahismi As Integer = Convert.ToInt32(create_command.ExecuteScalar())
+                    create_command.ExecuteScalar()
                     retiData.IsTableOlcumler = True
                 Catch ex As Exception
                     retiData.IsTableOlcumler = False
                 End Try
                 Try
                     Dim create_command As New OracleCommand("SELECT COUNT(*) FROM ANLIKOLCUMLER", conn)
-                    Dim sahismi As Integer = Convert.ToInt32(create_command.ExecuteScalar())
+                    create_command.ExecuteScalar()
                     retiData.IsTableAnlikOlcumler = True
                 Catch ex As Exception
                     retiData.IsTableAnlikOlcumler = False
