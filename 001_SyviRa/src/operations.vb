@@ -131,7 +131,6 @@ Public Class operations
     Public Shared Function TestConnectionSQLWithString(ByVal con_str As String, ByVal tur As Integer, Optional ByVal ver As Integer = 1) As TestSQLData
         Dim retiData As New TestSQLData
         Try
-            Dim connectionstring As String = con_str
             ' The schema name is the value of the first ';'-separated pair, e.g. "User
             ' Id=HYDRO;Password=x" gives "HYDRO". A string without '=' there throws and returns a
             ' result with every flag False.
@@ -139,7 +138,7 @@ Public Class operations
             If tur = 1 Then
             End If
             If tur = 2 Then
-                Dim conn As New OracleConnection(connectionstring)
+                Dim conn As New OracleConnection(con_str)
                 conn.Open()
                 retiData.IsConnected = True
                 ' Each table is probed in its own Try, so one missing table does not hide the
@@ -182,12 +181,11 @@ Public Class operations
     ''' </summary>
     Public Shared Function CreateDatabaseTableSQLWithstring(ByVal con_str As String, ByVal tur As Integer, ByVal testsql As TestSQLData, Optional ByVal ver As Integer = 1) As TestSQLData
         Try
-            Dim connectionstring As String = con_str
             Dim dbname As String = con_str.Split(";")(0).Split("=")(1)
             If tur = 1 Then
             End If
             If tur = 2 Then
-                Dim conn As New OracleConnection(connectionstring)
+                Dim conn As New OracleConnection(con_str)
                 conn.Open()
                 Try
                     If testsql.IsTableIstasyon = False Then
@@ -315,7 +313,6 @@ Public Class operations
         If sqlname Is Nothing Then Throw New Exception("SQL Database Bulunamadı")
         If sqlname.isTested = False Then Throw New Exception("SQL Database Config False")
         If sqlname.type = "2" Then
-            Dim connectionstr As String = sqlname.connection
             Try
                 Dim tsorgu As OracleConnection = GetOracleConnection(sqlname.name)
                 Dim command As New OracleCommand("SELECT * FROM ISTASYON WHERE ISTNO = :istno", tsorgu)
@@ -326,8 +323,7 @@ Public Class operations
                 ' Every matching row sets the same object, so with duplicate ISTNO values the last
                 ' row's ID wins.
                 While reader.Read
-                    Dim id As Integer = reader.GetInt32(0)
-                    newsql.SQL_ID = id
+                    newsql.SQL_ID = reader.GetInt32(0)
                     newsql.ist_no = istasyon.StationNo
                     lstistasyonlar.Add(newsql)
                     addstation = True
@@ -366,8 +362,7 @@ Public Class operations
     ''' </summary>
     Public Shared Function DateToOracleSqlDateString(dt As DateTime) As String
         Dim format_dt As String = String.Format("{0:yyyy-MM-dd HH:mm:ss}", dt)
-        Dim oracletime As String = "TO_DATE('" & format_dt & "', 'YYYY-MM-DD HH24:MI:SS')"
-        Return oracletime
+        Return "TO_DATE('" & format_dt & "', 'YYYY-MM-DD HH24:MI:SS')"
     End Function
 
     Public Shared Function AddAnlikData(ipdata As Ip_Data_Type, istasyon As velrerix_lim_data_info)
