@@ -51,7 +51,7 @@ Public Class genel
         Dim rc As String
         Try
 
-            Dim gun, ay, t2 As String
+            Dim gun, ay As String
             gun = ""
             ay = ""
             If tar.Day < 10 Then
@@ -65,7 +65,6 @@ Public Class genel
             Else
                 ay &= tar.Month
             End If
-            t2 = tar.ToShortDateString
             rc = gun & "." & ay & "." & tar.Year
         Catch ex As Exception
             rc = tar.ToShortDateString
@@ -559,9 +558,8 @@ a:
 
             Dim ekle As Boolean = True
             For m As Integer = 0 To lst.Count - 1
-                Dim siu As SutanimClass = lst(m)
                 ' A later record for the same day replaces the earlier one in its place.
-                If siu.Tarih = tmpsut.Tarih Then
+                If lst(m).Tarih = tmpsut.Tarih Then
                     ekle = False
                     lst(m) = tmpsut
                     Exit For
