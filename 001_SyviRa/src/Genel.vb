@@ -442,7 +442,7 @@ a:
 
     End Function
 
-    Public Shared Function DataCikar(ByVal veri() As Byte, ByVal i1 As Integer) As List(Of SutanimClass)
+    Public Shared Function DataCikar(ByVal veri() As Byte, ByVal baslangic As Integer) As List(Of SutanimClass)
         Dim lst As New List(Of SutanimClass)
         Dim basla, bit, yenile, saat As Integer
         Dim maxs_tar, mins_tar As DateTime
@@ -455,7 +455,7 @@ a:
             tmps = 0
             tmpsic = 0
             saat = 0
-            Dim sevgun As Integer = i1
+            Dim sevgun As Integer = baslangic
             yenile = 0
             Dim maxs As Double = 0
             ' Starts above any 16-bit reading, so the first reading always sets the minimum.
@@ -534,11 +534,11 @@ a:
                     If tmps > maxs * 10 Then maxs = tmps / 10 : maxs_tar = tarihx.AddMinutes(veriadet * saat)
                     If tmps < mins * 10 Then mins = tmps / 10 : mins_tar = tarihx.AddMinutes(veriadet * saat)
 
-                    Dim zsd As SutanimClass.SaatlikVeriStructure = New SutanimClass.SaatlikVeriStructure
-                    zsd.saat = veriadet * saat
-                    zsd.sev = tmps / 10
-                    zsd.sic = tmpsic
-                    sevsat.Add(zsd)
+                    Dim saatlik As SutanimClass.SaatlikVeriStructure = New SutanimClass.SaatlikVeriStructure
+                    saatlik.saat = veriadet * saat
+                    saatlik.sev = tmps / 10
+                    saatlik.sic = tmpsic
+                    sevsat.Add(saatlik)
 
                     sevsay += tmps
 
@@ -566,7 +566,7 @@ a:
                 End If
             Next
             If ekle Then lst.Add(tmpsut)
-            i1 = bit
+            baslangic = bit
         Loop
     End Function
 
