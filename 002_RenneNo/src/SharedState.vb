@@ -180,9 +180,9 @@ Module SharedState
     Structure sutanim
         Public dtar As Date
         Public dmse As Short
-        Public DischargeTime As Date
+        Public dmsa As Date
         Public dnse As Short
-        Public NormalTime As Date
+        Public dnsa As Date
         Public dose As Single
         <VBFixedString(12)> Public aldigi As String
         <VBFixedString(12)> Public dosyasi As String

@@ -24,7 +24,7 @@ Public Class yıllık
         Do Until EOF(n)
             FileGet(n, kayıt)
             If Mid(kayıt.aldigi, 1, 2) = "In" Then
-                liste.Items.Add(New ListViewItem(New String() {Format(kayıt.dtar, "dd.MM.yyyy"), sev(kayıt.dmse), Format(kayıt.DischargeTime, "HH:mm"), sev(kayıt.dnse), Format(kayıt.NormalTime, "HH:mm"), sev(kayıt.dose)}))
+                liste.Items.Add(New ListViewItem(New String() {Format(kayıt.dtar, "dd.MM.yyyy"), sev(kayıt.dmse), Format(kayıt.dmsa, "HH:mm"), sev(kayıt.dnse), Format(kayıt.dnsa, "HH:mm"), sev(kayıt.dose)}))
             Else
                 liste.Items.Add(Format(kayıt.dtar, "dd.MM.yyyy"))
             End If

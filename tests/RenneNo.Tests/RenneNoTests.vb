@@ -18,7 +18,7 @@ Public Class RenneNoTests
         For i = 1 To 366
             Dim r As New SharedState.sutanim
             r.dtar = #10/1/2023#.AddDays(i - 1)
-            If i = 2 Then r.aldigi = "In" : r.dmse = 150 : r.DischargeTime = r.dtar.AddHours(14.5) : r.dnse = 100 : r.NormalTime = r.dtar.AddHours(3) : r.dose = 125.4
+            If i = 2 Then r.aldigi = "In" : r.dmse = 150 : r.dmsa = r.dtar.AddHours(14.5) : r.dnse = 100 : r.dnsa = r.dtar.AddHours(3) : r.dose = 125.4
             FilePut(n, r, i)
         Next
         FileClose(n)
