@@ -2,14 +2,14 @@ Public Class Anaform
 
 
     Private Sub SuYıllığıDosyasıToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SuYıllığıDosyasıToolStripMenuItem.Click
-        Dim x As New yıllık()
+        Dim y As New yıllık()
         If Ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
-            x.tip1 = False
+            y.tip1 = False
             ' Cuts the file name off the full path, leaving the folder with its trailing
             ' backslash, e.g. "C:\data\a.ard" (13) minus "a.ard" (5) gives "C:\data\".
             tanım.yenile(Mid(Ofd.FileName, 1, Ofd.FileName.Length - Ofd.SafeFileName.Length))
-            x.dosya = Ofd.FileName
-            x.Show()
+            y.dosya = Ofd.FileName
+            y.Show()
         End If
     End Sub
 
@@ -37,13 +37,13 @@ Public Class Anaform
     End Sub
 
     Private Sub DSİSuYıllığıDosyasıAçToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DSİSuYıllığıDosyasıAçToolStripMenuItem.Click
-        Dim x As New yıllık()
+        Dim y As New yıllık()
         If Ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
-            x.tip1 = True
+            y.tip1 = True
             tanım.yenile(Mid(Ofd.FileName, 1, Ofd.FileName.Length - Ofd.SafeFileName.Length))
-            x.dosya = Ofd.FileName
-            x.Show()
-            x.tip1 = True
+            y.dosya = Ofd.FileName
+            y.Show()
+            y.tip1 = True
         End If
     End Sub
 
