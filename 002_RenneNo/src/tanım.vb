@@ -5,7 +5,7 @@ Public Class tanım
     ''' VB array bounds are inclusive, so this holds 131073 bytes (indexes 0 to 131072).
     ''' </summary>
     Private veri(131072) As Byte
-    Dim c1 As String
+    Dim sonklasör As String
 
     ''' <summary>
     ''' Items.Add appends, so a second call would list every month twice. Index 0 is the first
@@ -40,18 +40,18 @@ Public Class tanım
     End Sub
 
     ''' <summary>
-    ''' Months must be filled before yenile. c1 holds whatever folder was last passed to yenile.
+    ''' Months must be filled before yenile. sonklasör holds whatever folder was last passed to yenile.
     ''' </summary>
     Private Sub tanım_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Hızlıİslem()
-        yenile(c1)
+        yenile(sonklasör)
     End Sub
 
-    Public Sub yenile(ByVal k1 As String)
+    Public Sub yenile(ByVal klasör As String)
         ' This runs before the error handler is set, so a bad path is not caught here.
-        dırk1.Path = k1
+        dırk1.Path = klasör
         dırt.Text = dırk1.Path
-        c1 = k1
+        sonklasör = klasör
 
         ' Any failure below jumps to L0. Fields set before the failure keep their new values,
         ' later ones keep the old ones, and the file lists stay on the previous folder.
