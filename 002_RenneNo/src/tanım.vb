@@ -141,13 +141,11 @@ L0:
 
     Private Sub BuKlasörüSilToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         On Error Resume Next
-        Dim ss As String
         If dırt.Text = "c:\Hidro2000" Then Exit Sub
 
         ' The 13 characters are the length of "c:\Hidro2000\". Only folders below it can be
         ' deleted, never that folder itself nor a sibling such as "c:\Hidro2000yedek".
-        ss = Mid(dırt.Text, 1, 13)
-        If ss = "c:\Hidro2000\" Then
+        If Mid(dırt.Text, 1, 13) = "c:\Hidro2000\" Then
             If MsgBox(Dir1.Text & " bu klasoru silmek istediğinizden eminmisiniz.", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 My.Computer.FileSystem.DeleteDirectory(dırt.Text & "\", FileIO.DeleteDirectoryOption.DeleteAllContents)
             End If
