@@ -283,13 +283,13 @@ Public Class velrerix_lim_2014_4_samandirali
                 Dim uzunluk As Integer = istek.Length
                 ' "\n" in a Visual Basic string is a literal backslash and letter n, not a line
                 ' feed, so KUR1 ends with those two characters after the "#".
-                Dim bolgat As Byte() = Encoding.ASCII.GetBytes("KUR1:" & istek & "\n")
+                Dim istekbytes As Byte() = Encoding.ASCII.GetBytes("KUR1:" & istek & "\n")
                 Dim bytes(1024) As Byte
                 Dim bytesRec As Integer = 0
 
                 My.Application.Dispatcher.Invoke(New Action(Sub()
                                                                 If tcpsocket.Connected = True Then
-                                                                    tcpsocket.Send(bolgat)
+                                                                    tcpsocket.Send(istekbytes)
                                                                 End If
 
                                                             End Sub))
@@ -367,21 +367,21 @@ Public Class velrerix_lim_2014_4_samandirali
 
 
                 ' Sent without a line terminator, unlike KUR1 and the SAG requests.
-                Dim bolgat() As Byte = Me.ConvertStringtoByte(istek)
+                Dim istekbytes() As Byte = Me.ConvertStringtoByte(istek)
                 Dim bytes(1024) As Byte
                 Dim bytesRec As Integer = 0
 
                 My.Application.Dispatcher.Invoke(New Action(Sub()
                                                                 Try
                                                                     If tcpsocket.Connected = True Then
-                                                                        tcpsocket.Send(bolgat)
+                                                                        tcpsocket.Send(istekbytes)
                                                                     End If
                                                                 Catch ex As Exception
                                                                 End Try
                                                             End Sub))
 
                 denemesayisi += 1
-                Dim ggg() As Byte = Nothing
+                Dim gelenbytes() As Byte = Nothing
                 Dim oncekibaytsayisi As Integer
                 Do
                     bytesRec = tcpsocket.Receive(bytes, bytes.Length, SocketFlags.None)
@@ -391,10 +391,10 @@ Public Class velrerix_lim_2014_4_samandirali
                     If bytesRec = 0 Then
                         Throw New SocketException(CInt(SocketError.ConnectionReset))
                     End If
-                    If ggg Is Nothing Then
+                    If gelenbytes Is Nothing Then
                         oncekibaytsayisi = 0
                     Else
-                        oncekibaytsayisi = ggg.Length
+                        oncekibaytsayisi = gelenbytes.Length
                     End If
 
                     ' bytes is shrunk here, so every later Receive asks for at most the size of
@@ -403,19 +403,19 @@ Public Class velrerix_lim_2014_4_samandirali
 
                     ' Array.Resize on Nothing creates a new array, so the first chunk needs no
                     ' special case.
-                    Array.Resize(ggg, oncekibaytsayisi + bytesRec)
-                    bytes.CopyTo(ggg, oncekibaytsayisi)
+                    Array.Resize(gelenbytes, oncekibaytsayisi + bytesRec)
+                    bytes.CopyTo(gelenbytes, oncekibaytsayisi)
 
 
-                Loop Until minread <= ggg.Length
-                bytes = ggg
+                Loop Until minread <= gelenbytes.Length
+                bytes = gelenbytes
                 Dim str As String = ConvertBytetoString(bytes)
                 ' The length counts the bytes after the 6-character marker, but the copy starts at
                 ' fixed offset 156. The two agree only when the marker starts at column 150.
                 ' Without the marker, rawbytes keeps its previous contents.
-                Dim investe As Integer = str.IndexOf("-DATA-")
-                If investe <> -1 Then
-                    Array.Resize(Me.rawbytes, bytes.Length - (investe + 6))
+                Dim index As Integer = str.IndexOf("-DATA-")
+                If index <> -1 Then
+                    Array.Resize(Me.rawbytes, bytes.Length - (index + 6))
 
                     Array.Copy(bytes, 156, Me.rawbytes, 0, rawbytes.Length)
                 End If
@@ -426,10 +426,10 @@ Public Class velrerix_lim_2014_4_samandirali
                 ' that yaziolustur writes.
                 Dim tarih As String = str.Substring(0, 10)
                 Dim saat As String = str.Substring(11, 8)
-                Dim yy() As String = saat.Split(":")
+                Dim zaman() As String = saat.Split(":")
                 ' The date is split as day/month/year. A non-numeric part throws, and the catch
                 ' block then raises the event with the error flag True.
-                Me.pemliminfo.LimDate = New Date(CInt(tarih.Split("/")(2)), CInt(tarih.Split("/")(1)), CInt(tarih.Split("/")(0)), CInt(yy(0)), CInt(yy(1)), CInt(yy(2)))
+                Me.pemliminfo.LimDate = New Date(CInt(tarih.Split("/")(2)), CInt(tarih.Split("/")(1)), CInt(tarih.Split("/")(0)), CInt(zaman(0)), CInt(zaman(1)), CInt(zaman(2)))
                 Me.pemliminfo.StationNo = (str.Substring(20, 10)).Trim
                 Me.pemliminfo.StationName = (str.Substring(30, 10)).Trim
                 Me.pemliminfo.WaterName = (str.Substring(40, 10)).Trim
@@ -515,7 +515,7 @@ Public Class velrerix_lim_2014_4_samandirali
                     Dim sagimbytes(bytes.Length - 26 - 1) As Byte
                     sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                     Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
-                    Dim gg As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
+                    Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                     Dim s As String = ConvertBytetoString(bytes)
                     sc.bytes = sagimbytes
@@ -555,10 +555,10 @@ Public Class velrerix_lim_2014_4_samandirali
 
                 System.Threading.Thread.Sleep(1000)
                 System.Threading.Thread.Sleep(5000)
-                Dim sagimbasdelay As Integer = 0
+                Dim minread As Integer = 0
                 Dim str As String = ""
                 Dim ot As String = Me.ipdata.otokayitsiklik
-                ' Same mapping as in _Lim_Bilgileri_Al, but sagimbasdelay is used as the minimum
+                ' Same mapping as in _Lim_Bilgileri_Al; minread is again the minimum
                 ' number of reply bytes. An unlisted value sends an empty code and accepts the
                 ' first chunk.
                 Select Case ot
@@ -566,19 +566,19 @@ Public Class velrerix_lim_2014_4_samandirali
                         str = "1"
                     Case "5"
                         str = "2"
-                        sagimbasdelay = 590
+                        minread = 590
                     Case "10"
                         str = "3"
-                        sagimbasdelay = 300
+                        minread = 300
                     Case "15"
                         str = "4"
-                        sagimbasdelay = 210
+                        minread = 210
                     Case "30"
                         str = "5"
-                        sagimbasdelay = 116
+                        minread = 116
                     Case "60"
                         str = "6"
-                        sagimbasdelay = 40
+                        minread = 40
                     Case Else
 
                 End Select
@@ -586,7 +586,7 @@ Public Class velrerix_lim_2014_4_samandirali
                 If str = "1" Then
                     ' ds follows the code digit directly, and the request ends with CR LF.
                     istek = Me.ConvertStringtoByte("SAG1:5" & Me.sagimds & Convert.ToChar(13) & Convert.ToChar(10))
-                    sagimbasdelay = 116
+                    minread = 116
                 Else
                     istek = Me.ConvertStringtoByte("SAG1:" & str & Me.sagimds & Convert.ToChar(13) & Convert.ToChar(10))
 
@@ -600,25 +600,25 @@ Public Class velrerix_lim_2014_4_samandirali
                                                             End Sub))
 
                 denemesayisi += 1
-                Dim ggg() As Byte = Nothing
+                Dim gelenbytes() As Byte = Nothing
                 Dim oncekibaytsayisi As Integer
                 Do
                     bytesRec = tcpsocket.Receive(bytes, bytes.Length, SocketFlags.None)
                     If bytesRec = 0 Then
                         Throw New SocketException(CInt(SocketError.ConnectionReset))
                     End If
-                    If ggg Is Nothing Then
+                    If gelenbytes Is Nothing Then
                         oncekibaytsayisi = 0
                     Else
-                        oncekibaytsayisi = ggg.Length
+                        oncekibaytsayisi = gelenbytes.Length
                     End If
                     Array.Resize(bytes, bytesRec)
-                    Array.Resize(ggg, oncekibaytsayisi + bytesRec)
-                    bytes.CopyTo(ggg, oncekibaytsayisi)
+                    Array.Resize(gelenbytes, oncekibaytsayisi + bytesRec)
+                    bytes.CopyTo(gelenbytes, oncekibaytsayisi)
 
 
-                Loop Until sagimbasdelay <= ggg.Length
-                bytes = ggg
+                Loop Until minread <= gelenbytes.Length
+                bytes = gelenbytes
                 Dim sc As New SagimEventTipi(Now, False, "", Nothing)
                 If bytes.Length < 25 Then
                     sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
@@ -629,7 +629,7 @@ Public Class velrerix_lim_2014_4_samandirali
                 Dim sagimbytes(bytes.Length - 26 - 1) As Byte
                 sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                 Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
-                Dim gg As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
+                Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                 Dim s As String = ConvertBytetoString(bytes)
                 sc.bytes = sagimbytes
