@@ -255,35 +255,35 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
             End If
             If connected = True Then
                 System.Threading.Thread.Sleep(1000)
-                Dim cctr As String = ""
+                Dim kayit As String = ""
                 ' Settings record: a 10-character date, "-", the long time, "-", then twelve
                 ' 10-character fields and 10 trailing spaces. With an 8-character time string that
                 ' is 10 + 2 + 8 + 120 + 10 = 150 characters.
-                cctr += yaziolustur(pemliminfo.LimDate.ToShortDateString, " ", False, " ", 10)
-                cctr += "-" & pemliminfo.LimDate.ToLongTimeString & "-"
-                cctr += yaziolustur(pemliminfo.StationNo, " ", False, " ", 10)
-                cctr += yaziolustur(pemliminfo.StationName, " ", False, " ", 10)
-                cctr += yaziolustur(pemliminfo.WaterName, " ", False, " ", 10)
-                cctr += yaziolustur(pemliminfo.Bolge, " ", False, " ", 10)
-                cctr += yaziolustur(pemliminfo.Apn, " ", False, " ", 10)
-                cctr += yaziolustur(pemliminfo.TelNo, " ", False, " ", 10)
-                cctr += yaziolustur(pemliminfo.TelNo2, " ", False, " ", 10)
+                kayit += yaziolustur(pemliminfo.LimDate.ToShortDateString, " ", False, " ", 10)
+                kayit += "-" & pemliminfo.LimDate.ToLongTimeString & "-"
+                kayit += yaziolustur(pemliminfo.StationNo, " ", False, " ", 10)
+                kayit += yaziolustur(pemliminfo.StationName, " ", False, " ", 10)
+                kayit += yaziolustur(pemliminfo.WaterName, " ", False, " ", 10)
+                kayit += yaziolustur(pemliminfo.Bolge, " ", False, " ", 10)
+                kayit += yaziolustur(pemliminfo.Apn, " ", False, " ", 10)
+                kayit += yaziolustur(pemliminfo.TelNo, " ", False, " ", 10)
+                kayit += yaziolustur(pemliminfo.TelNo2, " ", False, " ", 10)
                 ' Numeric fields are left-padded with zeros behind a leading "1". A value already
                 ' 10 characters long is sent without that "1".
-                cctr += yaziolustur(pemliminfo.Esel, "0", True, "1", 10)
-                cctr += yaziolustur(pemliminfo.Kot, "0", True, "1", 10)
-                cctr += yaziolustur(pemliminfo.AlarmLevelMax, "0", True, "1", 10)
-                cctr += yaziolustur(pemliminfo.AlarmLevelMin, "0", True, "1", 10)
+                kayit += yaziolustur(pemliminfo.Esel, "0", True, "1", 10)
+                kayit += yaziolustur(pemliminfo.Kot, "0", True, "1", 10)
+                kayit += yaziolustur(pemliminfo.AlarmLevelMax, "0", True, "1", 10)
+                kayit += yaziolustur(pemliminfo.AlarmLevelMin, "0", True, "1", 10)
                 ' Here the first pad character is RecordInterval instead of "1".
-                cctr += yaziolustur(pemliminfo.Smsgondermezamani.Trim, "0", True, pemliminfo.RecordInterval, 10)
-                cctr += "          "
-                Dim uzunlukk As Integer = cctr.Length
+                kayit += yaziolustur(pemliminfo.Smsgondermezamani.Trim, "0", True, pemliminfo.RecordInterval, 10)
+                kayit += "          "
+                Dim uzunlukk As Integer = kayit.Length
                 ' Sent in three parts: characters 0–49, 50–99 and the rest, which is 50 characters
                 ' in the 150-character case. Substring(50, 50) needs at least 100 characters, and
                 ' the fixed parts alone give 142.
-                Dim yz1 As String = cctr.Substring(0, 50)
-                Dim yz2 As String = cctr.Substring(50, 50)
-                Dim yz3 As String = cctr.Substring(100)
+                Dim yz1 As String = kayit.Substring(0, 50)
+                Dim yz2 As String = kayit.Substring(50, 50)
+                Dim yz3 As String = kayit.Substring(100)
                 uzunlukk = yz2.Length
                 Dim uzunluk As Integer = yz3.Length
                 Dim mes As New System.Threading.ManualResetEvent(False)
@@ -341,34 +341,34 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
             End If
             If connected = True Then
                 System.Threading.Thread.Sleep(1000)
-                Dim sayi As Integer = 0
+                Dim minread As Integer = 0
                 Dim str As String = ""
                 ' Maps the recording interval in minutes to the device code and the reply size to
-                ' wait for. An interval outside this list leaves the code empty and sayi 0, so the
+                ' wait for. An interval outside this list leaves the code empty and minread 0, so the
                 ' request becomes "BASL:0" and the first received chunk ends the read.
                 Select Case ipdata.otokayitsiklik
                     Case "1"
                         str = "1"
-                        sayi = 3000
+                        minread = 3000
                     Case "5"
                         str = "2"
-                        sayi = 700
+                        minread = 700
                     Case "10"
                         str = "3"
-                        sayi = 430
+                        minread = 430
                     Case "15"
                         str = "4"
-                        sayi = 340
+                        minread = 340
                     Case "30"
                         str = "5"
-                        sayi = 240
+                        minread = 240
                     Case "60"
                         str = "6"
-                        sayi = 170
+                        minread = 170
                 End Select
                 If str = "1" Then
                     str = "BASL:1"
-                    sayi = 3000
+                    minread = 3000
                 Else
                     ' Codes 2–6 get a trailing "0", so interval "15" sends "BASL:40". Code 1 is
                     ' sent as "BASL:1".
@@ -401,10 +401,10 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
 
                 denemesayisi += 1
 
-                Dim torec() As Byte = Nothing
+                Dim gelenbytes() As Byte = Nothing
 
-                ' Collects chunks until at least sayi bytes have arrived or the peer closes the
-                ' connection. If the very first Receive returns 0, torec stays Nothing, and the
+                ' Collects chunks until at least minread bytes have arrived or the peer closes the
+                ' connection. If the very first Receive returns 0, gelenbytes stays Nothing, and the
                 ' string conversion below throws into the outer Catch.
                 Do
 
@@ -417,22 +417,22 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                     End If
 
                     Dim uzunluk As Integer
-                    If torec Is Nothing Then
+                    If gelenbytes Is Nothing Then
                         uzunluk = 0
                     Else
-                        uzunluk = torec.Length
+                        uzunluk = gelenbytes.Length
 
                     End If
 
                     Array.Resize(rb, rtsayisi)
-                    Array.Resize(torec, uzunluk + rtsayisi)
-                    rb.CopyTo(torec, uzunluk)
+                    Array.Resize(gelenbytes, uzunluk + rtsayisi)
+                    rb.CopyTo(gelenbytes, uzunluk)
 
-                    If sayi <= torec.Length Then
+                    If minread <= gelenbytes.Length Then
                         Exit Do
                     End If
                 Loop
-                rb = torec
+                rb = gelenbytes
                 yazdialdi = Not yazdialdi
                 Dim str2 As String = ConvertBytetoString(rb)
                 Dim str3 As String = ""
@@ -462,7 +462,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 pemliminfo.TelNo = str2.Substring(55, 10).Trim
                 pemliminfo.TelNo2 = str2.Substring(66, 10).Trim
 
-                Dim str4 As String = str2.Substring(77, 10).Trim
+                Dim tarih As String = str2.Substring(77, 10).Trim
 
                 Dim tsplit() As String = str2.Substring(88, 8).Split(":")
 
@@ -472,7 +472,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                         ' The date is read as day/month/year. If it does not parse, LimDate falls
                         ' back to 1 January of year 1 with the received time, and the header is
                         ' logged.
-                        pemliminfo.LimDate = New Date((str4.Split("/"))(2), (str4.Split("/"))(1), (str4.Split("/"))(0), tsplit(0), tsplit(1), tsplit(2))
+                        pemliminfo.LimDate = New Date((tarih.Split("/"))(2), (tarih.Split("/"))(1), (tarih.Split("/"))(0), tsplit(0), tsplit(1), tsplit(2))
                     Catch ex As Exception
                         pemliminfo.LimDate = New Date(1, 1, 1, tsplit(0), tsplit(1), tsplit(2))
                         genel.errlogadd(ipdata.ip + " datasi : ###" + str3 + "### hata : " + ex.ToString)
@@ -584,18 +584,18 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                         RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, sagimevent.basbilgiler, Nothing))
                     End If
 
-                    ' Byte 25 is skipped and the data starts at byte 26. Dim bt(rb.Length - 27)
+                    ' Byte 25 is skipped and the data starts at byte 26. Dim sagimbytes(rb.Length - 27)
                     ' has rb.Length - 26 elements, so a 100-byte reply gives a 25-byte header and
                     ' 74 data bytes.
-                    Dim bt(rb.Length - 27) As Byte
+                    Dim sagimbytes(rb.Length - 27) As Byte
                     sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(rb, 0, 25)
 
-                    Array.Copy(rb, 26, bt, 0, bt.Length)
-                    Dim str2 As String = System.Text.Encoding.ASCII.GetString(bt, 0, Math.Min(25, bt.Length))
+                    Array.Copy(rb, 26, sagimbytes, 0, sagimbytes.Length)
+                    Dim str2 As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                     Dim str As String = ConvertBytetoString(rb)
 
-                    sagimevent.bytes = bt
+                    sagimevent.bytes = sagimbytes
                     sagimevent.bassat = sagimbassaat
                     sagimevent.bitsat = sagimbitsaat
                     sagimevent.dk = sagimdk
@@ -639,7 +639,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
 
 
                 System.Threading.Thread.Sleep(5000)
-                Dim sayi As Integer = 0
+                Dim minread As Integer = 0
                 Dim str As String = ""
                 ' Minutes map to the same interval codes as BASL, but the reply sizes differ. For
                 ' example, sagimdk "10" sends "SAG1:3" followed by ds and CR LF, then reads until
@@ -648,22 +648,22 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                 Select Case sagimdk
                     Case "1"
                         str = "1"
-                        sayi = 2880
+                        minread = 2880
                     Case "5"
                         str = "2"
-                        sayi = 590
+                        minread = 590
                     Case "10"
                         str = "3"
-                        sayi = 300
+                        minread = 300
                     Case "15"
                         str = "4"
-                        sayi = 210
+                        minread = 210
                     Case "30"
                         str = "5"
-                        sayi = 116
+                        minread = 116
                     Case "60"
                         str = "6"
-                        sayi = 40
+                        minread = 40
                 End Select
                 If str = "1" Then
                     b = ConvertStringtoByte("SAG1:1" + sagimds + Convert.ToChar(13) + Convert.ToChar(10))
@@ -679,7 +679,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                  New Action(Sub() If tcpsocket.Connected Then tcpsocket.Send(b)))
 
                 denemesayisi += 1
-                Dim torec() As Byte = Nothing
+                Dim gelenbytes() As Byte = Nothing
                 Do
                     rtsayisi = tcpsocket.Receive(rb, rb.Length, SocketFlags.None)
 
@@ -687,20 +687,20 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                         Exit Do
                     End If
                     Dim uzunluk As Integer
-                    If torec Is Nothing Then
+                    If gelenbytes Is Nothing Then
                         uzunluk = 0
                     Else
-                        uzunluk = torec.Length
+                        uzunluk = gelenbytes.Length
                     End If
                     Array.Resize(rb, rtsayisi)
-                    Array.Resize(torec, uzunluk + rtsayisi)
-                    rb.CopyTo(torec, uzunluk)
+                    Array.Resize(gelenbytes, uzunluk + rtsayisi)
+                    rb.CopyTo(gelenbytes, uzunluk)
 
-                    If sayi <= torec.Length Then
+                    If minread <= gelenbytes.Length Then
                         Exit Do
                     End If
                 Loop
-                rb = torec
+                rb = gelenbytes
                 Dim sagimevent As SagimEventTipi = New SagimEventTipi(Now, False, "", Nothing)
 
 
@@ -711,15 +711,15 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
 
                 ' Same split as in _Lim_Sagim_Yap: 25 header bytes, byte 25 skipped, and the
                 ' remaining rb.Length - 26 bytes as data.
-                Dim bt(rb.Length - 27) As Byte
+                Dim sagimbytes(rb.Length - 27) As Byte
                 sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(rb, 0, 25)
 
-                Array.Copy(rb, 26, bt, 0, bt.Length)
-                Dim str2 As String = System.Text.Encoding.ASCII.GetString(bt, 0, Math.Min(25, bt.Length))
+                Array.Copy(rb, 26, sagimbytes, 0, sagimbytes.Length)
+                Dim str2 As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                 Dim str3 As String = ConvertBytetoString(rb)
 
-                sagimevent.bytes = bt
+                sagimevent.bytes = sagimbytes
                 sagimevent.bassat = sagimbassaat
                 sagimevent.bitsat = sagimbitsaat
                 sagimevent.dk = sagimdk
