@@ -480,7 +480,7 @@ Public Class velrerix_lim_2014_3_basincli
             If connected = True Then
                 Threading.Thread.Sleep(1000)
 
-                Dim tosend2 As Integer = 0
+                Dim minread As Integer = 0
                 Dim str As String = ""
                 ' Maps the interval in minutes to the code the logger expects and to the byte
                 ' count at which reading stops. An unlisted interval sends "BASL:0" with a count
@@ -488,26 +488,26 @@ Public Class velrerix_lim_2014_3_basincli
                 Select Case ipdata.otokayitsiklik
                     Case "1"
                         str = "1"
-                        tosend2 = 3000
+                        minread = 3000
                     Case "5"
                         str = "2"
-                        tosend2 = 700
+                        minread = 700
                     Case "10"
                         str = "3"
-                        tosend2 = 430
+                        minread = 430
                     Case "15"
                         str = "4"
-                        tosend2 = 340
+                        minread = 340
                     Case "30"
                         str = "5"
-                        tosend2 = 240
+                        minread = 240
                     Case "60"
                         str = "6"
-                        tosend2 = 170
+                        minread = 170
                 End Select
                 If str = "1" Then
                     str = "BASL:1"
-                    tosend2 = 3000
+                    minread = 3000
                 Else
                     ' Codes other than 1 get a trailing "0": 5 minutes sends "BASL:20".
                     str = "BASL:" & str & "0"
@@ -525,7 +525,7 @@ Public Class velrerix_lim_2014_3_basincli
                 ' Only a call that fails between the two flips changes whether the next request
                 ' ends in CR LF.
                 yazdialdi = Not yazdialdi
-                Dim bytestosend() As Byte = New Byte(1024) {}
+                Dim readbuffer() As Byte = New Byte(1024) {}
                 Dim written As Integer = 0
 
                 Dim recieivedBuffer() As Byte = Nothing
@@ -535,11 +535,11 @@ Public Class velrerix_lim_2014_3_basincli
                     tcpsocket.Send(bytes)
                 End If
                 denemesayisi = denemesayisi + 1
-                ' Chunks are appended until tosend2 bytes are collected or the peer closes
+                ' Chunks are appended until minread bytes are collected or the peer closes
                 ' (Receive returns 0). A Receive that waits past the socket's ReceiveTimeout throws.
                 Do While (True)
 
-                    rc = tcpsocket.Receive(bytestosend, bytestosend.Length, Net.Sockets.SocketFlags.None)
+                    rc = tcpsocket.Receive(readbuffer, readbuffer.Length, Net.Sockets.SocketFlags.None)
                     If rc <= 0 Then
                         Exit Do
                     End If
@@ -552,36 +552,36 @@ Public Class velrerix_lim_2014_3_basincli
 
                     ' Later reads in this loop are capped at the size of this chunk, because the
                     ' receive buffer stays trimmed.
-                    ReDim Preserve bytestosend(rc - 1)
+                    ReDim Preserve readbuffer(rc - 1)
                     ReDim Preserve recieivedBuffer(totalwritten + rc - 1)
 
-                    bytestosend.CopyTo(recieivedBuffer, totalwritten)
-                    If tosend2 <= recieivedBuffer.Length Then
+                    readbuffer.CopyTo(recieivedBuffer, totalwritten)
+                    If minread <= recieivedBuffer.Length Then
                         Exit Do
                     End If
                 Loop
 
-                bytestosend = recieivedBuffer
+                readbuffer = recieivedBuffer
 
 
                 yazdialdi = Not yazdialdi
                 Dim sonuc As String
-                sonuc = ConvertBytetoString(bytestosend)
+                sonuc = ConvertBytetoString(readbuffer)
 
 
-                Dim aa As String = ""
+                Dim baslik As String = ""
                 Dim index As Integer
                 ' The reply is a text header, then either "-DATA-" followed by raw bytes kept in
                 ' rawbytes, or an "-OK" marker. If neither marker is present, Substring(0, -1)
                 ' throws and the error event is raised.
                 index = sonuc.IndexOf("-DATA-")
                 If index <> -1 Then
-                    Array.Resize(rawbytes, bytestosend.Length - (index + 6))
-                    Array.Copy(bytestosend, index + 6, rawbytes, 0, rawbytes.Length)
-                    aa = sonuc.Substring(0, index)
+                    Array.Resize(rawbytes, readbuffer.Length - (index + 6))
+                    Array.Copy(readbuffer, index + 6, rawbytes, 0, rawbytes.Length)
+                    baslik = sonuc.Substring(0, index)
 
                 Else
-                    aa = sonuc.Substring(0, sonuc.IndexOf("-OK"))
+                    baslik = sonuc.Substring(0, sonuc.IndexOf("-OK"))
 
                 End If
 
@@ -606,12 +606,12 @@ Public Class velrerix_lim_2014_3_basincli
                         ' An unreadable date keeps only the time on 1 January of year 1, and the
                         ' raw header is logged.
                         pemliminfo.LimDate = New Date(1, 1, 1, lasttime2(0), lasttime2(1), lasttime2(2))
-                        genel.errlogadd(ipdata.ip & " datasi : ###" & aa & "### hata : " & ex.ToString)
+                        genel.errlogadd(ipdata.ip & " datasi : ###" & baslik & "### hata : " & ex.ToString)
                     End Try
 
 
                     ' Measurements start four characters past the last ':' in the header.
-                    Dim lastdata As String = aa.Substring(aa.LastIndexOf(":") + 4)
+                    Dim lastdata As String = baslik.Substring(baslik.LastIndexOf(":") + 4)
                     Dim lastdata2() As String = lastdata.Split("-")
                     Dim i As Integer = 0
                     ' Values are separated by "-", so a negative value splits into an empty item
@@ -748,7 +748,7 @@ Public Class velrerix_lim_2014_3_basincli
                 ' space and CR LF.
                 Dim bytes() As Byte = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & Convert.ToChar(13) & Convert.ToChar(10))
 
-                Dim bytestosend() As Byte = New Byte(1024) {}
+                Dim readbuffer() As Byte = New Byte(1024) {}
                 Dim written As Integer = 0
 
                 If tcpsocket.Connected Then
@@ -756,15 +756,15 @@ Public Class velrerix_lim_2014_3_basincli
                 End If
                 denemesayisi = denemesayisi + 1
 
-                written = tcpsocket.Receive(bytestosend, bytestosend.Length, Net.Sockets.SocketFlags.None)
+                written = tcpsocket.Receive(readbuffer, readbuffer.Length, Net.Sockets.SocketFlags.None)
 
 
-                ReDim Preserve bytestosend(written - 1)
+                ReDim Preserve readbuffer(written - 1)
                 ' With no station code the whole reply goes to listeners unsplit.
                 If sagimds = "" Then
                     Dim evt As New SagimEventTipi(Now, False, "", Nothing)
-                    evt.basbilgiler = ConvertBytetoString(bytestosend)
-                    evt.bytes = bytestosend
+                    evt.basbilgiler = ConvertBytetoString(readbuffer)
+                    evt.bytes = readbuffer
                     evt.bassat = sagimbassaat
                     evt.bitsat = sagimbitsaat
                     evt.dk = sagimdk
@@ -774,19 +774,19 @@ Public Class velrerix_lim_2014_3_basincli
                     RaiseEvent EventLimnigrafYaniSagimBitti(Me, evt)
                 Else
                     Dim evt As New SagimEventTipi(Now, False, "", Nothing)
-                    If bytestosend.Length < 25 Then
-                        evt.basbilgiler = System.Text.Encoding.ASCII.GetString(bytestosend)
+                    If readbuffer.Length < 25 Then
+                        evt.basbilgiler = System.Text.Encoding.ASCII.GetString(readbuffer)
                         RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, evt.basbilgiler, Nothing))
                     End If
                     ' Reply layout: a 25-byte header, one skipped byte, then the payload from
                     ' offset 26. A 1025-byte reply gives a 999-byte payload.
-                    Dim newbytes(bytestosend.Length - 27) As Byte
+                    Dim newbytes(readbuffer.Length - 27) As Byte
 
-                    evt.basbilgiler = System.Text.Encoding.ASCII.GetString(bytestosend, 0, 25)
-                    Array.Copy(bytestosend, 26, newbytes, 0, newbytes.Length)
+                    evt.basbilgiler = System.Text.Encoding.ASCII.GetString(readbuffer, 0, 25)
+                    Array.Copy(readbuffer, 26, newbytes, 0, newbytes.Length)
                     Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, Math.Min(25, newbytes.Length))
 
-                    Dim sonuc As String = ConvertBytetoString(bytestosend)
+                    Dim sonuc As String = ConvertBytetoString(readbuffer)
 
                     evt.bytes = newbytes
                     evt.bassat = sagimbassaat
@@ -829,7 +829,7 @@ Public Class velrerix_lim_2014_3_basincli
                 System.Threading.Thread.Sleep(1000)
                 System.Threading.Thread.Sleep(5000)
 
-                Dim sec As Integer = 0
+                Dim minread As Integer = 0
                 Dim str As String = ""
                 ' Minutes map to the logger's code and to the byte count that ends reading. An
                 ' unlisted value sends "SAG1:" plus the station code, with a count of 0, so only
@@ -837,22 +837,22 @@ Public Class velrerix_lim_2014_3_basincli
                 Select Case sagimdk
                     Case "1"
                         str = "1"
-                        sec = 2880
+                        minread = 2880
                     Case "5"
                         str = "2"
-                        sec = 590
+                        minread = 590
                     Case "10"
                         str = "3"
-                        sec = 300
+                        minread = 300
                     Case "15"
                         str = "4"
-                        sec = 210
+                        minread = 210
                     Case "30"
                         str = "5"
-                        sec = 116
+                        minread = 116
                     Case "60"
                         str = "6"
-                        sec = 40
+                        minread = 40
                 End Select
                 If str = "1" Then
 
@@ -863,7 +863,7 @@ Public Class velrerix_lim_2014_3_basincli
                 End If
 
 
-                Dim bytestosend() As Byte = New Byte(1024) {}
+                Dim readbuffer() As Byte = New Byte(1024) {}
                 Dim rc As Integer = 0
 
 
@@ -879,7 +879,7 @@ Public Class velrerix_lim_2014_3_basincli
                 Dim totalwritten2 As Integer = 0
                 Do While (True)
 
-                    rc = tcpsocket.Receive(bytestosend, bytestosend.Length, Net.Sockets.SocketFlags.None)
+                    rc = tcpsocket.Receive(readbuffer, readbuffer.Length, Net.Sockets.SocketFlags.None)
                     If rc <= 0 Then
                         Exit Do
                     End If
@@ -890,30 +890,30 @@ Public Class velrerix_lim_2014_3_basincli
                         totalwritten2 = recieivedBuffer2.Length
                     End If
 
-                    ReDim Preserve bytestosend(rc - 1)
+                    ReDim Preserve readbuffer(rc - 1)
                     ReDim Preserve recieivedBuffer2(totalwritten2 + rc - 1)
 
-                    bytestosend.CopyTo(recieivedBuffer2, totalwritten2)
-                    If sec <= recieivedBuffer2.Length Then
+                    readbuffer.CopyTo(recieivedBuffer2, totalwritten2)
+                    If minread <= recieivedBuffer2.Length Then
                         Exit Do
                     End If
                 Loop
 
-                bytestosend = recieivedBuffer2
+                readbuffer = recieivedBuffer2
 
 
                 Dim evt As New SagimEventTipi(Now, False, "", Nothing)
-                If bytestosend.Length < 25 Then
-                    evt.basbilgiler = System.Text.Encoding.ASCII.GetString(bytestosend)
+                If readbuffer.Length < 25 Then
+                    evt.basbilgiler = System.Text.Encoding.ASCII.GetString(readbuffer)
                     RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, evt.basbilgiler, Nothing))
                 End If
-                Dim newbytes(bytestosend.Length - 27) As Byte
+                Dim newbytes(readbuffer.Length - 27) As Byte
 
-                evt.basbilgiler = System.Text.Encoding.ASCII.GetString(bytestosend, 0, 25)
-                Array.Copy(bytestosend, 26, newbytes, 0, newbytes.Length)
+                evt.basbilgiler = System.Text.Encoding.ASCII.GetString(readbuffer, 0, 25)
+                Array.Copy(readbuffer, 26, newbytes, 0, newbytes.Length)
                 Dim basbilgileres As String = System.Text.Encoding.ASCII.GetString(newbytes, 0, Math.Min(25, newbytes.Length))
 
-                Dim sonuc As String = ConvertBytetoString(bytestosend)
+                Dim sonuc As String = ConvertBytetoString(readbuffer)
 
                 evt.bytes = newbytes
                 evt.bassat = sagimbassaat
@@ -1027,10 +1027,10 @@ Public Class velrerix_lim_2014_3_basincli
             Dim recieivedBuffer() As Byte = Nothing
             Dim totalwritten As Integer = 0
             Do
-                Dim bytestosend2(0 To 4096) As Byte
+                Dim readbuffer(0 To 4096) As Byte
                 Dim written As Integer
                 Try
-                    written = sp.Read(bytestosend2, 0, bytestosend2.Length)
+                    written = sp.Read(readbuffer, 0, readbuffer.Length)
                 Catch ex As Exception
                     written = 0
                 End Try
@@ -1046,10 +1046,10 @@ Public Class velrerix_lim_2014_3_basincli
                     totalwritten = recieivedBuffer.Length
                 End If
 
-                ReDim Preserve bytestosend2(written - 1)
+                ReDim Preserve readbuffer(written - 1)
                 ReDim Preserve recieivedBuffer(totalwritten + written - 1)
 
-                bytestosend2.CopyTo(recieivedBuffer, totalwritten)
+                readbuffer.CopyTo(recieivedBuffer, totalwritten)
 
             Loop
 
@@ -1130,11 +1130,11 @@ Public Class velrerix_lim_2014_3_basincli
         Try
             If SeriPortAc() = True Then
                 System.Threading.Thread.Sleep(1000)
-                Dim tosend2 As Integer = 0
+                Dim minread As Integer = 0
                 Dim str As String = ""
                 Dim tmp As Integer = 0
 
-                tosend2 = 3000
+                minread = 3000
                 Dim tmsayisi As Integer = 0
                 ' Always asks with code 1, whatever otokayitsiklik holds.
                 sp.Write("BASL:1" & vbCrLf)
@@ -1146,10 +1146,10 @@ Public Class velrerix_lim_2014_3_basincli
                 Dim totalwritten As Integer = 0
                 ' Reading ends at the first read that times out, that is after 200 ms of silence.
                 Do
-                    Dim bytestosend2(0 To 4096) As Byte
+                    Dim readbuffer(0 To 4096) As Byte
                     Dim written As Integer
                     Try
-                        written = sp.Read(bytestosend2, 0, bytestosend2.Length)
+                        written = sp.Read(readbuffer, 0, readbuffer.Length)
                     Catch ex As Exception
                         written = 0
                     End Try
@@ -1165,25 +1165,25 @@ Public Class velrerix_lim_2014_3_basincli
                         totalwritten = recieivedBuffer.Length
                     End If
 
-                    ReDim Preserve bytestosend2(written - 1)
+                    ReDim Preserve readbuffer(written - 1)
                     ReDim Preserve recieivedBuffer(totalwritten + written - 1)
 
-                    bytestosend2.CopyTo(recieivedBuffer, totalwritten)
+                    readbuffer.CopyTo(recieivedBuffer, totalwritten)
 
                 Loop
 
 
                 Dim str2 As String = ConvertBytetoString(recieivedBuffer)
-                Dim aa As String = ""
+                Dim baslik As String = ""
                 Dim index As Integer
 
                 index = str2.IndexOf("-DATA-")
-                ' Without the marker aa stays empty. The measurement parse below then throws and
+                ' Without the marker baslik stays empty. The measurement parse below then throws and
                 ' the error event is raised, after the header fields were already stored.
                 If index <> -1 Then
                     Array.Resize(rawbytes, recieivedBuffer.Length - (index + 6))
                     Array.Copy(recieivedBuffer, index + 6, rawbytes, 0, rawbytes.Length)
-                    aa = str2.Substring(0, index)
+                    baslik = str2.Substring(0, index)
 
                 End If
 
@@ -1204,11 +1204,11 @@ Public Class velrerix_lim_2014_3_basincli
 
                     Catch ex As Exception
                         pemliminfo.LimDate = New Date(1, 1, 1, lasttime2(0), lasttime2(1), lasttime2(2))
-                        genel.errlogadd("Lim 2014 basincli Rs232 datasi : ###" & aa & "### hata : " & ex.ToString)
+                        genel.errlogadd("Lim 2014 basincli Rs232 datasi : ###" & baslik & "### hata : " & ex.ToString)
                     End Try
 
 
-                    Dim lastdata As String = aa.Substring(aa.LastIndexOf(":") + 4)
+                    Dim lastdata As String = baslik.Substring(baslik.LastIndexOf(":") + 4)
                     Dim lastdata2() As String = lastdata.Split("-")
                     Dim i As Integer = 0
                     If lastdata2(i).Trim <> "" Then
@@ -1283,7 +1283,7 @@ Public Class velrerix_lim_2014_3_basincli
 
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, False, ""))
                 Catch ex As Exception
-                    genel.errlogadd("Serial Port Lim 2014 basincli datasi : ###" & aa & "### hata : " & ex.ToString)
+                    genel.errlogadd("Serial Port Lim 2014 basincli datasi : ###" & baslik & "### hata : " & ex.ToString)
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True, ""))
                 End Try
 
@@ -1311,9 +1311,9 @@ Public Class velrerix_lim_2014_3_basincli
                 ' Read timeouts are counted over the whole loop, not in a row; the third one ends
                 ' it. If nothing arrived, the conversion throws and the error event is raised.
                 Do
-                    Dim bytestosend2(0 To 2048) As Byte
+                    Dim readbuffer(0 To 2048) As Byte
                     Try
-                        written = sp.Read(bytestosend2, 0, bytestosend2.Length)
+                        written = sp.Read(readbuffer, 0, readbuffer.Length)
                     Catch ex As Exception
                         written = 0
                         tmsayisi = tmsayisi + 1
@@ -1332,10 +1332,10 @@ Public Class velrerix_lim_2014_3_basincli
                             totalwritten = recieivedBuffer.Length
                         End If
 
-                        ReDim Preserve bytestosend2(written - 1)
+                        ReDim Preserve readbuffer(written - 1)
                         ReDim Preserve recieivedBuffer(totalwritten + written - 1)
 
-                        bytestosend2.CopyTo(recieivedBuffer, totalwritten)
+                        readbuffer.CopyTo(recieivedBuffer, totalwritten)
                     End If
 
                 Loop
@@ -1358,35 +1358,35 @@ Public Class velrerix_lim_2014_3_basincli
             If SeriPortAc() = True Then
                 System.Threading.Thread.Sleep(3000)
 
-                Dim sec As Integer = 0
+                Dim minread As Integer = 0
                 Dim str As String = ""
 
-                ' Same code mapping as the TCP path, but sec does not stop reading here. The loop
+                ' Same code mapping as the TCP path, but minread does not stop reading here. The loop
                 ' ends after the fourth read timeout.
                 Select Case sagimdk
                     Case "1"
                         str = "1"
-                        sec = 2880
+                        minread = 2880
 
                     Case "5"
                         str = "2"
-                        sec = 590
+                        minread = 590
 
                     Case "10"
                         str = "3"
-                        sec = 300
+                        minread = 300
 
                     Case "15"
                         str = "4"
-                        sec = 210
+                        minread = 210
 
                     Case "30"
                         str = "5"
-                        sec = 116
+                        minread = 116
 
                     Case "60"
                         str = "6"
-                        sec = 40
+                        minread = 40
 
                 End Select
                 Dim bytes() As Byte
@@ -1404,9 +1404,9 @@ Public Class velrerix_lim_2014_3_basincli
                 Dim recieivedBuffer() As Byte = Nothing
                 System.Threading.Thread.Sleep(200)
                 Do
-                    Dim bytestosend2(0 To 4096) As Byte
+                    Dim readbuffer(0 To 4096) As Byte
                     Try
-                        written2 = sp.Read(bytestosend2, 0, bytestosend2.Length)
+                        written2 = sp.Read(readbuffer, 0, readbuffer.Length)
                     Catch ex As Exception
                         written2 = 0
                         tmsayisi = tmsayisi + 1
@@ -1425,10 +1425,10 @@ Public Class velrerix_lim_2014_3_basincli
                             totalwritten = recieivedBuffer.Length
                         End If
 
-                        ReDim Preserve bytestosend2(written2 - 1)
+                        ReDim Preserve readbuffer(written2 - 1)
                         ReDim Preserve recieivedBuffer(totalwritten + written2 - 1)
 
-                        bytestosend2.CopyTo(recieivedBuffer, totalwritten)
+                        readbuffer.CopyTo(recieivedBuffer, totalwritten)
                     End If
 
                 Loop
