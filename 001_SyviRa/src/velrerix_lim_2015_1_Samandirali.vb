@@ -126,15 +126,15 @@ Public Class velrerix_lim_2015_1_Samandirali
     ''' </summary>
     Public Sub Lim_Sagim_Yap_Yeni(ByVal ds As String, ByVal bsaat As String, ByVal bitsaat As String, ByVal dk As String, ByVal _tar As String)
         If ds = "" Then
-            Dim zet As New SagimEventTipi(Now, False)
-            zet.basbilgiler = "nop"
-            zet.bytes = rawbytes
-            zet.bassat = bsaat
-            zet.bitsat = bitsaat
-            zet.dk = dk
-            zet.ds = ds
-            zet.tar = _tar
-            RaiseEvent EventLimnigrafYaniSagimBitti2(Me, zet)
+            Dim ev As New SagimEventTipi(Now, False)
+            ev.basbilgiler = "nop"
+            ev.bytes = rawbytes
+            ev.bassat = bsaat
+            ev.bitsat = bitsaat
+            ev.dk = dk
+            ev.ds = ds
+            ev.tar = _tar
+            RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ev)
             Exit Sub
         End If
         sagimds = ds
@@ -246,14 +246,14 @@ Public Class velrerix_lim_2015_1_Samandirali
             If connected = True Then
 
                 Thread.Sleep(1000)
-                Dim tr() As Byte = Text.Encoding.ASCII.GetBytes("FILES:" + filesroot)
+                Dim istekbytes() As Byte = Text.Encoding.ASCII.GetBytes("FILES:" + filesroot)
                 Dim by(1024) As Byte
                 Dim uzunluk As Integer = 0
 
                 ' The send runs on the WPF dispatcher thread, and the worker blocks until it
                 ' completes. Receive stays on the worker.
                 My.Application.Dispatcher.Invoke(New Action(Sub()
-                                                                tcpsocket.Send(tr, SocketFlags.None)
+                                                                tcpsocket.Send(istekbytes, SocketFlags.None)
                                                             End Sub))
                 denemesayisi += 1
                 Dim bytes() As Byte = Nothing
@@ -314,13 +314,13 @@ Public Class velrerix_lim_2015_1_Samandirali
                 ' "0000001234". The rest of the frame is a fixed literal.
                 Dim yazi As String = "KUR5:" + yaziolustur(serialno, "0", True, "0", 10) + yaziolustur(baudh, "0", True, "0", 9) + "010014720561000120000          #" + vbNewLine
                 Dim ln As Integer = yazi.Length
-                Dim tr() As Byte = Text.Encoding.ASCII.GetBytes(yazi)
+                Dim istekbytes() As Byte = Text.Encoding.ASCII.GetBytes(yazi)
                 Dim by(1024) As Byte
                 Dim uzunluk As Integer = 0
 
                 My.Application.Dispatcher.Invoke(New Action(Sub()
                                                                 If tcpsocket.Connected = True Then
-                                                                    tcpsocket.Send(tr)
+                                                                    tcpsocket.Send(istekbytes)
                                                                 End If
                                                             End Sub))
 
@@ -329,7 +329,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 denemesayisi += 1
                 uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                 Array.Resize(by, uzunluk)
-                Dim lm As String = ConvertBytetoString(by)
+                Dim cevap As String = ConvertBytetoString(by)
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
                 denemesayisi -= 1
@@ -393,49 +393,49 @@ Public Class velrerix_lim_2015_1_Samandirali
                 ' The record is split into 50-character frames sent as KUR2, KUR3 and KUR4. With
                 ' an 8-character time it is 10+1+8+1+70+50+10 = 150 characters, so KUR4 also
                 ' carries 50. Substring(50, 50) needs at least 100 characters.
-                Dim kur1 As String = yazi.Substring(0, 50)
-                Dim kur2 As String = yazi.Substring(50, 50)
-                ln = kur2.Length
-                Dim kur3 As String = yazi.Substring(100)
+                Dim kur2 As String = yazi.Substring(0, 50)
+                Dim kur3 As String = yazi.Substring(50, 50)
                 ln = kur3.Length
+                Dim kur4 As String = yazi.Substring(100)
+                ln = kur4.Length
                 Dim mre As New ManualResetEvent(False)
                 ' Each frame is sent and one reply is read before the next frame goes out, so the
                 ' device receives them in order. The reply text is not checked.
-                Dim tr() As Byte = Text.Encoding.ASCII.GetBytes("KUR2:" + kur1 + "#")
+                Dim istekbytes() As Byte = Text.Encoding.ASCII.GetBytes("KUR2:" + kur2 + "#")
                 Dim by(1024) As Byte
                 Dim uzunluk As Integer = 0
 
                 My.Application.Dispatcher.Invoke(New Action(Sub()
                                                                 If tcpsocket.Connected = True Then
-                                                                    tcpsocket.Send(tr)
+                                                                    tcpsocket.Send(istekbytes)
                                                                 End If
                                                             End Sub))
                 denemesayisi += 1
                 uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                 Array.Resize(by, uzunluk)
-                Dim lm As String = ConvertBytetoString(by)
+                Dim cevap As String = ConvertBytetoString(by)
 
                 ReDim by(1024)
-                tr = Text.Encoding.ASCII.GetBytes("KUR3:" + kur2 + "#")
+                istekbytes = Text.Encoding.ASCII.GetBytes("KUR3:" + kur3 + "#")
                 My.Application.Dispatcher.Invoke(New Action(Sub()
                                                                 If tcpsocket.Connected = True Then
-                                                                    tcpsocket.Send(tr)
+                                                                    tcpsocket.Send(istekbytes)
                                                                 End If
                                                             End Sub))
 
                 uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                 Array.Resize(by, uzunluk)
-                lm = ConvertBytetoString(by)
+                cevap = ConvertBytetoString(by)
                 ReDim by(1024)
-                tr = Text.Encoding.ASCII.GetBytes("KUR4:" + kur3 + "#")
+                istekbytes = Text.Encoding.ASCII.GetBytes("KUR4:" + kur4 + "#")
                 My.Application.Dispatcher.Invoke(New Action(Sub()
                                                                 If tcpsocket.Connected = True Then
-                                                                    tcpsocket.Send(tr)
+                                                                    tcpsocket.Send(istekbytes)
                                                                 End If
                                                             End Sub))
                 uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
                 Array.Resize(by, uzunluk)
-                lm = ConvertBytetoString(by)
+                cevap = ConvertBytetoString(by)
 
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
                 denemesayisi -= 1
@@ -468,35 +468,35 @@ Public Class velrerix_lim_2015_1_Samandirali
             If connected = True Then
                 Thread.Sleep(1000)
 
-                Dim bekleme As Integer = 0
+                Dim minread As Integer = 0
                 Dim yazi As String = ""
 
                 Dim dt() As Byte
                 ' Only the listed intervals are mapped. Any other value gives the command "BASL:0"
-                ' and a bekleme of 0, so the read stops after the first chunk.
+                ' and a minread of 0, so the read stops after the first chunk.
                 Select Case ipdata.otokayitsiklik
                     Case "1"
                         yazi = "1"
-                        bekleme = 3000
+                        minread = 3000
                     Case "5"
                         yazi = "2"
-                        bekleme = 700
+                        minread = 700
                     Case "10"
                         yazi = "3"
-                        bekleme = 430
+                        minread = 430
                     Case "15"
                         yazi = "4"
-                        bekleme = 340
+                        minread = 340
                     Case "30"
                         yazi = "5"
-                        bekleme = 240
+                        minread = 240
                     Case "60"
                         yazi = "6"
-                        bekleme = 170
+                        minread = 170
                 End Select
                 If yazi = "1" Then
                     yazi = "BASL:10"
-                    bekleme = 3000
+                    minread = 3000
                 Else
                     ' For example, interval "15" gives "BASL:40".
                     yazi = "BASL:" + yazi + "0"
@@ -522,7 +522,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 denemesayisi += 1
                 Dim bytes() As Byte = Nothing
                 Dim pt As Integer
-                ' The read stops once at least bekleme bytes have arrived or the peer closes. A
+                ' The read stops once at least minread bytes have arrived or the peer closes. A
                 ' Receive that waits longer than the socket's ReceiveTimeout throws.
                 While True
                     uzunluk = tcpsocket.Receive(by, by.Length, SocketFlags.None)
@@ -537,7 +537,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                     Array.Resize(by, uzunluk)
                     Array.Resize(bytes, pt + uzunluk)
                     by.CopyTo(bytes, pt)
-                    If bekleme <= bytes.Length Then
+                    If minread <= bytes.Length Then
                         Exit While
                     End If
                 End While
@@ -545,37 +545,37 @@ Public Class velrerix_lim_2015_1_Samandirali
                 yazdialdi = Not yazdialdi
 
 
-                Dim Lm As String = ConvertBytetoString(by)
-                Dim ds As String = ""
-                Dim drbl As Integer = Lm.IndexOf("-DATA-")
-                If drbl <> -1 Then
+                Dim cevap As String = ConvertBytetoString(by)
+                Dim baslik As String = ""
+                Dim index As Integer = cevap.IndexOf("-DATA-")
+                If index <> -1 Then
                     ' The offset found in the string is also used as an offset into the byte
                     ' array. This works only because ConvertBytetoString maps each byte to exactly
                     ' one character. The 6 is the length of "-DATA-", so rawbytes gets everything
                     ' after the marker.
-                    Array.Resize(rawbytes, by.Length - (drbl + 6))
-                    Array.Copy(by, drbl + 6, rawbytes, 0, rawbytes.Length)
+                    Array.Resize(rawbytes, by.Length - (index + 6))
+                    Array.Copy(by, index + 6, rawbytes, 0, rawbytes.Length)
 
-                    ds = Lm.Substring(0, drbl)
+                    baslik = cevap.Substring(0, index)
                 Else
                     ' A reply with neither "-DATA-" nor "-OK" makes IndexOf return -1. Substring
                     ' then throws, and the outer catch raises a failure event.
-                    ds = Lm.Substring(0, Lm.IndexOf("-OK"))
+                    baslik = cevap.Substring(0, cevap.IndexOf("-OK"))
                 End If
 
                 ' The reply is fixed-column. Seven 10-character text fields start at 0, 11, 22 …
                 ' 66, with one separator character after each. The date is at 77 (10 characters)
                 ' and the time is at 88 (8 characters). These offsets must stay in step with the
                 ' field widths written in _Lim_Bilgileri_Kur.
-                pemliminfo.StationNo = Lm.Substring(0, 10).Trim
-                pemliminfo.StationName = Lm.Substring(11, 10).Trim
-                pemliminfo.WaterName = Lm.Substring(22, 10).Trim
-                pemliminfo.Bolge = Lm.Substring(33, 10).Trim
-                pemliminfo.Apn = Lm.Substring(44, 10).Trim
-                pemliminfo.TelNo = Lm.Substring(55, 10).Trim
-                pemliminfo.TelNo2 = Lm.Substring(66, 10).Trim
-                Dim str As String = Lm.Substring(77, 10).Trim
-                Dim zaman() As String = Lm.Substring(88, 8).Split(":")
+                pemliminfo.StationNo = cevap.Substring(0, 10).Trim
+                pemliminfo.StationName = cevap.Substring(11, 10).Trim
+                pemliminfo.WaterName = cevap.Substring(22, 10).Trim
+                pemliminfo.Bolge = cevap.Substring(33, 10).Trim
+                pemliminfo.Apn = cevap.Substring(44, 10).Trim
+                pemliminfo.TelNo = cevap.Substring(55, 10).Trim
+                pemliminfo.TelNo2 = cevap.Substring(66, 10).Trim
+                Dim str As String = cevap.Substring(77, 10).Trim
+                Dim zaman() As String = cevap.Substring(88, 8).Split(":")
                 Try
                     Try
                         ' The date is split as day/month/year, so part 2 is the year and part 0 is
@@ -584,24 +584,24 @@ Public Class velrerix_lim_2015_1_Samandirali
                         pemliminfo.LimDate = New DateTime(str.Split("/")(2), str.Split("/")(1), str.Split("/")(0), zaman(0), zaman(1), zaman(2))
                     Catch ex As Exception
                         pemliminfo.LimDate = New DateTime(1, 1, 1, zaman(0), zaman(1), zaman(2))
-                        genel.errlogadd(ipdata.ip + " datasi : ###" + ds + "### hata : " + ex.ToString)
+                        genel.errlogadd(ipdata.ip + " datasi : ###" + baslik + "### hata : " + ex.ToString)
                     End Try
                     ' The values start four characters after the last colon in the header, which
                     ' is the one inside the HH:mm:ss time. With the time at column 88, that colon
                     ' is at 93 and the values start at 97, the same column the serial parser reads
                     ' from. A colon anywhere after the time would move this start.
-                    Dim satis() As String = ds.Substring(ds.LastIndexOf(":") + 4).Split("-")
-                    Dim ll As Integer = 0
+                    Dim degerler() As String = baslik.Substring(baslik.LastIndexOf(":") + 4).Split("-")
+                    Dim i As Integer = 0
                     ' Values are separated by "-", so a negative value leaves an empty item before
                     ' its digits. For example "12--5-" splits into "12", "", "5", which gives 12
                     ' and then -5. An empty item takes the next item with a minus sign and moves
                     ' the index past both.
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.SuSicakligi = satis(ll).Trim
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.SuSicakligi = degerler(i).Trim
+                        i += 1
                     Else
-                        pemliminfo.SuSicakligi = "-" + satis(ll + 1).Trim
-                        ll += 2
+                        pemliminfo.SuSicakligi = "-" + degerler(i + 1).Trim
+                        i += 2
 
                     End If
                     Try
@@ -616,12 +616,12 @@ Public Class velrerix_lim_2015_1_Samandirali
 
                     End Try
 
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.HavaSicakligi = satis(ll).Trim
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.HavaSicakligi = degerler(i).Trim
+                        i += 1
                     Else
-                        pemliminfo.HavaSicakligi = "-" + satis(ll + 1).Trim
-                        ll += 2
+                        pemliminfo.HavaSicakligi = "-" + degerler(i + 1).Trim
+                        i += 2
                     End If
                     Try
 
@@ -632,55 +632,55 @@ Public Class velrerix_lim_2015_1_Samandirali
 
                     End Try
 
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.Aku = satis(ll).Trim
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.Aku = degerler(i).Trim
+                        i += 1
                     Else
-                        pemliminfo.Aku = "-" + satis(ll + 1).Trim
-                        ll += 2
+                        pemliminfo.Aku = "-" + degerler(i + 1).Trim
+                        i += 2
                     End If
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.Smsgondermezamani = satis(ll).Trim
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.Smsgondermezamani = degerler(i).Trim
+                        i += 1
                     Else
-                        pemliminfo.Smsgondermezamani = "-" + satis(ll + 1).Trim
-                        ll += 2
+                        pemliminfo.Smsgondermezamani = "-" + degerler(i + 1).Trim
+                        i += 2
                     End If
 
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.Esel = CSng(satis(ll).Trim)
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.Esel = CSng(degerler(i).Trim)
+                        i += 1
                     Else
-                        pemliminfo.Esel = CSng("-" + satis(ll + 1).Trim)
-                        ll += 2
+                        pemliminfo.Esel = CSng("-" + degerler(i + 1).Trim)
+                        i += 2
                     End If
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.Kot = CSng(satis(ll).Trim)
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.Kot = CSng(degerler(i).Trim)
+                        i += 1
                     Else
-                        pemliminfo.Kot = CSng("-" + satis(ll + 1).Trim)
-                        ll += 2
+                        pemliminfo.Kot = CSng("-" + degerler(i + 1).Trim)
+                        i += 2
                     End If
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.AlarmLevelMax = CDbl(satis(ll).Trim)
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.AlarmLevelMax = CDbl(degerler(i).Trim)
+                        i += 1
                     Else
-                        pemliminfo.AlarmLevelMax = CDbl("-" + satis(ll + 1).Trim)
-                        ll += 2
+                        pemliminfo.AlarmLevelMax = CDbl("-" + degerler(i + 1).Trim)
+                        i += 2
                     End If
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.AlarmLevelMin = CDbl(satis(ll).Trim)
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.AlarmLevelMin = CDbl(degerler(i).Trim)
+                        i += 1
                     Else
-                        pemliminfo.AlarmLevelMin = CDbl("-" + satis(ll + 1).Trim)
-                        ll += 2
+                        pemliminfo.AlarmLevelMin = CDbl("-" + degerler(i + 1).Trim)
+                        i += 2
                     End If
-                    If satis(ll).Trim <> "" Then
-                        pemliminfo.SerialNo = satis(ll).Trim
-                        ll += 1
+                    If degerler(i).Trim <> "" Then
+                        pemliminfo.SerialNo = degerler(i).Trim
+                        i += 1
                     Else
-                        pemliminfo.SerialNo = "-" + satis(ll + 1).Trim
-                        ll += 2
+                        pemliminfo.SerialNo = "-" + degerler(i + 1).Trim
+                        i += 2
                     End If
 
                     ' For example, Esel 150 and Kot 2350 give a Level of 25.
@@ -688,7 +688,7 @@ Public Class velrerix_lim_2015_1_Samandirali
 
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now))
                 Catch ex As Exception
-                    genel.errlogadd(ipdata.ip + " datasi : ###" + ds + "### hata : " + ex.ToString)
+                    genel.errlogadd(ipdata.ip + " datasi : ###" + baslik + "### hata : " + ex.ToString)
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True))
                 End Try
 
@@ -752,14 +752,14 @@ Public Class velrerix_lim_2015_1_Samandirali
                         ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by)
                         RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, ss.basbilgiler))
                     End If
-                    Dim nby(by.Length - 27) As Byte
+                    Dim sagimbytes(by.Length - 27) As Byte
                     ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
-                    Array.Copy(by, 26, nby, 0, nby.Length)
-                    Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, Math.Min(25, nby.Length))
+                    Array.Copy(by, 26, sagimbytes, 0, sagimbytes.Length)
+                    Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
-                    Dim lm As String = ConvertBytetoString(by)
+                    Dim cevap As String = ConvertBytetoString(by)
 
-                    ss.bytes = nby
+                    ss.bytes = sagimbytes
                     ss.bassat = sagimbassaat
                     ss.bitsat = sagimbitsaat
                     ss.dk = sagimdk
@@ -801,29 +801,29 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Thread.Sleep(1000)
                 Thread.Sleep(5000)
 
-                Dim bekleme As Integer = 0
+                Dim minread As Integer = 0
                 Dim deger As String = ""
                 ' Only the listed minute values are mapped. Any other value sends "SAG1:" plus ds
-                ' with bekleme 0, so the read ends after the first chunk.
+                ' with minread 0, so the read ends after the first chunk.
                 Select Case sagimdk
                     Case "1"
                         deger = "1"
-                        bekleme = 2880
+                        minread = 2880
                     Case "5"
                         deger = "2"
-                        bekleme = 590
+                        minread = 590
                     Case "10"
                         deger = "3"
-                        bekleme = 300
+                        minread = 300
                     Case "15"
                         deger = "4"
-                        bekleme = 210
+                        minread = 210
                     Case "30"
                         deger = "5"
-                        bekleme = 116
+                        minread = 116
                     Case "60"
                         deger = "6"
-                        bekleme = 40
+                        minread = 40
                 End Select
                 Dim dt() As Byte
                 If deger = "1" Then
@@ -857,7 +857,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                     Array.Resize(bytes, pt + uzunluk)
                     by.CopyTo(bytes, pt)
 
-                    If bekleme <= bytes.Length Then
+                    If minread <= bytes.Length Then
                         Exit While
                     End If
                 End While
@@ -870,17 +870,17 @@ Public Class velrerix_lim_2015_1_Samandirali
                     ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by)
                     RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, ss.basbilgiler))
                 End If
-                ' Reply layout: the first 25 bytes are the header text and byte 25 is skipped. nby
+                ' Reply layout: the first 25 bytes are the header text and byte 25 is skipped. sagimbytes
                 ' gets every byte from index 26 to the end, so a 100-byte reply gives a 74-byte
-                ' nby.
-                Dim nby(by.Length - 27) As Byte
+                ' sagimbytes.
+                Dim sagimbytes(by.Length - 27) As Byte
                 ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
-                Array.Copy(by, 26, nby, 0, nby.Length)
-                Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, Math.Min(25, nby.Length))
+                Array.Copy(by, 26, sagimbytes, 0, sagimbytes.Length)
+                Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
-                Dim lm As String = ConvertBytetoString(by)
+                Dim cevap As String = ConvertBytetoString(by)
 
-                ss.bytes = nby
+                ss.bytes = sagimbytes
                 ss.bassat = sagimbassaat
                 ss.bitsat = sagimbitsaat
                 ss.dk = sagimdk
@@ -943,13 +943,13 @@ Public Class velrerix_lim_2015_1_Samandirali
                 sp.WriteTimeout = 50
                 sp.DtrEnable = True
                 sp.Open()
-                Dim stis As String = "^BIL" + vbCrLf
-                sp.Write(stis)
+                Dim komut As String = "^BIL" + vbCrLf
+                sp.Write(komut)
                 For i = 0 To 10
                     Thread.Sleep(100)
-                    Dim ty As String = sp.ReadExisting
-                    If ty.Count >= 2 Then
-                        If ty.Substring(0, 2) = "OK" Then
+                    Dim cevap As String = sp.ReadExisting
+                    If cevap.Count >= 2 Then
+                        If cevap.Substring(0, 2) = "OK" Then
                             isseriportopen = True
                             Return True
                         End If
@@ -997,9 +997,9 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Array.Resize(bytes, pt + rsize)
                 buf.CopyTo(bytes, pt)
             End While
-            Dim cv As String = ConvertBytetoString(bytes)
-            Dim ds As Integer = 0
-            ds = 1
+            Dim cevap As String = ConvertBytetoString(bytes)
+            Dim index As Integer = 0
+            index = 1
         End If
 
     End Sub
@@ -1012,7 +1012,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Dim ln As Integer = yazi.Length
                 sp.Write(yazi)
                 Thread.Sleep(200)
-                Dim stis As String = sp.ReadExisting
+                Dim cevap As String = sp.ReadExisting
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
             Else
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True))
@@ -1053,7 +1053,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 ' and not checked.
                 sp.Write("KUR1:" + yazi + "#" + vbCrLf)
                 Thread.Sleep(200)
-                Dim stis As String = sp.ReadExisting
+                Dim cevap As String = sp.ReadExisting
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now))
             Else
                 RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True))
@@ -1071,8 +1071,8 @@ Public Class velrerix_lim_2015_1_Samandirali
             If SeriPortAc() = True Then
                 Thread.Sleep(1000)
 
-                Dim bekleme As Integer = 0
-                bekleme = 3000
+                Dim minread As Integer = 0
+                minread = 3000
 
                 Dim uzunluk As Integer = 0
                 ' The serial path always requests "BASL:1", whatever otokayitsiklik is. Reading
@@ -1103,65 +1103,65 @@ Public Class velrerix_lim_2015_1_Samandirali
                 End While
                 ' An empty reply leaves bytes as Nothing, and the conversion throws into the outer
                 ' catch.
-                Dim cv As String = ConvertBytetoString(bytes)
-                Dim ds As String = ""
-                Dim drbl As Integer = cv.IndexOf("-DATA-")
-                ' Without the marker, ds stays empty and rawbytes keeps its previous content.
-                If drbl <> -1 Then
-                    Array.Resize(rawbytes, bytes.Length - (drbl + 6))
-                    Array.Copy(bytes, drbl + 6, rawbytes, 0, rawbytes.Length)
-                    ds = cv.Substring(0, drbl)
+                Dim cevap As String = ConvertBytetoString(bytes)
+                Dim baslik As String = ""
+                Dim index As Integer = cevap.IndexOf("-DATA-")
+                ' Without the marker, baslik stays empty and rawbytes keeps its previous content.
+                If index <> -1 Then
+                    Array.Resize(rawbytes, bytes.Length - (index + 6))
+                    Array.Copy(bytes, index + 6, rawbytes, 0, rawbytes.Length)
+                    baslik = cevap.Substring(0, index)
                 End If
-                Dim satis() As String = ds.Split("-")
-                pemliminfo.StationNo = cv.Substring(0, 10).Trim
-                pemliminfo.StationName = cv.Substring(11, 10).Trim
-                pemliminfo.WaterName = cv.Substring(22, 10).Trim
-                pemliminfo.Bolge = cv.Substring(33, 10).Trim
-                pemliminfo.Apn = cv.Substring(44, 10).Trim
-                pemliminfo.TelNo = cv.Substring(55, 10).Trim
-                pemliminfo.TelNo2 = cv.Substring(66, 10).Trim
-                Dim str As String = cv.Substring(77, 10).Trim
-                Dim zaman() As String = cv.Substring(88, 8).Split(":")
+                Dim degerler() As String = baslik.Split("-")
+                pemliminfo.StationNo = cevap.Substring(0, 10).Trim
+                pemliminfo.StationName = cevap.Substring(11, 10).Trim
+                pemliminfo.WaterName = cevap.Substring(22, 10).Trim
+                pemliminfo.Bolge = cevap.Substring(33, 10).Trim
+                pemliminfo.Apn = cevap.Substring(44, 10).Trim
+                pemliminfo.TelNo = cevap.Substring(55, 10).Trim
+                pemliminfo.TelNo2 = cevap.Substring(66, 10).Trim
+                Dim str As String = cevap.Substring(77, 10).Trim
+                Dim zaman() As String = cevap.Substring(88, 8).Split(":")
                 Try
                     Try
                         pemliminfo.LimDate = New DateTime(str.Split("/")(2), str.Split("/")(1), str.Split("/")(0), zaman(0), zaman(1), zaman(2))
                     Catch ex As Exception
                         pemliminfo.LimDate = New DateTime(1, 1, 1, zaman(0), zaman(1), zaman(2))
-                        genel.errlogadd("Rs232 datasi : ###" + ds + "### hata : " + ex.ToString)
+                        genel.errlogadd("Rs232 datasi : ###" + baslik + "### hata : " + ex.ToString)
                     End Try
                     ' The serial reply is parsed by fixed column from 97 onward instead of by
                     ' splitting on "-".
-                    pemliminfo.SuSicakligi = cv.Substring(97, 2)
-                    pemliminfo.HavaSicakligi = cv.Substring(100, 2)
-                    pemliminfo.Aku = cv.Substring(103, 3)
-                    pemliminfo.Smsgondermezamani = cv.Substring(107, 2)
+                    pemliminfo.SuSicakligi = cevap.Substring(97, 2)
+                    pemliminfo.HavaSicakligi = cevap.Substring(100, 2)
+                    pemliminfo.Aku = cevap.Substring(103, 3)
+                    pemliminfo.Smsgondermezamani = cevap.Substring(107, 2)
 
-                    Dim bu As String = cv.Substring(111, 5)
+                    Dim eselstr As String = cevap.Substring(111, 5)
                     ' With a "-" at column 111 the five characters after it are read; the last is the
                     ' field's own trailing "-", which the conversion takes as the sign.
-                    If cv.Substring(111, 1) = "-" Then
-                        pemliminfo.Esel = CSng(cv.Substring(112, 5))
+                    If cevap.Substring(111, 1) = "-" Then
+                        pemliminfo.Esel = CSng(cevap.Substring(112, 5))
                     Else
-                        pemliminfo.Esel = CSng(cv.Substring(111, 5))
+                        pemliminfo.Esel = CSng(cevap.Substring(111, 5))
                     End If
                     ' Dashes are removed before conversion, and an empty field leaves the previous
                     ' value in place.
-                    If cv.Substring(117, 6).Replace("-", "").Trim <> "" Then
-                        pemliminfo.Kot = CSng(cv.Substring(117, 6).Replace("-", "").Trim)
+                    If cevap.Substring(117, 6).Replace("-", "").Trim <> "" Then
+                        pemliminfo.Kot = CSng(cevap.Substring(117, 6).Replace("-", "").Trim)
                     End If
-                    If cv.Substring(124, 6).Replace("-", "").Trim <> "" Then
-                        pemliminfo.AlarmLevelMax = CDbl(cv.Substring(124, 6).Replace("-", "").Trim)
+                    If cevap.Substring(124, 6).Replace("-", "").Trim <> "" Then
+                        pemliminfo.AlarmLevelMax = CDbl(cevap.Substring(124, 6).Replace("-", "").Trim)
                     End If
-                    If cv.Substring(131, 6).Replace("-", "").Trim <> "" Then
-                        pemliminfo.AlarmLevelMin = CDbl(cv.Substring(131, 6).Replace("-", "").Trim)
+                    If cevap.Substring(131, 6).Replace("-", "").Trim <> "" Then
+                        pemliminfo.AlarmLevelMin = CDbl(cevap.Substring(131, 6).Replace("-", "").Trim)
                     End If
-                    If cv.Substring(138, 10).Replace("-", "").Trim <> "" Then
-                        pemliminfo.SerialNo = cv.Substring(138, 10).Replace(" ", "").Trim
+                    If cevap.Substring(138, 10).Replace("-", "").Trim <> "" Then
+                        pemliminfo.SerialNo = cevap.Substring(138, 10).Replace(" ", "").Trim
                     End If
                     pemliminfo.Level = (pemliminfo.Esel + pemliminfo.Kot) / 100.0!
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now))
                 Catch ex As Exception
-                    genel.errlogadd("Serial Port Lim 2015 datasi : ###" + ds + "### hata : " + ex.ToString)
+                    genel.errlogadd("Serial Port Lim 2015 datasi : ###" + baslik + "### hata : " + ex.ToString)
                     RaiseEvent EventLimnigrafBilgileriniAlindi(Me, New EventTipi(Now, True))
                 End Try
             Else
@@ -1184,9 +1184,9 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Dim bytes() As Byte = Nothing
                 Thread.Sleep(2000)
 
-                ' harfsay counts every read timeout in the whole transfer, not only consecutive
+                ' tmsayisi counts every read timeout in the whole transfer, not only consecutive
                 ' ones. The loop ends after the third.
-                Dim harfsay As Integer = 0
+                Dim tmsayisi As Integer = 0
                 While True
                     Dim buf(8192) As Byte
                     Dim rsize As Integer = 0
@@ -1194,10 +1194,10 @@ Public Class velrerix_lim_2015_1_Samandirali
                         rsize = sp.Read(buf, 0, buf.Length)
                     Catch ex As Exception
                         rsize = 0
-                        harfsay += 1
+                        tmsayisi += 1
                     End Try
                     If rsize = 0 Then
-                        If harfsay > 2 Then Exit While
+                        If tmsayisi > 2 Then Exit While
                     Else
                         Dim pt As Integer
                         If bytes Is Nothing Then
@@ -1215,9 +1215,9 @@ Public Class velrerix_lim_2015_1_Samandirali
 
 
                 End While
-                Dim lm As String = ConvertBytetoString(bytes)
+                Dim cevap As String = ConvertBytetoString(bytes)
 
-                files = lm
+                files = cevap
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now))
             Else
                 RaiseEvent EventLimnigrafFiles(Me, New EventTipi(Now, True))
@@ -1237,27 +1237,27 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Dim bytes() As Byte
                 Dim uzunluk As Integer
 
-                Dim bekleme As Integer = 0
+                Dim minread As Integer = 0
                 Dim deger As String = ""
                 Select Case sagimdk
                     Case "1"
                         deger = "1"
-                        bekleme = 2880
+                        minread = 2880
                     Case "5"
                         deger = "2"
-                        bekleme = 590
+                        minread = 590
                     Case "10"
                         deger = "3"
-                        bekleme = 300
+                        minread = 300
                     Case "15"
                         deger = "4"
-                        bekleme = 210
+                        minread = 210
                     Case "30"
                         deger = "5"
-                        bekleme = 116
+                        minread = 116
                     Case "60"
                         deger = "6"
-                        bekleme = 40
+                        minread = 40
                 End Select
                 Dim dt() As Byte
                 If deger = "1" Then
@@ -1269,7 +1269,7 @@ Public Class velrerix_lim_2015_1_Samandirali
 
                 sp.Write(dt, 0, dt.Count)
                 uzunluk = 0
-                Dim harfsay As Integer = 0
+                Dim tmsayisi As Integer = 0
                 bytes = Nothing
                 Thread.Sleep(200)
                 While True
@@ -1280,14 +1280,14 @@ Public Class velrerix_lim_2015_1_Samandirali
                         rsize = sp.Read(buf, 0, buf.Length)
                     Catch ex As Exception
                         rsize = 0
-                        harfsay += 1
+                        tmsayisi += 1
                     End Try
 
 
                     If rsize = 0 Then
                         ' Here the loop ends after the fourth read timeout. The reply uses the
                         ' same 25-byte header layout as the network download.
-                        If harfsay > 3 Then Exit While
+                        If tmsayisi > 3 Then Exit While
                     Else
                         Dim pt As Integer
                         If bytes Is Nothing Then
@@ -1308,14 +1308,14 @@ Public Class velrerix_lim_2015_1_Samandirali
                     ss.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
                     RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, ss.basbilgiler))
                 End If
-                Dim nby(bytes.Length - 27) As Byte
+                Dim sagimbytes(bytes.Length - 27) As Byte
                 ss.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
-                Array.Copy(bytes, 26, nby, 0, nby.Length)
-                Dim sst As String = System.Text.Encoding.ASCII.GetString(nby, 0, Math.Min(25, nby.Length))
+                Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
+                Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
-                Dim lm As String = ConvertBytetoString(bytes)
+                Dim cevap As String = ConvertBytetoString(bytes)
 
-                ss.bytes = nby
+                ss.bytes = sagimbytes
                 ss.bassat = sagimbassaat
                 ss.bitsat = sagimbitsaat
                 ss.dk = sagimdk
