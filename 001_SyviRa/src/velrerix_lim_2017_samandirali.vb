@@ -732,30 +732,30 @@ Public Class velrerix_lim_2017_samandirali
 
 
                 System.Threading.Thread.Sleep(2000)
-                Dim timeout As Integer = 0
+                Dim byte_count_to_read As Integer = 0
                 Dim perstr As String = ""
-                ' sagimdk is in minutes. timeout holds a byte count that ends the read, not a
-                ' time. An unlisted value sends "SAG:" with no code and stops after the first
+                ' sagimdk is in minutes. byte_count_to_read is the byte count that ends the read.
+                ' An unlisted value sends "SAG:" with no code and stops after the first
                 ' chunk.
                 Select Case sagimdk
                     Case "1"
                         perstr = "1"
-                        timeout = 2880
+                        byte_count_to_read = 2880
                     Case "5"
                         perstr = "2"
-                        timeout = 590
+                        byte_count_to_read = 590
                     Case "10"
                         perstr = "3"
-                        timeout = 300
+                        byte_count_to_read = 300
                     Case "15"
                         perstr = "4"
-                        timeout = 210
+                        byte_count_to_read = 210
                     Case "30"
                         perstr = "5"
-                        timeout = 116
+                        byte_count_to_read = 116
                     Case "60"
                         perstr = "6"
-                        timeout = 40
+                        byte_count_to_read = 40
                 End Select
 
                 Dim sgm_buf As Byte()
@@ -789,7 +789,7 @@ Public Class velrerix_lim_2017_samandirali
                     Array.Resize(rbuffer, rc)
                     Array.Resize(totalbytes, prevLength + rc)
                     rbuffer.CopyTo(totalbytes, prevLength)
-                    If timeout <= totalbytes.Length Then Exit While
+                    If byte_count_to_read <= totalbytes.Length Then Exit While
 
 
                 End While
@@ -1231,27 +1231,27 @@ Public Class velrerix_lim_2017_samandirali
                 'One additional timer for the acutal transmission ON
                 System.Threading.Thread.Sleep(1000)
 
-                Dim timeout As Integer = 0
+                Dim byte_count_to_read As Integer = 0
                 Dim perstr As String = ""
                 Select Case sagimdk
                     Case "1"
                         perstr = "1"
-                        timeout = 2880
+                        byte_count_to_read = 2880
                     Case "5"
                         perstr = "2"
-                        timeout = 590
+                        byte_count_to_read = 590
                     Case "10"
                         perstr = "3"
-                        timeout = 300
+                        byte_count_to_read = 300
                     Case "15"
                         perstr = "4"
-                        timeout = 210
+                        byte_count_to_read = 210
                     Case "30"
                         perstr = "5"
-                        timeout = 116
+                        byte_count_to_read = 116
                     Case "60"
                         perstr = "6"
-                        timeout = 40
+                        byte_count_to_read = 40
                 End Select
                 Dim sgm_buf As Byte()
                 If perstr = "1" Then
