@@ -80,8 +80,8 @@ Public Class velrerix_lim_2014_2
     ''' </summary>
     Private Function ConvertBytetoString(ByVal dt() As Byte) As String
         Dim tempstr As String = ""
-        For i3 As Integer = 0 To dt.Length - 1
-            tempstr += Convert.ToChar(dt(i3))
+        For i As Integer = 0 To dt.Length - 1
+            tempstr += Convert.ToChar(dt(i))
         Next
         Return tempstr
     End Function
@@ -200,7 +200,7 @@ Public Class velrerix_lim_2014_2
                 str += yaziolustur(pemliminfo.Smsgondermezamani, "0", True, pemliminfo.RecordInterval)
                 ' The frame closes with the fixed tail "0000#".
                 str += "0000#"
-                Dim counthour As Integer = str.Length
+                Dim uzunluk As Integer = str.Length
                 ' In VB, "\n" is two characters, a backslash and an n, not a line feed.
                 Dim bytedata() As Byte = System.Text.Encoding.ASCII.GetBytes("KUR1:" & str & "\n")
                 Dim dc(1024) As Byte
@@ -334,22 +334,22 @@ Public Class velrerix_lim_2014_2
                     denemesayisi -= 1
                     RaiseEvent EventLimnigrafYaniSagimBitti(Me, ev)
                 Else
-                    Dim ev15 As New SagimEventTipi(Now, False)
+                    Dim ev As New SagimEventTipi(Now, False)
                     If dc.Length < 25 Then
-                        ev15.basbilgiler = System.Text.Encoding.ASCII.GetString(dc)
-                        RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, ev15.basbilgiler))
+                        ev.basbilgiler = System.Text.Encoding.ASCII.GetString(dc)
+                        RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, ev.basbilgiler))
                     End If
                     ' Holds dc.Length - 26 bytes, which is everything after the 25-byte header and
                     ' the byte at index 25. A 100-byte reply gives 74 bytes, copied from indexes
                     ' 26 to 99.
                     Dim bytedata2(dc.Length - 27) As Byte
-                    ev15.basbilgiler = System.Text.Encoding.ASCII.GetString(dc, 0, 25)
+                    ev.basbilgiler = System.Text.Encoding.ASCII.GetString(dc, 0, 25)
                     Array.Copy(dc, 26, bytedata2, 0, bytedata2.Length)
                     Dim str As String = System.Text.Encoding.ASCII.GetString(bytedata2, 0, Math.Min(25, bytedata2.Length))
                     Dim str2 As String = ConvertBytetoString(dc)
-                    ev15.bytes = bytedata2 : ev15.bassat = sagimbassaat : ev15.bitsat = sagimbitsaat : ev15.dk = sagimdk : ev15.ds = sagimds : ev15.tar = tar
+                    ev.bytes = bytedata2 : ev.bassat = sagimbassaat : ev.bitsat = sagimbitsaat : ev.dk = sagimdk : ev.ds = sagimds : ev.tar = tar
                     denemesayisi -= 1
-                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, ev15)
+                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, ev)
                 End If
             Else
                 RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True))
