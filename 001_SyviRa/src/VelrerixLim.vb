@@ -635,11 +635,11 @@ Partial Public Class VelrerixLim
                     dataString = dataString.Substring(4)
                     Dim loglength As Integer = dataString.Length
                     Dim tempstring As String = Chr(254) + "KUR" + rawdata + "son" + vbCr + vbLf
-                    Dim krutun() As Byte = System.Text.Encoding.GetEncoding(28591).GetBytes(tempstring)
+                    Dim kurbytes() As Byte = System.Text.Encoding.GetEncoding(28591).GetBytes(tempstring)
                     ' Byte 0 is forced to 254 because Chr(254) follows the machine's ANSI code page
                     ' and might not be the Latin-1 character 254.
-                    krutun(0) = 254
-                    mystream.Write(krutun, 0, krutun.Length)
+                    kurbytes(0) = 254
+                    mystream.Write(kurbytes, 0, kurbytes.Length)
                     RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, False, ""))
                 Else
                     RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))

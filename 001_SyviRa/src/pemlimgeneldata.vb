@@ -544,14 +544,14 @@ Partial Public Class pemlimgeneldata
             ' Dimension 2048 gives 2049 bytes, and the result of one Receive is taken as the whole
             ' reply.
             Dim serverdata(2048) As Byte
-            Dim z As Integer = 0
-            z = s_soc.Receive(serverdata)
+            Dim incomingcount As Integer = 0
+            incomingcount = s_soc.Receive(serverdata)
             ' Trims to the bytes actually read; a read of 0 leaves an empty string, and the
             ' Substring below then throws into the catch.
-            Array.Resize(serverdata, z)
+            Array.Resize(serverdata, incomingcount)
             s_soc.Close()
             Dim str As String = ConvertBytetoString(serverdata)
-            Dim umut As Integer = str.Length
+            Dim yanituzunlugu As Integer = str.Length
 
             ' The reply must start with "BASI"; the rest becomes the record only if it has at
             ' least 254 characters.
@@ -590,13 +590,13 @@ Partial Public Class pemlimgeneldata
 
             s_soc.Connect(ipadress, port)
             Dim serverdata(2048) As Byte
-            Dim z As Integer = 0
-            z = s_soc.Receive(serverdata)
-            Array.Resize(serverdata, z)
+            Dim incomingcount As Integer = 0
+            incomingcount = s_soc.Receive(serverdata)
+            Array.Resize(serverdata, incomingcount)
             Dim str As String = ConvertBytetoString(serverdata)
 
 
-            Dim umut As Integer = str.Length
+            Dim yanituzunlugu As Integer = str.Length
             If str.Substring(0, 4) = "BASI" Then
                 Dim uzunluk As Integer = rawdata.Length
                 Dim str2 As String = Convert.ToChar(CByte(254)) & "KUR" & rawdata & "son" & Convert.ToChar(CByte(13)) & Convert.ToChar(CByte(10))
@@ -610,8 +610,8 @@ Partial Public Class pemlimgeneldata
                     Dim ok(2048) As Byte
 
 
-                    z = s_soc.Receive(ok)
-                    Array.Resize(ok, z)
+                    incomingcount = s_soc.Receive(ok)
+                    Array.Resize(ok, incomingcount)
                     str = ConvertBytetoString(ok)
                     Dim spl() As String = str.Split(":")
                     ' Only a reply whose text before the first colon is exactly "Okey" counts as
@@ -651,7 +651,7 @@ Partial Public Class pemlimgeneldata
                 Dim ServerData(myclient.ReceiveBufferSize) As Byte
                 mystream.Read(ServerData, 0, CInt(myclient.ReceiveBufferSize))
                 Dim ServerResponse As String = System.Text.Encoding.Default.GetString(ServerData, 0, ServerData.Length - 1)
-                Dim umut As Integer = ServerResponse.Length
+                Dim yanituzunlugu As Integer = ServerResponse.Length
                 If ServerResponse.Substring(0, 4) = "BASI" Then            ' bağlantı başarılı
                     ServerResponse = ServerResponse.Substring(4)
                     Dim uzunluk As Integer = ServerResponse.Length
