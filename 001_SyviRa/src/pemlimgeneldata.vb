@@ -245,8 +245,7 @@ Partial Public Class pemlimgeneldata
                 Dim _saat As Integer = Convert.ToByte(rawdata.Substring(2, 1)(0))
                 Dim _dakika As Integer = Convert.ToByte(rawdata.Substring(1, 1)(0))
                 Dim _saniye As Integer = Convert.ToByte(rawdata.Substring(0, 1)(0))
-                Dim d As New DateTime(_yil, _ay, _gun, _saat, _dakika, _saniye)
-                Return d
+                Return New DateTime(_yil, _ay, _gun, _saat, _dakika, _saniye)
             Catch ex As Exception
                 Return DateTime.MinValue
             End Try
@@ -276,9 +275,7 @@ Partial Public Class pemlimgeneldata
             ' Mid counts from 1, so these are string indexes 251 and 252.
             Dim _degeri1 As Integer = Convert.ToByte(Mid(rawdata, 252, 1)(0))
             Dim _degeri2 As Integer = Convert.ToByte(Mid(rawdata, 253, 1)(0))
-            Dim d As New levelType(Nothing, ((_degeri1 * 256) + _degeri2) / 10)
-
-            Return d
+            Return New levelType(Nothing, ((_degeri1 * 256) + _degeri2) / 10)
         End Get
         Set(value As levelType)
             ' value is a copy of the structure, so scaling it does not change the caller's
@@ -297,9 +294,7 @@ Partial Public Class pemlimgeneldata
             ' Mid counts from 1, so these read string indexes 253 and 254.
             Dim _degeri1 As Integer = Convert.ToByte(Mid(rawdata, 254, 1)(0))
             Dim _degeri2 As Integer = Convert.ToByte(Mid(rawdata, 255, 1)(0))
-            Dim d As New levelType(Nothing, ((_degeri1 * 256) + _degeri2) / 10)
-
-            Return d
+            Return New levelType(Nothing, ((_degeri1 * 256) + _degeri2) / 10)
         End Get
         Set(value As levelType)
             value.value = value.value * 10
@@ -402,9 +397,8 @@ Partial Public Class pemlimgeneldata
     ''' </summary>
     Public Property RecordInterval As Integer
         Get
-            Dim _degeri1 As Integer = Convert.ToByte(rawdata.Substring(7, 1)(0))
+            Return Convert.ToByte(rawdata.Substring(7, 1)(0))
 
-            Return _degeri1
         End Get
         Set(value As Integer)
             degerdegis(rawdata, 7, 1, Convert.ToChar(CByte(value)))
@@ -417,8 +411,7 @@ Partial Public Class pemlimgeneldata
     Public ReadOnly Property sagimbas As Integer
         Get
 
-            Dim _degeri1 As Integer = Convert.ToByte(rawdata.Substring(43, 1)(0))
-            Return (_degeri1)
+            Return Convert.ToByte(rawdata.Substring(43, 1)(0))
         End Get
 
     End Property
@@ -439,8 +432,7 @@ Partial Public Class pemlimgeneldata
     Public ReadOnly Property sagimtam As Integer
 
         Get
-            Dim _degeri1 As Integer = Convert.ToByte(rawdata.Substring(45, 1)(0))
-            Return (_degeri1)
+            Return Convert.ToByte(rawdata.Substring(45, 1)(0))
         End Get
 
     End Property
@@ -649,7 +641,7 @@ Partial Public Class pemlimgeneldata
 
 
                 Dim ServerData(myclient.ReceiveBufferSize) As Byte
-                mystream.Read(ServerData, 0, CInt(myclient.ReceiveBufferSize))
+                mystream.Read(ServerData, 0, myclient.ReceiveBufferSize)
                 Dim ServerResponse As String = System.Text.Encoding.Default.GetString(ServerData, 0, ServerData.Length - 1)
                 Dim yanituzunlugu As Integer = ServerResponse.Length
                 If ServerResponse.Substring(0, 4) = "BASI" Then            ' bağlantı başarılı

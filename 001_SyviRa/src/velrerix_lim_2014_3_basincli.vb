@@ -975,7 +975,7 @@ Public Class velrerix_lim_2014_3_basincli
                 sp = New IO.Ports.SerialPort
 
                 sp.PortName = ipdata.SerialPortName
-                sp.BaudRate = Convert.ToInt32(9600)
+                sp.BaudRate = 9600
                 sp.Handshake = IO.Ports.Handshake.None
                 sp.Parity = IO.Ports.Parity.None
                 sp.DataBits = 8

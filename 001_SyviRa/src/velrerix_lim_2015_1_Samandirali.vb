@@ -932,7 +932,7 @@ Public Class velrerix_lim_2015_1_Samandirali
             Try
                 sp = New SerialPort
                 sp.PortName = ipdata.SerialPortName
-                sp.BaudRate = Convert.ToInt32(9600)
+                sp.BaudRate = 9600
                 sp.Handshake = Handshake.None
                 sp.Parity = Parity.None
                 sp.DataBits = 8

@@ -314,8 +314,7 @@ Public Class velrerix_lim_2017_samandirali
                 ' LF.
                 Dim strrx As String = "KUR5:" + yaziolustur(serialno, "0", True, "0", 10) + yaziolustur(baudh, "0", True, "0", 9) + "010014720561000120000          #" & vbNewLine
                 Dim buflen As Integer = strrx.Length
-                Dim yazi As String = strrx
-                Dim yazi_bytes As Byte() = System.Text.Encoding.ASCII.GetBytes(yazi)
+                Dim yazi_bytes As Byte() = System.Text.Encoding.ASCII.GetBytes(strrx)
                 Dim rbuffer(1024) As Byte
 
                 Dim rc As Integer = 0
@@ -873,7 +872,7 @@ Public Class velrerix_lim_2017_samandirali
             Try
                 sp = New SerialPort
                 sp.PortName = ipdata.SerialPortName
-                sp.BaudRate = Convert.ToInt32(9600)
+                sp.BaudRate = 9600
                 sp.Handshake = Handshake.None
                 sp.Parity = Parity.None
                 sp.DataBits = 8
@@ -959,9 +958,8 @@ Public Class velrerix_lim_2017_samandirali
 
                 Dim strrx As String = "KUR5:" & yaziolustur(serialno, "0", True, "0", 10) & yaziolustur(baudh, "0", True, "0", 9) & "010014720561000120000          #" & vbNewLine
                 Dim buflen As Integer = strrx.Length
-                Dim yazi As String = strrx
 
-                sp.Write(yazi)
+                sp.Write(strrx)
                 System.Threading.Thread.Sleep(200)
                 Dim str As String = sp.ReadExisting()
 
@@ -1003,9 +1001,8 @@ Public Class velrerix_lim_2017_samandirali
                 yaz += "    "
                 Dim strrx As String = "KUR1:" & yaz & "#" & vbNewLine
                 Dim buflen As Integer = strrx.Length
-                Dim yazi As String = strrx
 
-                sp.Write(yazi)
+                sp.Write(strrx)
                 System.Threading.Thread.Sleep(200)
                 Dim str As String = sp.ReadExisting()
 
