@@ -255,7 +255,7 @@ Public Class velrerix_lim_2017_samandirali
                 ' listing is therefore complete only when the device goes silent. The timeout
                 ' stays on the socket for later calls.
                 tcpsocket.ReceiveTimeout = 12000
-                While rc <> 0 Or rc = 0
+                While True
                     Dim prevLength As Integer
                     Try
                         rc = tcpsocket.Receive(rbuffer, rbuffer.Length, SocketFlags.None)
@@ -529,7 +529,7 @@ Public Class velrerix_lim_2017_samandirali
 
                 denemesayisi = denemesayisi + 1
                 Dim totalbytes As Byte() = Nothing
-                While rc <> 0 Or rc = 0
+                While True
                     Dim prevLength As Integer
                     rc = tcpsocket.Receive(rbuffer, rbuffer.Length, SocketFlags.None)
                     If rc <= 0 Then Exit While
@@ -775,7 +775,7 @@ Public Class velrerix_lim_2017_samandirali
 
                 denemesayisi = denemesayisi + 1
                 Dim totalbytes As Byte() = Nothing
-                While rc <> 0 Or rc = 0
+                While True
                     Dim prevLength As Integer
                     rc = tcpsocket.Receive(rbuffer, rbuffer.Length, SocketFlags.None)
                     If rc <= 0 Then Exit While
