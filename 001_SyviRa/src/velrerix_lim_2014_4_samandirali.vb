@@ -78,15 +78,15 @@ Public Class velrerix_lim_2014_4_samandirali
         ' An empty ds sends nothing to the device. The event fires at once with "nop" and the
         ' rawbytes kept from the last Lim_Bilgileri_Al.
         If ds = "" Then
-            Dim bb As New SagimEventTipi(Now, False, "", Nothing)
-            bb.basbilgiler = "nop"
-            bb.bytes = Me.rawbytes
-            bb.bassat = bsaat
-            bb.bitsat = bitsaat
-            bb.dk = dk
-            bb.ds = ds
-            bb.tar = _tar
-            RaiseEvent EventLimnigrafYaniSagimBitti2(Me, bb)
+            Dim sagimevent As New SagimEventTipi(Now, False, "", Nothing)
+            sagimevent.basbilgiler = "nop"
+            sagimevent.bytes = Me.rawbytes
+            sagimevent.bassat = bsaat
+            sagimevent.bitsat = bitsaat
+            sagimevent.dk = dk
+            sagimevent.ds = ds
+            sagimevent.tar = _tar
+            RaiseEvent EventLimnigrafYaniSagimBitti2(Me, sagimevent)
         Else
             Me.sagimds = ds
             Me.sagimbassaat = bsaat
@@ -489,23 +489,23 @@ Public Class velrerix_lim_2014_4_samandirali
 
                 ' With an empty ds the whole reply is passed on unsplit.
                 If Me.sagimds = "" Then
-                    Dim sc As New SagimEventTipi(Now, False, "", Nothing)
+                    Dim sagimevent As New SagimEventTipi(Now, False, "", Nothing)
 
 
-                    sc.basbilgiler = ConvertBytetoString(bytes)
-                    sc.bytes = bytes
-                    sc.bassat = Me.sagimbassaat
-                    sc.bitsat = Me.sagimbitsaat
-                    sc.dk = Me.sagimdk
-                    sc.ds = Me.sagimds
-                    sc.tar = Me.tar
+                    sagimevent.basbilgiler = ConvertBytetoString(bytes)
+                    sagimevent.bytes = bytes
+                    sagimevent.bassat = Me.sagimbassaat
+                    sagimevent.bitsat = Me.sagimbitsaat
+                    sagimevent.dk = Me.sagimdk
+                    sagimevent.ds = Me.sagimds
+                    sagimevent.tar = Me.tar
                     denemesayisi -= 1
-                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, sc)
+                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, sagimevent)
                 Else
-                    Dim sc As New SagimEventTipi(Now, False, "", Nothing)
+                    Dim sagimevent As New SagimEventTipi(Now, False, "", Nothing)
                     If bytes.Length < 25 Then
-                        sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
-                        RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, sc.basbilgiler, Nothing))
+                        sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
+                        RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, sagimevent.basbilgiler, Nothing))
 
                     End If
 
@@ -513,19 +513,19 @@ Public Class velrerix_lim_2014_4_samandirali
                     ' payload starts at byte 26. For example, a 100-byte reply gives a 74-byte
                     ' payload.
                     Dim sagimbytes(bytes.Length - 26 - 1) As Byte
-                    sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
+                    sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                     Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
                     Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                     Dim s As String = ConvertBytetoString(bytes)
-                    sc.bytes = sagimbytes
-                    sc.bassat = Me.sagimbassaat
-                    sc.bitsat = Me.sagimbitsaat
-                    sc.dk = Me.sagimdk
-                    sc.ds = Me.sagimds
-                    sc.tar = Me.tar
+                    sagimevent.bytes = sagimbytes
+                    sagimevent.bassat = Me.sagimbassaat
+                    sagimevent.bitsat = Me.sagimbitsaat
+                    sagimevent.dk = Me.sagimdk
+                    sagimevent.ds = Me.sagimds
+                    sagimevent.tar = Me.tar
                     denemesayisi -= 1
-                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, sc)
+                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, sagimevent)
                 End If
             Else
                 RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, "", Nothing))
@@ -619,27 +619,27 @@ Public Class velrerix_lim_2014_4_samandirali
 
                 Loop Until minread <= gelenbytes.Length
                 bytes = gelenbytes
-                Dim sc As New SagimEventTipi(Now, False, "", Nothing)
+                Dim sagimevent As New SagimEventTipi(Now, False, "", Nothing)
                 If bytes.Length < 25 Then
-                    sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
-                    RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, sc.basbilgiler, Nothing))
+                    sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
+                    RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, sagimevent.basbilgiler, Nothing))
 
                 End If
 
                 Dim sagimbytes(bytes.Length - 26 - 1) As Byte
-                sc.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
+                sagimevent.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                 Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
                 Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                 Dim s As String = ConvertBytetoString(bytes)
-                sc.bytes = sagimbytes
-                sc.bassat = Me.sagimbassaat
-                sc.bitsat = Me.sagimbitsaat
-                sc.dk = Me.sagimdk
-                sc.ds = Me.sagimds
-                sc.tar = Me.tar
+                sagimevent.bytes = sagimbytes
+                sagimevent.bassat = Me.sagimbassaat
+                sagimevent.bitsat = Me.sagimbitsaat
+                sagimevent.dk = Me.sagimdk
+                sagimevent.ds = Me.sagimds
+                sagimevent.tar = Me.tar
                 denemesayisi -= 1
-                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, sc)
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, sagimevent)
             Else
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, "", Nothing))
             End If

@@ -86,15 +86,15 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
         ' with basbilgiler "nop" and the rawbytes kept from the last Lim_Bilgileri_Al reply that
         ' held a -DATA- block, or Nothing if there was none yet.
         If ds = "" Then
-            Dim ss As SagimEventTipi = New SagimEventTipi(Now, False, "", Nothing)
-            ss.basbilgiler = "nop"
-            ss.bytes = rawbytes
-            ss.bassat = bsaat
-            ss.bitsat = bitsaat
-            ss.dk = dk
-            ss.ds = ds
-            ss.tar = _tar
-            RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ss)
+            Dim sagimevent As SagimEventTipi = New SagimEventTipi(Now, False, "", Nothing)
+            sagimevent.basbilgiler = "nop"
+            sagimevent.bytes = rawbytes
+            sagimevent.bassat = bsaat
+            sagimevent.bitsat = bitsaat
+            sagimevent.dk = dk
+            sagimevent.ds = ds
+            sagimevent.tar = _tar
+            RaiseEvent EventLimnigrafYaniSagimBitti2(Me, sagimevent)
         Else
             sagimds = ds
             sagimbassaat = bsaat

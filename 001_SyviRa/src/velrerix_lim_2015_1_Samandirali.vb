@@ -734,39 +734,39 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Array.Resize(by, uzunluk)
 
                 If sagimds = "" Then
-                    Dim ss As New SagimEventTipi(Now, False)
+                    Dim ev As New SagimEventTipi(Now, False)
 
-                    ss.basbilgiler = ConvertBytetoString(by)
-                    ss.bytes = by
-                    ss.bassat = sagimbassaat
-                    ss.bitsat = sagimbitsaat
-                    ss.dk = sagimdk
-                    ss.ds = sagimds
-                    ss.tar = tar
+                    ev.basbilgiler = ConvertBytetoString(by)
+                    ev.bytes = by
+                    ev.bassat = sagimbassaat
+                    ev.bitsat = sagimbitsaat
+                    ev.dk = sagimdk
+                    ev.ds = sagimds
+                    ev.tar = tar
                     denemesayisi -= 1
-                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, ss)
+                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, ev)
                 Else
 
-                    Dim ss As New SagimEventTipi(Now, False)
+                    Dim ev As New SagimEventTipi(Now, False)
                     If by.Length < 25 Then
-                        ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by)
-                        RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, ss.basbilgiler))
+                        ev.basbilgiler = System.Text.Encoding.ASCII.GetString(by)
+                        RaiseEvent EventLimnigrafYaniSagimBitti(Me, New SagimEventTipi(Now, True, ev.basbilgiler))
                     End If
                     Dim sagimbytes(by.Length - 27) As Byte
-                    ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
+                    ev.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
                     Array.Copy(by, 26, sagimbytes, 0, sagimbytes.Length)
                     Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                     Dim cevap As String = ConvertBytetoString(by)
 
-                    ss.bytes = sagimbytes
-                    ss.bassat = sagimbassaat
-                    ss.bitsat = sagimbitsaat
-                    ss.dk = sagimdk
-                    ss.ds = sagimds
-                    ss.tar = tar
+                    ev.bytes = sagimbytes
+                    ev.bassat = sagimbassaat
+                    ev.bitsat = sagimbitsaat
+                    ev.dk = sagimdk
+                    ev.ds = sagimds
+                    ev.tar = tar
                     denemesayisi -= 1
-                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, ss)
+                    RaiseEvent EventLimnigrafYaniSagimBitti(Me, ev)
 
                 End If
             Else
@@ -863,31 +863,31 @@ Public Class velrerix_lim_2015_1_Samandirali
                 End While
                 by = bytes
 
-                Dim ss As New SagimEventTipi(Now, False)
+                Dim ev As New SagimEventTipi(Now, False)
                 ' A reply shorter than 25 bytes is reported as a failure that carries the received
                 ' text.
                 If by.Length < 25 Then
-                    ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by)
-                    RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, ss.basbilgiler))
+                    ev.basbilgiler = System.Text.Encoding.ASCII.GetString(by)
+                    RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, ev.basbilgiler))
                 End If
                 ' Reply layout: the first 25 bytes are the header text and byte 25 is skipped. sagimbytes
                 ' gets every byte from index 26 to the end, so a 100-byte reply gives a 74-byte
                 ' sagimbytes.
                 Dim sagimbytes(by.Length - 27) As Byte
-                ss.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
+                ev.basbilgiler = System.Text.Encoding.ASCII.GetString(by, 0, 25)
                 Array.Copy(by, 26, sagimbytes, 0, sagimbytes.Length)
                 Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                 Dim cevap As String = ConvertBytetoString(by)
 
-                ss.bytes = sagimbytes
-                ss.bassat = sagimbassaat
-                ss.bitsat = sagimbitsaat
-                ss.dk = sagimdk
-                ss.ds = sagimds
-                ss.tar = tar
+                ev.bytes = sagimbytes
+                ev.bassat = sagimbassaat
+                ev.bitsat = sagimbitsaat
+                ev.dk = sagimdk
+                ev.ds = sagimds
+                ev.tar = tar
                 denemesayisi -= 1
-                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ss)
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ev)
             Else
                 RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True))
             End If
@@ -1300,29 +1300,29 @@ Public Class velrerix_lim_2015_1_Samandirali
                         buf.CopyTo(bytes, pt)
                     End If
                 End While
-                Dim ss As New SagimEventTipi(Now, False)
+                Dim ev As New SagimEventTipi(Now, False)
 
 
 
                 If bytes.Length < 25 Then
-                    ss.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
-                    RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, ss.basbilgiler))
+                    ev.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes)
+                    RaiseEvent EventLimnigrafYaniSagimBitti2(Me, New SagimEventTipi(Now, True, ev.basbilgiler))
                 End If
                 Dim sagimbytes(bytes.Length - 27) As Byte
-                ss.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
+                ev.basbilgiler = System.Text.Encoding.ASCII.GetString(bytes, 0, 25)
                 Array.Copy(bytes, 26, sagimbytes, 0, sagimbytes.Length)
                 Dim onizleme As String = System.Text.Encoding.ASCII.GetString(sagimbytes, 0, Math.Min(25, sagimbytes.Length))
 
                 Dim cevap As String = ConvertBytetoString(bytes)
 
-                ss.bytes = sagimbytes
-                ss.bassat = sagimbassaat
-                ss.bitsat = sagimbitsaat
-                ss.dk = sagimdk
-                ss.ds = sagimds
-                ss.tar = tar
+                ev.bytes = sagimbytes
+                ev.bassat = sagimbassaat
+                ev.bitsat = sagimbitsaat
+                ev.dk = sagimdk
+                ev.ds = sagimds
+                ev.tar = tar
                 denemesayisi -= 1
-                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ss)
+                RaiseEvent EventLimnigrafYaniSagimBitti2(Me, ev)
 
 
             Else
