@@ -534,7 +534,7 @@ Partial Public Class VelrerixLim
             If veri0String.Substring(0, 4) = "BASI" Then
                 Dim loglength As Integer = rawdata.Length
                 ' The upload frame is byte 254, "KUR", the whole record, "son", then CR LF.
-                Dim t As String = Convert.ToChar(CByte(254)) + "KUR" + rawdata + "son" + Convert.ToChar(CByte(13)) + Convert.ToChar(CByte(10))
+                Dim t As String = Convert.ToChar(CByte(254)) + "KUR" + rawdata + "son" + vbCrLf
                 Dim b As Byte() = ConvertStringtoByte(t)
                 ' b is Nothing only when the frame string is empty.
                 If b Is Nothing Then
@@ -594,7 +594,7 @@ Partial Public Class VelrerixLim
         Try
             Dim incomingcount As Int32 = sockets.Receive(veri0)
             If ConvertBytetoString(veri0).Substring(0, 4) <> "BASI" Then Throw New Exception("BASI gelmedi.")
-            sockets.Send(ConvertStringtoByte(Convert.ToChar(CByte(254)) + "SAG" + Convert.ToChar(CByte(blokstart)) + Convert.ToChar(CByte(blokend)) + "son" + Convert.ToChar(CByte(13)) + Convert.ToChar(CByte(10))))
+            sockets.Send(ConvertStringtoByte(Convert.ToChar(CByte(254)) + "SAG" + Convert.ToChar(CByte(blokstart)) + Convert.ToChar(CByte(blokend)) + "son" + vbCrLf))
             Do
                 incomingcount = sockets.Receive(veri0)
                 gelen.AddRange(veri0.Take(incomingcount))

@@ -591,7 +591,7 @@ Partial Public Class pemlimgeneldata
             Dim yanituzunlugu As Integer = str.Length
             If str.Substring(0, 4) = "BASI" Then
                 Dim uzunluk As Integer = rawdata.Length
-                Dim str2 As String = Convert.ToChar(CByte(254)) & "KUR" & rawdata & "son" & Convert.ToChar(CByte(13)) & Convert.ToChar(CByte(10))
+                Dim str2 As String = Convert.ToChar(CByte(254)) & "KUR" & rawdata & "son" & vbCrLf
                 Dim dat() As Byte = ConvertStringtoByte(str2)
                 If dat Is Nothing Then
                     RaiseEvent EventLimnigrafKuruldu(Me, New EventTipi(Now, True, ""))

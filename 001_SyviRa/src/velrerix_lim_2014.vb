@@ -80,7 +80,7 @@ Public Class velrerix_lim_2014
             ' If connecting failed, the failure event is raised.
             If connected Then
                 Thread.Sleep(1000)
-                Dim yazibyt() As Byte = ConvertStringtoByte("DATA:" + Convert.ToChar(13) + Convert.ToChar(10))
+                Dim yazibyt() As Byte = ConvertStringtoByte("DATA:" + vbCrLf)
                 Dim data(1024) As Byte
                 Dim stringData As String
                 Dim bytesRecd As Integer = 0

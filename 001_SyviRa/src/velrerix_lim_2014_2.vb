@@ -314,7 +314,7 @@ Public Class velrerix_lim_2014_2
                 System.Threading.Thread.Sleep(1000)
                 ' Each value sits between a pair of identical tags, and the frame ends with a
                 ' space, CR and LF.
-                Dim bytedata() As Byte = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & Convert.ToChar(13) & Convert.ToChar(10))
+                Dim bytedata() As Byte = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & vbCrLf)
                 Dim dc(1024) As Byte
                 Dim renclen As Integer = 0
                 My.Application.Dispatcher.Invoke(Sub()

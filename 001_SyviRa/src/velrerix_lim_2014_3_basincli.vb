@@ -516,7 +516,7 @@ Public Class velrerix_lim_2014_3_basincli
                 Dim rc As Integer = 0
                 If yazdialdi = False Then
 
-                    bytes = ConvertStringtoByte(str & Convert.ToChar(13) & Convert.ToChar(10))
+                    bytes = ConvertStringtoByte(str & vbCrLf)
                 Else
                     bytes = ConvertStringtoByte(str)
 
@@ -746,7 +746,7 @@ Public Class velrerix_lim_2014_3_basincli
                 System.Threading.Thread.Sleep(5000)
                 ' Fields are wrapped in paired tags, such as <ds>value<ds>, and the line ends in a
                 ' space and CR LF.
-                Dim bytes() As Byte = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & Convert.ToChar(13) & Convert.ToChar(10))
+                Dim bytes() As Byte = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & vbCrLf)
 
                 Dim readbuffer() As Byte = New Byte(1024) {}
                 Dim written As Integer = 0
@@ -856,9 +856,9 @@ Public Class velrerix_lim_2014_3_basincli
                 End Select
                 If str = "1" Then
 
-                    sendbytes = ConvertStringtoByte("SAG1:1" & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    sendbytes = ConvertStringtoByte("SAG1:1" & sagimds & vbCrLf)
                 Else
-                    sendbytes = ConvertStringtoByte("SAG1:" & str & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    sendbytes = ConvertStringtoByte("SAG1:" & str & sagimds & vbCrLf)
 
                 End If
 
@@ -1391,10 +1391,10 @@ Public Class velrerix_lim_2014_3_basincli
                 End Select
                 Dim bytes() As Byte
                 If str = "1" Then
-                    bytes = ConvertStringtoByte("SAG1:1" & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    bytes = ConvertStringtoByte("SAG1:1" & sagimds & vbCrLf)
 
                 Else
-                    bytes = ConvertStringtoByte("SAG1:" & str & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    bytes = ConvertStringtoByte("SAG1:" & str & sagimds & vbCrLf)
 
                 End If
 

@@ -473,7 +473,7 @@ Public Class velrerix_lim_2014_4_samandirali
 
                 System.Threading.Thread.Sleep(1000)
                 System.Threading.Thread.Sleep(5000)
-                Dim istek As Byte() = Me.ConvertStringtoByte("SAG2:<ds>" & Me.sagimds & "<ds><ba>" & Me.sagimbassaat & "<ba><bi>" & Me.sagimbitsaat & "<bi><d>" & Me.sagimdk & "<d> " & Convert.ToChar(13) & Convert.ToChar(10))
+                Dim istek As Byte() = Me.ConvertStringtoByte("SAG2:<ds>" & Me.sagimds & "<ds><ba>" & Me.sagimbassaat & "<ba><bi>" & Me.sagimbitsaat & "<bi><d>" & Me.sagimdk & "<d> " & vbCrLf)
                 Dim bytes(1024) As Byte
                 Dim bytesRec As Integer = 0
                 My.Application.Dispatcher.Invoke(New Action(Sub()
@@ -585,10 +585,10 @@ Public Class velrerix_lim_2014_4_samandirali
                 Dim istek As Byte() = Nothing
                 If str = "1" Then
                     ' ds follows the code digit directly, and the request ends with CR LF.
-                    istek = Me.ConvertStringtoByte("SAG1:5" & Me.sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    istek = Me.ConvertStringtoByte("SAG1:5" & Me.sagimds & vbCrLf)
                     minread = 116
                 Else
-                    istek = Me.ConvertStringtoByte("SAG1:" & str & Me.sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    istek = Me.ConvertStringtoByte("SAG1:" & str & Me.sagimds & vbCrLf)
 
                 End If
                 Dim bytes(1024) As Byte

@@ -377,7 +377,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
 
                 Dim b() As Byte
                 If yazdialdi = False Then
-                    b = ConvertStringtoByte(str + Convert.ToChar(13) + Convert.ToChar(10))
+                    b = ConvertStringtoByte(str + vbCrLf)
                 Else
                     b = ConvertStringtoByte(str)
                 End If
@@ -547,7 +547,7 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
 
                 ' Period, start, end and interval are each sent between a pair of identical tags,
                 ' such as <ds>…<ds>. The request ends with a space and CR LF.
-                b = ConvertStringtoByte("SAG2:<ds>" + sagimds + "<ds><ba>" + sagimbassaat + "<ba><bi>" + sagimbitsaat + "<bi><d>" + sagimdk + "<d> " + Convert.ToChar(13) + Convert.ToChar(10))
+                b = ConvertStringtoByte("SAG2:<ds>" + sagimds + "<ds><ba>" + sagimbassaat + "<ba><bi>" + sagimbitsaat + "<bi><d>" + sagimdk + "<d> " + vbCrLf)
                 Dim rb(1024) As Byte
                 Dim rtsayisi As Integer = 0
 
@@ -666,9 +666,9 @@ Public Class velrerix_lim_2014_4_samandirali_rev1
                         minread = 40
                 End Select
                 If str = "1" Then
-                    b = ConvertStringtoByte("SAG1:1" + sagimds + Convert.ToChar(13) + Convert.ToChar(10))
+                    b = ConvertStringtoByte("SAG1:1" + sagimds + vbCrLf)
                 Else
-                    b = ConvertStringtoByte("SAG1:" + str + sagimds + Convert.ToChar(13) + Convert.ToChar(10))
+                    b = ConvertStringtoByte("SAG1:" + str + sagimds + vbCrLf)
                 End If
 
 

@@ -507,7 +507,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 ' between the two flips leaves it inverted, and the next request goes without
                 ' CRLF.
                 If yazdialdi = False Then
-                    dt = ConvertStringtoByte(yazi + Convert.ToChar(13) + Convert.ToChar(10))
+                    dt = ConvertStringtoByte(yazi + vbCrLf)
                 Else
                     dt = ConvertStringtoByte(yazi)
                 End If
@@ -721,7 +721,7 @@ Public Class velrerix_lim_2015_1_Samandirali
                 Thread.Sleep(1000)
 
                 Thread.Sleep(5000)
-                Dim dt() As Byte = ConvertStringtoByte("SAG2:<ds>" + sagimds + "<ds><ba>" + sagimbassaat + "<ba><bi>" + sagimbitsaat + "<bi><d>" + sagimdk + "<d>" + " " + Convert.ToChar(13) + Convert.ToChar(10))
+                Dim dt() As Byte = ConvertStringtoByte("SAG2:<ds>" + sagimds + "<ds><ba>" + sagimbassaat + "<ba><bi>" + sagimbitsaat + "<bi><d>" + sagimdk + "<d>" + " " + vbCrLf)
                 Dim by(1024) As Byte
                 Dim uzunluk As Integer = 0
 
@@ -827,9 +827,9 @@ Public Class velrerix_lim_2015_1_Samandirali
                 End Select
                 Dim dt() As Byte
                 If deger = "1" Then
-                    dt = ConvertStringtoByte("SAG1:1" + sagimds + Convert.ToChar(13) + Convert.ToChar(10))
+                    dt = ConvertStringtoByte("SAG1:1" + sagimds + vbCrLf)
                 Else
-                    dt = ConvertStringtoByte("SAG1:" + deger + sagimds + Convert.ToChar(13) + Convert.ToChar(10))
+                    dt = ConvertStringtoByte("SAG1:" + deger + sagimds + vbCrLf)
                 End If
 
                 Dim by(1024) As Byte
@@ -1261,9 +1261,9 @@ Public Class velrerix_lim_2015_1_Samandirali
                 End Select
                 Dim dt() As Byte
                 If deger = "1" Then
-                    dt = ConvertStringtoByte("SAG1:1" + sagimds + Convert.ToChar(13) + Convert.ToChar(10))
+                    dt = ConvertStringtoByte("SAG1:1" + sagimds + vbCrLf)
                 Else
-                    dt = ConvertStringtoByte("SAG1:" + deger + sagimds + Convert.ToChar(13) + Convert.ToChar(10))
+                    dt = ConvertStringtoByte("SAG1:" + deger + sagimds + vbCrLf)
                 End If
 
 

@@ -513,7 +513,7 @@ Public Class velrerix_lim_2017_samandirali
                 ' False after each successful call. If an exception falls between the two flips,
                 ' the next request goes out without CR LF.
                 If yazdialdi = False Then
-                    strrx = rate_str & Convert.ToChar(13) & Convert.ToChar(10)
+                    strrx = rate_str & vbCrLf
                     buf = ConvertStringtoByte(strrx)
                 Else
                     buf = ConvertStringtoByte(rate_str)
@@ -650,7 +650,7 @@ Public Class velrerix_lim_2017_samandirali
                 System.Threading.Thread.Sleep(2000)
 
 
-                Dim yazi As Byte() = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & Convert.ToChar(13) & Convert.ToChar(10))
+                Dim yazi As Byte() = ConvertStringtoByte("SAG2:<ds>" & sagimds & "<ds><ba>" & sagimbassaat & "<ba><bi>" & sagimbitsaat & "<bi><d>" & sagimdk & "<d> " & vbCrLf)
                 Dim rbuffer(1024) As Byte
                 Dim rc As Integer = 0
                 If tcpsocket.Connected = True Then
@@ -759,9 +759,9 @@ Public Class velrerix_lim_2017_samandirali
 
                 Dim sgm_buf As Byte()
                 If perstr = "1" Then
-                    sgm_buf = ConvertStringtoByte("SAG:1" & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    sgm_buf = ConvertStringtoByte("SAG:1" & sagimds & vbCrLf)
                 Else
-                    sgm_buf = ConvertStringtoByte("SAG:" & perstr & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    sgm_buf = ConvertStringtoByte("SAG:" & perstr & sagimds & vbCrLf)
                 End If
 
                 Dim rbuffer(1024) As Byte
@@ -795,7 +795,7 @@ Public Class velrerix_lim_2017_samandirali
                 rbuffer = totalbytes
                 If tcpsocket.Connected = True Then
 
-                    tcpsocket.Send(ConvertStringtoByte("NO CARRIYER" & Convert.ToChar(13) & Convert.ToChar(10)))
+                    tcpsocket.Send(ConvertStringtoByte("NO CARRIYER" & vbCrLf))
 
                 End If
                 Dim data As New SagimEventTipi(Now, False, "", Nothing)
@@ -1252,9 +1252,9 @@ Public Class velrerix_lim_2017_samandirali
                 End Select
                 Dim sgm_buf As Byte()
                 If perstr = "1" Then
-                    sgm_buf = ConvertStringtoByte("SAG1:1" & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    sgm_buf = ConvertStringtoByte("SAG1:1" & sagimds & vbCrLf)
                 Else
-                    sgm_buf = ConvertStringtoByte("SAG1:" & perstr & sagimds & Convert.ToChar(13) & Convert.ToChar(10))
+                    sgm_buf = ConvertStringtoByte("SAG1:" & perstr & sagimds & vbCrLf)
                 End If
                 sp.Write(sgm_buf, 0, sgm_buf.Count)
                 Dim currentReadLen As Integer = 0
