@@ -5,39 +5,39 @@ Imports System.Windows.Media
 Partial Public Class uc_limnigrafinfo2
     Inherits UserControl
 
-    Partial Friend Class n
+    Partial Friend Class BilgiIslemci14
 
-        Public Sub ep()
-            If Not en._Error Then
-                eo.isFirstConnected = True
-                eo.lblistasyonno.Content = eo._mpemlim14.pemliminfo.StationNo & " - " & eo._mpemlim14.ipdata.ip
-                eo.lblistasyonadi.Content = eo._mpemlim14.pemliminfo.StationName & " - " & eo._mpemlim14.pemliminfo.WaterName
-                eo.lblseviye.Content = eo._mpemlim14.pemliminfo.Level
-                eo.lbltarihsaat.Content = eo._mpemlim14.pemliminfo.LimDate.ToString()
+        Public Sub Isle()
+            If Not olay._Error Then
+                kontrol.isFirstConnected = True
+                kontrol.lblistasyonno.Content = kontrol._mpemlim14.pemliminfo.StationNo & " - " & kontrol._mpemlim14.ipdata.ip
+                kontrol.lblistasyonadi.Content = kontrol._mpemlim14.pemliminfo.StationName & " - " & kontrol._mpemlim14.pemliminfo.WaterName
+                kontrol.lblseviye.Content = kontrol._mpemlim14.pemliminfo.Level
+                kontrol.lbltarihsaat.Content = kontrol._mpemlim14.pemliminfo.LimDate.ToString()
                 If My.Settings.clientalarmseviyeaktif Then
                     Dim alarmVar As Boolean = False
                     ' The compares are strict, so a level exactly on a limit raises no alarm.
-                    If eo._mpemlim14.pemliminfo.AlarmLevelMin > eo._mpemlim14.pemliminfo.Level Then alarmVar = True
-                    If eo._mpemlim14.pemliminfo.AlarmLevelMax < eo._mpemlim14.pemliminfo.Level Then alarmVar = True
+                    If kontrol._mpemlim14.pemliminfo.AlarmLevelMin > kontrol._mpemlim14.pemliminfo.Level Then alarmVar = True
+                    If kontrol._mpemlim14.pemliminfo.AlarmLevelMax < kontrol._mpemlim14.pemliminfo.Level Then alarmVar = True
                     If alarmVar Then
-                        eo.dispatcheralarmTimer.Start()
+                        kontrol.dispatcheralarmTimer.Start()
                     Else
                         ' Back in range, the background is set fully transparent, clearing any
                         ' colour left from the alarm flash.
-                        eo.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
-                        eo.dispatcheralarmTimer.Stop()
+                        kontrol.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
+                        kontrol.dispatcheralarmTimer.Stop()
                     End If
                 End If
-                eo.lblmin.Content = "cm.   min,maks:  (" & eo._mpemlim14.pemliminfo.AlarmLevelMin & "~" & eo._mpemlim14.pemliminfo.AlarmLevelMax & ") "
-                If CBool(eo.ipdata.yenileme) Then
-                    eo.baglantitimergorevi(TimerDurumlari.LimYenilemeBaslat)
+                kontrol.lblmin.Content = "cm.   min,maks:  (" & kontrol._mpemlim14.pemliminfo.AlarmLevelMin & "~" & kontrol._mpemlim14.pemliminfo.AlarmLevelMax & ") "
+                If CBool(kontrol.ipdata.yenileme) Then
+                    kontrol.baglantitimergorevi(TimerDurumlari.LimYenilemeBaslat)
                 Else
-                    eo.baglantitimergorevi(TimerDurumlari.LimDurdur)
+                    kontrol.baglantitimergorevi(TimerDurumlari.LimDurdur)
                 End If
                 If My.Settings.serverautokayit Then
                     Try
                         If Not Directory.Exists(My.Settings.appklasoru) Then Directory.CreateDirectory(My.Settings.appklasoru)
-                        Dim dosyaYolu As String = My.Settings.appklasoru & DosyaAdiParcasi(eo._mpemlim14.pemliminfo.StationNo) & "-" & DosyaAdiParcasi(eo._mpemlim14.pemliminfo.StationName) & ".txt"
+                        Dim dosyaYolu As String = My.Settings.appklasoru & DosyaAdiParcasi(kontrol._mpemlim14.pemliminfo.StationNo) & "-" & DosyaAdiParcasi(kontrol._mpemlim14.pemliminfo.StationName) & ".txt"
                         ' The header is written only when the file is new. Later calls append data
                         ' lines only.
                         If Not File.Exists(dosyaYolu) Then
@@ -45,29 +45,29 @@ Partial Public Class uc_limnigrafinfo2
                             baslik = baslik & "Dosya: " & dosyaYolu & vbCrLf
                             baslik = baslik & "Tarih: " & Now.ToString() & vbCrLf
                             baslik = baslik & "Yazılım: Pemsantaş Hidro Server " & My.Application.Info.Version.ToString() & vbCrLf
-                            baslik = baslik & "İstasyon No: " & eo._mpemlim14.pemliminfo.StationNo & vbCrLf
-                            baslik = baslik & "İstasyon Adı: " & eo._mpemlim14.pemliminfo.StationName & vbCrLf
-                            baslik = baslik & "Suyun Adı: " & eo._mpemlim14.pemliminfo.WaterName & vbCrLf
-                            baslik = baslik & "Lim Kayit Aralik: " & eo._mpemlim14.pemliminfo.RecordInterval.ToString() & vbCrLf
+                            baslik = baslik & "İstasyon No: " & kontrol._mpemlim14.pemliminfo.StationNo & vbCrLf
+                            baslik = baslik & "İstasyon Adı: " & kontrol._mpemlim14.pemliminfo.StationName & vbCrLf
+                            baslik = baslik & "Suyun Adı: " & kontrol._mpemlim14.pemliminfo.WaterName & vbCrLf
+                            baslik = baslik & "Lim Kayit Aralik: " & kontrol._mpemlim14.pemliminfo.RecordInterval.ToString() & vbCrLf
                             baslik &= vbCrLf & "TARIH       SAAT      SEVIYE(cm)  " & vbCrLf
                             File.AppendAllText(dosyaYolu, baslik)
                         End If
-                        File.AppendAllText(dosyaYolu, genel.GetTarih(eo._mpemlim14.pemliminfo.LimDate) & "  " & eo._mpemlim14.pemliminfo.LimDate.ToLongTimeString() & "  " & eo._mpemlim14.pemliminfo.Level & vbCrLf)
+                        File.AppendAllText(dosyaYolu, genel.GetTarih(kontrol._mpemlim14.pemliminfo.LimDate) & "  " & kontrol._mpemlim14.pemliminfo.LimDate.ToLongTimeString() & "  " & kontrol._mpemlim14.pemliminfo.Level & vbCrLf)
                     Catch ex As Exception
                         ' File errors are logged and swallowed, so the status event below still
                         ' fires.
-                        genel.errlogadd("2014-1-2-3 limnigraf iletişim " & eo._mpemlim14.ipdata.ip.ToString() & "  " & eo._mpemlim14.pemliminfo.StationNo & "  " & ex.ToString())
+                        genel.errlogadd("2014-1-2-3 limnigraf iletişim " & kontrol._mpemlim14.ipdata.ip.ToString() & "  " & kontrol._mpemlim14.pemliminfo.StationNo & "  " & ex.ToString())
                     End Try
                 End If
                 ' Raised only when the reading carried no error, and after the log was written.
-                If eo.DurumEvent IsNot Nothing Then eo.DurumEvent.Invoke(eo, True)
+                If kontrol.DurumEvent IsNot Nothing Then kontrol.DurumEvent.Invoke(kontrol, True)
             End If
         End Sub
     End Class
 
-    Friend Class p
-        Public eq As EventTipi
-        Public er As uc_limnigrafinfo2
+    Friend Class BilgiIslemci2014_2
+        Public olay As EventTipi
+        Public kontrol As uc_limnigrafinfo2
 
         Public Sub New()
         End Sub
@@ -75,40 +75,40 @@ Partial Public Class uc_limnigrafinfo2
         ''' <summary>
         ''' A null source leaves both fields unset.
         ''' </summary>
-        Public Sub New(other As p)
+        Public Sub New(other As BilgiIslemci2014_2)
             If other IsNot Nothing Then
-                eq = other.eq
-                er = other.er
+                olay = other.olay
+                kontrol = other.kontrol
             End If
         End Sub
 
-        Public Sub et()
-            If Not eq._Error Then
-                er.isFirstConnected = True
-                er.lblistasyonno.Content = er._mpemlim2014_2.pemliminfo.StationNo & " - " & er._mpemlim2014_2.ipdata.ip
-                er.lblistasyonadi.Content = er._mpemlim2014_2.pemliminfo.StationName & " - " & er._mpemlim2014_2.pemliminfo.WaterName
-                er.lblseviye.Content = er._mpemlim2014_2.pemliminfo.Level
-                er.lbltarihsaat.Content = er._mpemlim2014_2.pemliminfo.LimDate.ToString()
-                If CBool(er._mpemlim2014_2.ipdata.clientmaksalarm) Then
+        Public Sub Isle()
+            If Not olay._Error Then
+                kontrol.isFirstConnected = True
+                kontrol.lblistasyonno.Content = kontrol._mpemlim2014_2.pemliminfo.StationNo & " - " & kontrol._mpemlim2014_2.ipdata.ip
+                kontrol.lblistasyonadi.Content = kontrol._mpemlim2014_2.pemliminfo.StationName & " - " & kontrol._mpemlim2014_2.pemliminfo.WaterName
+                kontrol.lblseviye.Content = kontrol._mpemlim2014_2.pemliminfo.Level
+                kontrol.lbltarihsaat.Content = kontrol._mpemlim2014_2.pemliminfo.LimDate.ToString()
+                If CBool(kontrol._mpemlim2014_2.ipdata.clientmaksalarm) Then
                     Dim alarmVar As Boolean = False
                     ' The level is scaled by 100 before the compare, so a level of 1.25 is checked
                     ' as 125 against the limits.
-                    If er._mpemlim2014_2.pemliminfo.AlarmLevelMin > er._mpemlim2014_2.pemliminfo.Level * 100.0F Then alarmVar = True
-                    If er._mpemlim2014_2.pemliminfo.AlarmLevelMax < er._mpemlim2014_2.pemliminfo.Level * 100.0F Then alarmVar = True
+                    If kontrol._mpemlim2014_2.pemliminfo.AlarmLevelMin > kontrol._mpemlim2014_2.pemliminfo.Level * 100.0F Then alarmVar = True
+                    If kontrol._mpemlim2014_2.pemliminfo.AlarmLevelMax < kontrol._mpemlim2014_2.pemliminfo.Level * 100.0F Then alarmVar = True
                     If alarmVar Then
-                        er.dispatcheralarmTimer.Start()
+                        kontrol.dispatcheralarmTimer.Start()
                     Else
-                        er.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
-                        er.dispatcheralarmTimer.Stop()
+                        kontrol.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
+                        kontrol.dispatcheralarmTimer.Stop()
                     End If
                 End If
-                er.lblmin.Content = "m.   min,maks:  (" & er._mpemlim2014_2.pemliminfo.AlarmLevelMin & "~" & er._mpemlim2014_2.pemliminfo.AlarmLevelMax & ") "
-                If CBool(er.ipdata.yenileme) Then
-                    er.baglantitimergorevi(TimerDurumlari.LimYenilemeBaslat)
+                kontrol.lblmin.Content = "m.   min,maks:  (" & kontrol._mpemlim2014_2.pemliminfo.AlarmLevelMin & "~" & kontrol._mpemlim2014_2.pemliminfo.AlarmLevelMax & ") "
+                If CBool(kontrol.ipdata.yenileme) Then
+                    kontrol.baglantitimergorevi(TimerDurumlari.LimYenilemeBaslat)
                 Else
-                    er.baglantitimergorevi(TimerDurumlari.LimDurdur)
+                    kontrol.baglantitimergorevi(TimerDurumlari.LimDurdur)
                 End If
-                If CBool(er._mpemlim2014_2.ipdata.otokayit) Then
+                If CBool(kontrol._mpemlim2014_2.ipdata.otokayit) Then
                     Dim baslangic As String
                     Dim bitis As String
                     Dim siklik As String
@@ -126,14 +126,14 @@ Partial Public Class uc_limnigrafinfo2
                     Dim bitisSaati As String
 
                     ' Each region (Bolge) gets its own subfolder under the application folder.
-                    klasor = My.Settings.appklasoru & "\" & DosyaAdiParcasi(CStr(er._mpemlim2014_2.pemliminfo.Bolge)) & "\"
+                    klasor = My.Settings.appklasoru & "\" & DosyaAdiParcasi(CStr(kontrol._mpemlim2014_2.pemliminfo.Bolge)) & "\"
                     If Not Directory.Exists(klasor) Then Directory.CreateDirectory(klasor)
-                    dosya = klasor & DosyaAdiParcasi(CStr(er._mpemlim2014_2.pemliminfo.Bolge)) & "-" & DosyaAdiParcasi(er._mpemlim2014_2.pemliminfo.StationName) & "_KOT.dat"
+                    dosya = klasor & DosyaAdiParcasi(CStr(kontrol._mpemlim2014_2.pemliminfo.Bolge)) & "-" & DosyaAdiParcasi(kontrol._mpemlim2014_2.pemliminfo.StationName) & "_KOT.dat"
                     dosya = genel.Invalidpathtemizle(dosya)
                     ' The end is one minute before now, so the minute still in progress is not
                     ' requested.
                     bitis = Now.AddMinutes(-1).ToShortTimeString()
-                    siklik = er._mpemlim2014_2.ipdata.otokayitsiklik
+                    siklik = kontrol._mpemlim2014_2.ipdata.otokayitsiklik
                     If Not File.Exists(dosya) Then
                         baslangic = "00:00"
                         ' Minutes since midnight rely on "HH:mm" with two-digit hours. For
@@ -144,16 +144,16 @@ Partial Public Class uc_limnigrafinfo2
                             ' With a one-minute interval, a new file asks for at most eight hours
                             ' (480 minutes), ending at 08:00.
                             If bitisDk > 480 Then
-                                er._mpemlim2014_2.Lim_Sagim_Yap("", baslangic, "08:00", siklik, er._mpemlim2014_2.pemliminfo.LimDate.ToShortDateString())
+                                kontrol._mpemlim2014_2.Lim_Sagim_Yap("", baslangic, "08:00", siklik, kontrol._mpemlim2014_2.pemliminfo.LimDate.ToShortDateString())
                             Else
-                                er._mpemlim2014_2.Lim_Sagim_Yap("", baslangic, bitis, siklik, er._mpemlim2014_2.pemliminfo.LimDate.ToShortDateString())
+                                kontrol._mpemlim2014_2.Lim_Sagim_Yap("", baslangic, bitis, siklik, kontrol._mpemlim2014_2.pemliminfo.LimDate.ToShortDateString())
                             End If
                         Else
-                            er._mpemlim2014_2.Lim_Sagim_Yap("", baslangic, bitis, siklik, er._mpemlim2014_2.pemliminfo.LimDate.ToShortDateString())
+                            kontrol._mpemlim2014_2.Lim_Sagim_Yap("", baslangic, bitis, siklik, kontrol._mpemlim2014_2.pemliminfo.LimDate.ToShortDateString())
                         End If
                     Else
                         sonVeri = ""
-                        sonVeri = er.sondatasor(dosya)
+                        sonVeri = kontrol.sondatasor(dosya)
                         ' The last record must hold its date in characters 0 to 9 and an "HH:mm"
                         ' time in characters 12 to 16. A shorter line throws here, outside any
                         ' Try.
@@ -192,19 +192,19 @@ Partial Public Class uc_limnigrafinfo2
                                 ' Station number characters 0, 1, 3, 4 and 5 are used around a
                                 ' dot, so StationNo needs at least six characters. A shorter one
                                 ' throws into the catch above.
-                                dosyaAdi &= er._mpemlim2014_2.pemliminfo.StationNo(0)
-                                dosyaAdi &= er._mpemlim2014_2.pemliminfo.StationNo(1)
+                                dosyaAdi &= kontrol._mpemlim2014_2.pemliminfo.StationNo(0)
+                                dosyaAdi &= kontrol._mpemlim2014_2.pemliminfo.StationNo(1)
                                 dosyaAdi &= "."
-                                dosyaAdi &= er._mpemlim2014_2.pemliminfo.StationNo(3)
-                                dosyaAdi &= er._mpemlim2014_2.pemliminfo.StationNo(4)
-                                dosyaAdi &= er._mpemlim2014_2.pemliminfo.StationNo(5)
+                                dosyaAdi &= kontrol._mpemlim2014_2.pemliminfo.StationNo(3)
+                                dosyaAdi &= kontrol._mpemlim2014_2.pemliminfo.StationNo(4)
+                                dosyaAdi &= kontrol._mpemlim2014_2.pemliminfo.StationNo(5)
                             Catch ex As Exception
                             End Try
                         End If
                         baslangic = Format(sonDk \ 60, "00") & ":" & Format(sonDk Mod 60, "00")
                         If CDbl(siklik) = 1 Then
                             If simdiDk - sonDk < 480 Then
-                                er._mpemlim2014_2.Lim_Sagim_Yap(dosyaAdi, baslangic, bitis, siklik, tarih)
+                                kontrol._mpemlim2014_2.Lim_Sagim_Yap(dosyaAdi, baslangic, bitis, siklik, tarih)
                             Else
                                 ' Caps a one-minute request at eight hours after the last record.
                                 ' For example, sonDk 600 (10:00) gives 1080, which becomes
@@ -216,16 +216,16 @@ Partial Public Class uc_limnigrafinfo2
                                 bitisSaati = bitisSaati & saat & ":"
                                 If dakika < 10 Then bitisSaati &= "0"
                                 bitisSaati = bitisSaati & dakika & ""
-                                er._mpemlim2014_2.Lim_Sagim_Yap(dosyaAdi, baslangic, bitisSaati, siklik, tarih)
+                                kontrol._mpemlim2014_2.Lim_Sagim_Yap(dosyaAdi, baslangic, bitisSaati, siklik, tarih)
                             End If
                         Else
                             ' Requests only once a full interval has passed. For example, a last
                             ' record at 600 with interval 15 needs simdiDk above 615.
-                            If sonDk + CDbl(siklik) < simdiDk Then er._mpemlim2014_2.Lim_Sagim_Yap(dosyaAdi, baslangic, bitis, siklik, tarih)
+                            If sonDk + CDbl(siklik) < simdiDk Then kontrol._mpemlim2014_2.Lim_Sagim_Yap(dosyaAdi, baslangic, bitis, siklik, tarih)
                         End If
                     End If
                 End If
-                If er.DurumEvent IsNot Nothing Then er.DurumEvent.Invoke(er, True)
+                If kontrol.DurumEvent IsNot Nothing Then kontrol.DurumEvent.Invoke(kontrol, True)
             End If
         End Sub
     End Class
@@ -245,16 +245,16 @@ Partial Public Class uc_limnigrafinfo2
     End Function
 
     Partial Friend Class q
-        Public eu As EventTipi
-        Public ev As uc_limnigrafinfo2
+        Public olay As EventTipi
+        Public kontrol As uc_limnigrafinfo2
 
         Public Sub New()
         End Sub
 
         Public Sub New(other As q)
             If other IsNot Nothing Then
-                eu = other.eu
-                ev = other.ev
+                olay = other.olay
+                kontrol = other.kontrol
             End If
         End Sub
     End Class

@@ -5,46 +5,46 @@ Imports System.Windows.Media.Animation
 Partial Public Class uc_limnigrafinfo2
     Inherits System.Windows.Controls.UserControl
 
-    Partial Friend Class l
-        Public eh As EventTipi
-        Public ei As uc_limnigrafinfo2
+    Partial Friend Class BilgiIslemci08
+        Public olay As EventTipi
+        Public kontrol As uc_limnigrafinfo2
 
         ''' <summary>
         ''' Handles one reading event. It refreshes the labels, checks the alarm limits, appends the
         ''' reading to the instant file, and requests stored data when the daily file has a gap.
         ''' Every exception is swallowed here, so failures show only through errlogadd.
         ''' </summary>
-        Sub islem()
+        Sub Isle()
 
             Try
-                If eh._Error = False Then
-                    ei.isFirstConnected = True
-                    ei.lblistasyonno.Content = ei._mpemlim08.StationNo & " - " & ei._mpemlim08.ipadress
-                    ei.lblistasyonadi.Content = ei._mpemlim08.StationName & " - " & ei._mpemlim08.WaterName
+                If olay._Error = False Then
+                    kontrol.isFirstConnected = True
+                    kontrol.lblistasyonno.Content = kontrol._mpemlim08.StationNo & " - " & kontrol._mpemlim08.ipadress
+                    kontrol.lblistasyonadi.Content = kontrol._mpemlim08.StationName & " - " & kontrol._mpemlim08.WaterName
 
-                    ei.lblseviye.Content = ei._mpemlim08.Level
-                    ei.lbltarihsaat.Content = ei._mpemlim08.LimDate.ToString
-                    If ei.ipdata.clientmaksalarm = True Then
+                    kontrol.lblseviye.Content = kontrol._mpemlim08.Level
+                    kontrol.lbltarihsaat.Content = kontrol._mpemlim08.LimDate.ToString
+                    If kontrol.ipdata.clientmaksalarm = True Then
 
 
                         Dim tut As Boolean = False
                         ' The alarm fires only strictly outside the range. A level equal to either
                         ' limit counts as normal.
-                        If ei._mpemlim08.AlarmLevelMin > ei._mpemlim08.Level Then
+                        If kontrol._mpemlim08.AlarmLevelMin > kontrol._mpemlim08.Level Then
                             tut = True
                         End If
 
-                        If ei._mpemlim08.AlarmLevelMax < ei._mpemlim08.Level Then
+                        If kontrol._mpemlim08.AlarmLevelMax < kontrol._mpemlim08.Level Then
                             tut = True
                         End If
 
                         If tut = True Then
-                            ei.dispatcheralarmTimer.Start()
+                            kontrol.dispatcheralarmTimer.Start()
                         Else
                             ' Alpha 0 makes the background fully transparent once the level is
                             ' back within limits.
-                            ei.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
-                            ei.dispatcheralarmTimer.Stop()
+                            kontrol.Background = New SolidColorBrush(Color.FromArgb(0, 0, 0, 0))
+                            kontrol.dispatcheralarmTimer.Stop()
 
                         End If
 
@@ -54,15 +54,15 @@ Partial Public Class uc_limnigrafinfo2
                     Dim debii As Single
                     ' CInt rounds halves to even, so a fractional level is rounded this way before
                     ' the rate lookup.
-                    debii = genel.Get_Debi(ei.ipdata.debiakimdosyasi, CInt(ei._mpemlim08.Level))
-                    ei.lblmin.Content = "cm. Debi " & debii.ToString & " m3/sn," & " min,maks: (" & ei._mpemlim08.AlarmLevelMin & "~" & ei._mpemlim08.AlarmLevelMax & ")"
+                    debii = genel.Get_Debi(kontrol.ipdata.debiakimdosyasi, CInt(kontrol._mpemlim08.Level))
+                    kontrol.lblmin.Content = "cm. Debi " & debii.ToString & " m3/sn," & " min,maks: (" & kontrol._mpemlim08.AlarmLevelMin & "~" & kontrol._mpemlim08.AlarmLevelMax & ")"
 
-                    If ei.ipdata.yenileme = True Then
-                        ei.baglantitimergorevi(TimerDurumlari.LimYenilemeBaslat)
+                    If kontrol.ipdata.yenileme = True Then
+                        kontrol.baglantitimergorevi(TimerDurumlari.LimYenilemeBaslat)
                     End If
 
 
-                    If ei.ipdata.otokayit = True Then
+                    If kontrol.ipdata.otokayit = True Then
                         Dim datasaat As String = ""
                         Dim anlikdatafilepth As String = ""
 
@@ -75,33 +75,33 @@ Partial Public Class uc_limnigrafinfo2
                                 Directory.CreateDirectory(My.Settings.appklasoru & "\AnlikData\")
                             End If
 
-                            If ei.ipdata.limnigrafdatakayitformat = "0" Then
-                                datasaat = My.Settings.appklasoru & "\AnlikData\" & ei._mpemlim08.StationNo & "-" & ei._mpemlim08.StationName & ".txt"
-                                anlikdatafilepth = My.Settings.appklasoru & ei._mpemlim08.StationNo & ".txt"
-                            ElseIf ei.ipdata.limnigrafdatakayitformat = "1" Then
-                                datasaat = My.Settings.appklasoru & "\AnlikData\" & ei._mpemlim08.StationNo & "-" & ei._mpemlim08.StationName & ".txt"
-                                anlikdatafilepth = My.Settings.appklasoru & ei._mpemlim08.StationNo & ".txt"
+                            If kontrol.ipdata.limnigrafdatakayitformat = "0" Then
+                                datasaat = My.Settings.appklasoru & "\AnlikData\" & kontrol._mpemlim08.StationNo & "-" & kontrol._mpemlim08.StationName & ".txt"
+                                anlikdatafilepth = My.Settings.appklasoru & kontrol._mpemlim08.StationNo & ".txt"
+                            ElseIf kontrol.ipdata.limnigrafdatakayitformat = "1" Then
+                                datasaat = My.Settings.appklasoru & "\AnlikData\" & kontrol._mpemlim08.StationNo & "-" & kontrol._mpemlim08.StationName & ".txt"
+                                anlikdatafilepth = My.Settings.appklasoru & kontrol._mpemlim08.StationNo & ".txt"
                             End If
                             datasaat = genel.Invalidpathtemizle(datasaat)
-                            ei.ipdata.AnlikDatads = datasaat
+                            kontrol.ipdata.AnlikDatads = datasaat
 
                             anlikdatafilepth = genel.Invalidpathtemizle(anlikdatafilepth)
 
-                            If ei.ipdata.limnigrafdatakayitformat = "" Then ei.ipdata.limnigrafdatakayitformat = "0"
+                            If kontrol.ipdata.limnigrafdatakayitformat = "" Then kontrol.ipdata.limnigrafdatakayitformat = "0"
                             'anlik data kayit
                             If IO.File.Exists(datasaat) = False Then
                                 Dim giristext As String = ""
                                 giristext = giristext & "Dosya: " & datasaat & vbCrLf
                                 giristext = giristext & "Tarih: " & Now.ToString & vbCrLf
                                 giristext = giristext & "Yazılım: Pemsantaş Hidro Server " & My.Application.Info.Version.ToString & vbCrLf
-                                giristext = giristext & "İstasyon No: " & ei._mpemlim08.StationNo & vbCrLf
-                                giristext = giristext & "İstasyon Adı: " & ei._mpemlim08.StationName & vbCrLf
-                                giristext = giristext & "Suyun Adı: " & ei._mpemlim08.WaterName & vbCrLf
-                                giristext = giristext & "Lim Kayit Aralik: " & VelrerixLim.getdk(ei._mpemlim08.RecordInterval).ToString & vbCrLf
+                                giristext = giristext & "İstasyon No: " & kontrol._mpemlim08.StationNo & vbCrLf
+                                giristext = giristext & "İstasyon Adı: " & kontrol._mpemlim08.StationName & vbCrLf
+                                giristext = giristext & "Suyun Adı: " & kontrol._mpemlim08.WaterName & vbCrLf
+                                giristext = giristext & "Lim Kayit Aralik: " & VelrerixLim.getdk(kontrol._mpemlim08.RecordInterval).ToString & vbCrLf
 
-                                If ei.ipdata.limnigrafdatakayitformat = "0" Then
+                                If kontrol.ipdata.limnigrafdatakayitformat = "0" Then
                                     giristext = giristext & vbCrLf & "TARIH       SAAT      SEVIYE(cm)  " & vbCrLf
-                                ElseIf ei.ipdata.limnigrafdatakayitformat = "1" Then
+                                ElseIf kontrol.ipdata.limnigrafdatakayitformat = "1" Then
                                     giristext = giristext & vbCrLf & "TARIH       SAAT      SEVIYE(m)  " & vbCrLf
                                 End If
 
@@ -117,45 +117,45 @@ Partial Public Class uc_limnigrafinfo2
                             End If
                             'anlik data kayit
 
-                            If ei.ipdata.limnigrafdatakayitformat = "0" Then
+                            If kontrol.ipdata.limnigrafdatakayitformat = "0" Then
                                 ' Format 0 stores the level as read, in centimetres.
-                                File.AppendAllText(datasaat, genel.GetTarih(ei._mpemlim08.LimDate) & "  " & ei._mpemlim08.LimDate.ToLongTimeString & "   " & ei._mpemlim08.Level & vbCrLf)
+                                File.AppendAllText(datasaat, genel.GetTarih(kontrol._mpemlim08.LimDate) & "  " & kontrol._mpemlim08.LimDate.ToLongTimeString & "   " & kontrol._mpemlim08.Level & vbCrLf)
 
                                 If IO.File.Exists(anlikdatafilepth) = False Then
-                                    ei._mpemlim08.GetSagim(ei._mpemlim08.sagimson + 2, ei._mpemlim08.sagimson + 2)
+                                    kontrol._mpemlim08.GetSagim(kontrol._mpemlim08.sagimson + 2, kontrol._mpemlim08.sagimson + 2)
                                 Else
                                     Dim leventielk As String
                                     Try
-                                        leventielk = ei.sondatasor2(anlikdatafilepth)
+                                        leventielk = kontrol.sondatasor2(anlikdatafilepth)
                                         ' Stored data is requested when the daily file has no
                                         ' entry carrying the date of the day before the reading. A
                                         ' missing file or a read failure leads to the same
                                         ' request.
-                                        If leventielk.IndexOf(genel.GetTarih(ei._mpemlim08.LimDate.AddDays(-1))) = -1 Then
-                                            ei._mpemlim08.GetSagim(ei._mpemlim08.sagimson + 2, ei._mpemlim08.sagimson + 2)
+                                        If leventielk.IndexOf(genel.GetTarih(kontrol._mpemlim08.LimDate.AddDays(-1))) = -1 Then
+                                            kontrol._mpemlim08.GetSagim(kontrol._mpemlim08.sagimson + 2, kontrol._mpemlim08.sagimson + 2)
                                         End If
 
                                     Catch ex As Exception
-                                        ei._mpemlim08.GetSagim(ei._mpemlim08.sagimson + 2, ei._mpemlim08.sagimson + 2)
+                                        kontrol._mpemlim08.GetSagim(kontrol._mpemlim08.sagimson + 2, kontrol._mpemlim08.sagimson + 2)
                                     End Try
 
                                 End If
 
-                                ei.ipdata.KayitDatads = anlikdatafilepth
+                                kontrol.ipdata.KayitDatads = anlikdatafilepth
 
-                            ElseIf ei.ipdata.limnigrafdatakayitformat = "1" Then
+                            ElseIf kontrol.ipdata.limnigrafdatakayitformat = "1" Then
                                 Dim leventy As String
 
                                 If IO.File.Exists(anlikdatafilepth) = False Then
-                                    ei._mpemlim08.GetSagim(ei._mpemlim08.sagimson + 3, ei._mpemlim08.sagimson + 3)
+                                    kontrol._mpemlim08.GetSagim(kontrol._mpemlim08.sagimson + 3, kontrol._mpemlim08.sagimson + 3)
                                 Else
-                                    leventy = ei.sondatasor3(anlikdatafilepth)
+                                    leventy = kontrol.sondatasor3(anlikdatafilepth)
                                     Dim saatilk As Date
                                     Try
                                         If leventy = "" Then
-                                            leventy = ei.sondatasor4(anlikdatafilepth)
+                                            leventy = kontrol.sondatasor4(anlikdatafilepth)
                                             If leventy = "" Then
-                                                saatilk = CDate(genel.GetTarih(ei._mpemlim08.LimDate) & " 00:00:00")
+                                                saatilk = CDate(genel.GetTarih(kontrol._mpemlim08.LimDate) & " 00:00:00")
                                             Else
                                                 'ortalama bilgisinderse kapat
                                                 Try
@@ -165,14 +165,14 @@ Partial Public Class uc_limnigrafinfo2
                                                     ' instead.
                                                     saatilk = CDate(leventy.Substring(0, 10) & leventy.Substring(11, 11))
                                                 Catch ex As Exception
-                                                    saatilk = CDate(genel.GetTarih(ei._mpemlim08.LimDate) & " 00:00:00")
+                                                    saatilk = CDate(genel.GetTarih(kontrol._mpemlim08.LimDate) & " 00:00:00")
                                                 End Try
 
 
                                             End If
                                         Else
                                             If leventy.IndexOf("Min") <> -1 Then
-                                                saatilk = CDate(genel.GetTarih(ei._mpemlim08.LimDate) & " 00:00:00")
+                                                saatilk = CDate(genel.GetTarih(kontrol._mpemlim08.LimDate) & " 00:00:00")
                                             Else
                                                 saatilk = CDate(leventy.Substring(0, 10) & leventy.Substring(11, 11))
                                             End If
@@ -181,7 +181,7 @@ Partial Public Class uc_limnigrafinfo2
                                     Catch ex As Exception
                                         ' This fallback uses the culture's short date format, not
                                         ' GetTarih.
-                                        saatilk = CDate(ei._mpemlim08.LimDate.ToShortDateString & " 00:00:00")
+                                        saatilk = CDate(kontrol._mpemlim08.LimDate.ToShortDateString & " 00:00:00")
                                     End Try
 
                                     ' Stored data is requested only when more than one interval is
@@ -189,9 +189,9 @@ Partial Public Class uc_limnigrafinfo2
                                     ' 10:31. Then 10:00 plus 30 minutes is earlier than the
                                     ' reading, so a request is made. A reading at 10:30 makes
                                     ' none, because the test is strict.
-                                    If saatilk.AddMinutes(VelrerixLim.getdkint(ei._mpemlim08.RecordInterval) * 2).Ticks < ei._mpemlim08.LimDate.Ticks Then
+                                    If saatilk.AddMinutes(VelrerixLim.getdkint(kontrol._mpemlim08.RecordInterval) * 2).Ticks < kontrol._mpemlim08.LimDate.Ticks Then
 
-                                        ei._mpemlim08.GetSagim(ei._mpemlim08.sagimson + 3, ei._mpemlim08.sagimson + 3)
+                                        kontrol._mpemlim08.GetSagim(kontrol._mpemlim08.sagimson + 3, kontrol._mpemlim08.sagimson + 3)
 
                                     End If
 
@@ -200,18 +200,18 @@ Partial Public Class uc_limnigrafinfo2
                                 ' Format 1 stores metres with two decimals and a comma separator,
                                 ' so a level of 1234 cm becomes "12,34". Replace changes nothing
                                 ' when the culture already uses a comma.
-                                File.AppendAllText(datasaat, genel.GetTarih(ei._mpemlim08.LimDate) & "  " & ei._mpemlim08.LimDate.ToLongTimeString & "   " & String.Format("{0:0.00}", (ei._mpemlim08.Level / 100)).Replace(".", ",") & vbCrLf)
-                                ei.ipdata.KayitDatads = anlikdatafilepth
+                                File.AppendAllText(datasaat, genel.GetTarih(kontrol._mpemlim08.LimDate) & "  " & kontrol._mpemlim08.LimDate.ToLongTimeString & "   " & String.Format("{0:0.00}", (kontrol._mpemlim08.Level / 100)).Replace(".", ",") & vbCrLf)
+                                kontrol.ipdata.KayitDatads = anlikdatafilepth
                             End If
 
                         Catch ex As Exception
-                            genel.errlogadd("2008 model limnigraf Iletisim " & ei._mpemlim08.ipadress.ToString & "  " & ex.ToString)
+                            genel.errlogadd("2008 model limnigraf Iletisim " & kontrol._mpemlim08.ipadress.ToString & "  " & ex.ToString)
                         End Try
 
                     End If
                     ' This is raised whenever the reading itself succeeded, even if writing the
                     ' files failed and was only logged.
-                    If ei.DurumEvent IsNot Nothing Then ei.DurumEvent.Invoke(ei, True)
+                    If kontrol.DurumEvent IsNot Nothing Then kontrol.DurumEvent.Invoke(kontrol, True)
 
                 End If
             Catch ex As Exception
@@ -221,22 +221,22 @@ Partial Public Class uc_limnigrafinfo2
         End Sub
     End Class
 
-    Friend Class m
-        Public ek As SagimEventTipi
-        Public el As uc_limnigrafinfo2
+    Friend Class SagimIslemci08
+        Public olay As SagimEventTipi
+        Public kontrol As uc_limnigrafinfo2
 
         ''' <summary>
         ''' Merges a stored-data download into the daily file. Past days are written with their
         ''' average, maximum and minimum lines. The reading's own day is written only up to the slot
         ''' before the current reading.
         ''' </summary>
-        Sub islem()
+        Sub Isle()
 
 
-            If ek.bytes IsNot Nothing Then
+            If olay.bytes IsNot Nothing Then
                 Try
                     Dim table As New List(Of SutanimClass)
-                    table = genel.DataCikar(ek.bytes, 0)
+                    table = genel.DataCikar(olay.bytes, 0)
                     Dim kaytdspath As String = ""
 
                     If Directory.Exists(My.Settings.appklasoru) = False Then
@@ -244,14 +244,14 @@ Partial Public Class uc_limnigrafinfo2
                     End If
                     ' A format outside 0, 1 and 2 leaves the path empty, so the later file calls
                     ' throw and the outer catch logs the error.
-                    If el.ipdata.limnigrafdatakayitformat = "0" Then
-                        kaytdspath = My.Settings.appklasoru & el._mpemlim08.StationNo & ".txt"
+                    If kontrol.ipdata.limnigrafdatakayitformat = "0" Then
+                        kaytdspath = My.Settings.appklasoru & kontrol._mpemlim08.StationNo & ".txt"
                     End If
-                    If el.ipdata.limnigrafdatakayitformat = "1" Then
-                        kaytdspath = My.Settings.appklasoru & el._mpemlim08.StationNo & ".txt"
+                    If kontrol.ipdata.limnigrafdatakayitformat = "1" Then
+                        kaytdspath = My.Settings.appklasoru & kontrol._mpemlim08.StationNo & ".txt"
                     End If
-                    If el.ipdata.limnigrafdatakayitformat = "2" Then
-                        kaytdspath = My.Settings.appklasoru & el._mpemlim08.StationNo & ".txt"
+                    If kontrol.ipdata.limnigrafdatakayitformat = "2" Then
+                        kaytdspath = My.Settings.appklasoru & kontrol._mpemlim08.StationNo & ".txt"
                     End If
                     kaytdspath = genel.Invalidpathtemizle(kaytdspath)
                     If IO.File.Exists(kaytdspath) = False Then
@@ -259,10 +259,10 @@ Partial Public Class uc_limnigrafinfo2
                         giristext = giristext & "Dosya: " & kaytdspath & vbCrLf
                         giristext = giristext & "Tarih: " & Now.ToString & vbCrLf
                         giristext = giristext & "Yazılım: Pemsantaş Hidro Server " & My.Application.Info.Version.ToString & vbCrLf
-                        giristext = giristext & "İstasyon No: " & el._mpemlim08.StationNo & vbCrLf
-                        giristext = giristext & "İstasyon Adı: " & el._mpemlim08.StationName & vbCrLf
-                        giristext = giristext & "Suyun Adı: " & el._mpemlim08.WaterName & vbCrLf
-                        giristext = giristext & "Lim Kayit Aralik: " & VelrerixLim.getdk(el._mpemlim08.RecordInterval).ToString & vbCrLf
+                        giristext = giristext & "İstasyon No: " & kontrol._mpemlim08.StationNo & vbCrLf
+                        giristext = giristext & "İstasyon Adı: " & kontrol._mpemlim08.StationName & vbCrLf
+                        giristext = giristext & "Suyun Adı: " & kontrol._mpemlim08.WaterName & vbCrLf
+                        giristext = giristext & "Lim Kayit Aralik: " & VelrerixLim.getdk(kontrol._mpemlim08.RecordInterval).ToString & vbCrLf
 
                         giristext = giristext & vbCrLf & "TARIH       SAAT      SEVIYE(m)  " & vbCrLf
                         File.AppendAllText(kaytdspath, giristext)
@@ -271,7 +271,7 @@ Partial Public Class uc_limnigrafinfo2
                     Dim levilk As String
                     levilk = ""
                     Try
-                        levilk = el.sondatasor3(kaytdspath)
+                        levilk = kontrol.sondatasor3(kaytdspath)
                     Catch ex As Exception
                         levilk = ""
                     End Try
@@ -281,7 +281,7 @@ Partial Public Class uc_limnigrafinfo2
 
                     Try
                         If levilk = "" Then
-                            levilk = el.sondatasor4(kaytdspath)
+                            levilk = kontrol.sondatasor4(kaytdspath)
                             If levilk = "" Then
                                 ' With no usable last entry, every day in the ten-day window
                                 ' qualifies. "01.01.1999" reads the same whether the day or the
@@ -322,17 +322,17 @@ Partial Public Class uc_limnigrafinfo2
                         ' lies within ten days before the reading, and it is neither the reading's
                         ' own day nor the day after. The reading's own day goes to the branch
                         ' below instead.
-                        If saatilk.Ticks < sutdataclass.Tarih.Ticks And sutdataclass.SaatlikVeri(0).saat + VelrerixLim.getdkint(el._mpemlim08.RecordInterval) = sutdataclass.SaatlikVeri(1).saat And sutdataclass.Tarih.Ticks > el._mpemlim08.LimDate.AddDays(-10).Ticks And el._mpemlim08.LimDate.AddDays(1).ToShortDateString <> sutdataclass.Tarih.ToShortDateString And el._mpemlim08.LimDate.ToShortDateString <> sutdataclass.Tarih.ToShortDateString Then
+                        If saatilk.Ticks < sutdataclass.Tarih.Ticks And sutdataclass.SaatlikVeri(0).saat + VelrerixLim.getdkint(kontrol._mpemlim08.RecordInterval) = sutdataclass.SaatlikVeri(1).saat And sutdataclass.Tarih.Ticks > kontrol._mpemlim08.LimDate.AddDays(-10).Ticks And kontrol._mpemlim08.LimDate.AddDays(1).ToShortDateString <> sutdataclass.Tarih.ToShortDateString And kontrol._mpemlim08.LimDate.ToShortDateString <> sutdataclass.Tarih.ToShortDateString Then
                             'İDDLER KAYDEDİLİR GÜN GÜN
                             mtable = ""
                             'son data tespiti 
                             Dim saat As DateTime
                             Dim levilkson As String
                             Dim dakikadata As Integer
-                            levilkson = el.sondatasor3(kaytdspath)
+                            levilkson = kontrol.sondatasor3(kaytdspath)
                             dakikadata = 0
                             If levilkson = "" Then
-                                levilkson = el.sondatasor4(kaytdspath)
+                                levilkson = kontrol.sondatasor4(kaytdspath)
                                 If levilkson = "" Then
                                     saat = CDate(sutdataclass.Tarih.ToShortDateString & " 00:00:00")
                                     dakikadata = 0
@@ -354,7 +354,7 @@ Partial Public Class uc_limnigrafinfo2
                                     dakikadata = 0
                                 Else
                                     saat = CDate(levilkson.Substring(0, 10) & levilkson.Substring(11, 11))
-                                    dakikadata = (saat.Hour * 60) + saat.Minute + VelrerixLim.getdkint(el._mpemlim08.RecordInterval) + 1
+                                    dakikadata = (saat.Hour * 60) + saat.Minute + VelrerixLim.getdkint(kontrol._mpemlim08.RecordInterval) + 1
                                 End If
                             End If
 
@@ -367,24 +367,24 @@ Partial Public Class uc_limnigrafinfo2
                             mtable = mtable & "Ort  " & genel.GetTarih(sutdataclass.Tarih) & "   " & String.Format("{0:0.00}", (sutdataclass.Seviye / 100)).Replace(".", ",") & vbCrLf
                             mtable = mtable & "Max  " & genel.GetTarih(sutdataclass.Tarih) & "  " & sutdataclass.MaksimumSaat.ToLongTimeString & "   " & String.Format("{0:0.00}", (sutdataclass.MaksimumSev / 100)).Replace(".", ",") & vbCrLf
                             ' The Min line, with the blank line after it, closes a day. The
-                            ' readers in class l and in the last-entry check above look for the
+                            ' readers in BilgiIslemci08 and in the last-entry check above look for the
                             ' "Min", "Max" and "Ort" prefixes. The date is read from offset 5
                             ' because "Min  " is five characters long, so the prefixes and that
                             ' offset must change together.
                             mtable = mtable & "Min  " & genel.GetTarih(sutdataclass.Tarih) & "  " & sutdataclass.MinumumSaat.ToLongTimeString & "   " & String.Format("{0:0.00}", (sutdataclass.MinumumSev / 100)).Replace(".", ",") & vbCrLf & vbCrLf
                             File.AppendAllText(kaytdspath, mtable)
-                        ElseIf el._mpemlim08.LimDate.ToShortDateString = sutdataclass.Tarih.ToShortDateString Then
+                        ElseIf kontrol._mpemlim08.LimDate.ToShortDateString = sutdataclass.Tarih.ToShortDateString Then
 
                             mtable = ""
                             'son data tespiti 
                             Dim levilkson As String
                             Dim dakikadata, kossaat, koskalan As Integer
-                            levilkson = el.sondatasor3(kaytdspath)
+                            levilkson = kontrol.sondatasor3(kaytdspath)
                             Try
                                 dakikadata = 0
                                 kossaat = 0
                                 If levilkson = "" Then
-                                    levilkson = el.sondatasor4(kaytdspath)
+                                    levilkson = kontrol.sondatasor4(kaytdspath)
                                     If levilkson = "" Then
                                         ' This reassigns saatilk, which the date test in the loop
                                         ' uses for the remaining entries of table.
@@ -397,7 +397,7 @@ Partial Public Class uc_limnigrafinfo2
                                             ' Here dakikadata is a slot index, not a minute. A
                                             ' last entry at 08:20 with interval 10 gives 500 \ 10
                                             ' + 1 = 51.
-                                            dakikadata = ((((saatilk.Hour * 60) + saatilk.Minute)) \ VelrerixLim.getdkint(el._mpemlim08.RecordInterval)) + 1
+                                            dakikadata = ((((saatilk.Hour * 60) + saatilk.Minute)) \ VelrerixLim.getdkint(kontrol._mpemlim08.RecordInterval)) + 1
                                         Catch ex As Exception
                                             saatilk = CDate(sutdataclass.Tarih.ToShortDateString & " 00:00:00")
                                             dakikadata = 0
@@ -411,28 +411,28 @@ Partial Public Class uc_limnigrafinfo2
                                     Else
 
                                         saatilk = CDate(levilkson.Substring(0, 10) & levilkson.Substring(11, 11))
-                                        dakikadata = ((((saatilk.Hour * 60) + saatilk.Minute)) \ VelrerixLim.getdkint(el._mpemlim08.RecordInterval)) + 2
+                                        dakikadata = ((((saatilk.Hour * 60) + saatilk.Minute)) \ VelrerixLim.getdkint(kontrol._mpemlim08.RecordInterval)) + 2
                                     End If
                                 End If
                                 ' Integer division truncates, so a reading inside a slot maps to
                                 ' the slot that started before it.
-                                kossaat = ((el._mpemlim08.LimDate.Hour * 60) + el._mpemlim08.LimDate.Minute) \ VelrerixLim.getdkint(el._mpemlim08.RecordInterval)
+                                kossaat = ((kontrol._mpemlim08.LimDate.Hour * 60) + kontrol._mpemlim08.LimDate.Minute) \ VelrerixLim.getdkint(kontrol._mpemlim08.RecordInterval)
                                 koskalan = kossaat - 1
 
                                 ' Here itr is a slot index into SaatlikVeri, one slot per record
                                 ' interval. The slot of the current reading is left out, because
-                                ' class l appends that reading live. Example: interval 10, reading
+                                ' BilgiIslemci08 appends that reading live. Example: interval 10, reading
                                 ' at 08:35 gives kossaat = 515 \ 10 = 51, so slots up to 50
                                 ' (08:20) are written and slot 51 is skipped. If dakikadata is
                                 ' past koskalan, nothing is written.
                                 For itr = dakikadata To koskalan
-                                    mtable = mtable & genel.GetTarih(sutdataclass.Tarih) & "  " & sutdataclass.Tarih.AddMinutes(itr * VelrerixLim.getdkint(el._mpemlim08.RecordInterval)).ToLongTimeString & "   " & String.Format("{0:0.00}", (sutdataclass.SaatlikVeri(itr).sev / 100)).Replace(".", ",") & vbCrLf
+                                    mtable = mtable & genel.GetTarih(sutdataclass.Tarih) & "  " & sutdataclass.Tarih.AddMinutes(itr * VelrerixLim.getdkint(kontrol._mpemlim08.RecordInterval)).ToLongTimeString & "   " & String.Format("{0:0.00}", (sutdataclass.SaatlikVeri(itr).sev / 100)).Replace(".", ",") & vbCrLf
                                 Next
                                 If mtable <> "" Then
                                     File.AppendAllText(kaytdspath, mtable)
                                 End If
                             Catch ex As Exception
-                                genel.errlogadd("2008 model limnigraf sağım " & el._mpemlim08.ipadress.ToString & "  " & el._mpemlim08.StationNo & "  " & ex.ToString)
+                                genel.errlogadd("2008 model limnigraf sağım " & kontrol._mpemlim08.ipadress.ToString & "  " & kontrol._mpemlim08.StationNo & "  " & ex.ToString)
                             End Try
 
                         End If
@@ -441,7 +441,7 @@ Partial Public Class uc_limnigrafinfo2
 
 
                 Catch ex As Exception
-                    genel.errlogadd("2008 model limnigraf sağım " & el._mpemlim08.ipadress.ToString & "  " & el._mpemlim08.StationNo & "  " & ex.ToString)
+                    genel.errlogadd("2008 model limnigraf sağım " & kontrol._mpemlim08.ipadress.ToString & "  " & kontrol._mpemlim08.StationNo & "  " & ex.ToString)
                 End Try
 
             End If
@@ -450,9 +450,9 @@ Partial Public Class uc_limnigrafinfo2
 
     End Class
 
-    Partial Friend Class n
-        Public en As EventTipi
-        Public eo As uc_limnigrafinfo2
+    Partial Friend Class BilgiIslemci14
+        Public olay As EventTipi
+        Public kontrol As uc_limnigrafinfo2
     End Class
 
 

@@ -406,7 +406,7 @@ Partial Public Class uc_limnigrafinfo2
             Else
                 Try
                     Dim str As String = uc_limnigrafinfo.KotSatirlari(e, _mpemlim2014_2.pemliminfo.Kot)
-                    ' A download with no samples leaves no empty file, whose last line p.et could not read.
+                    ' A download with no samples leaves no empty file, whose last line BilgiIslemci2014_2.Isle could not read.
                     If str <> "" Then dataesitle(str)
                 Catch ex As Exception
 

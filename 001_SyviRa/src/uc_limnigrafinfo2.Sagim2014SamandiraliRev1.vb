@@ -389,7 +389,7 @@ Partial Public Class uc_limnigrafinfo2
 
     Private Sub _mpemlim2014_4_samandirali_EventLimnigrafBilgileriniAlindi(ByVal sender As Object, ByVal e As EventTipi) Handles _mpemlim2014_4_samandirali.EventLimnigrafBilgileriniAlindi
         Me.Dispatcher.Invoke(Sub()
-                                 Call New t With {.fa = e, .fb = Me}.fc()
+                                 Call New BilgiIslemci2014Samandirali With {.olay = e, .kontrol = Me}.Isle()
                                  End Sub)
     End Sub
 End Class

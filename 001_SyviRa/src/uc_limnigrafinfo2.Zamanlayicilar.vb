@@ -428,12 +428,12 @@ Partial Public Class uc_limnigrafinfo2
 
     ''' <summary>
     ''' Dispatcher.Invoke runs the body on the UI thread and blocks the raising thread until it
-    ''' finishes. Class l does the work.
+    ''' finishes. BilgiIslemci08 does the work.
     ''' </summary>
     Private Sub _mdata_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim08.EventLimnigrafBilgileriniAlindi
         'connectoda tamamlandı sinyalini aldık
         Me.Dispatcher.Invoke(Sub()
-            Call New l With {.eh = e, .ei = Me}.islem()
+            Call New BilgiIslemci08 With {.olay = e, .kontrol = Me}.Isle()
         End Sub)
 
     End Sub
@@ -441,7 +441,7 @@ Partial Public Class uc_limnigrafinfo2
     'Sağım durumunu güncelliyor.
     Private Sub _mpemlim08_EventLimnigrafıSagimBitti(ByVal sender As Object, ByVal e As SagimEventTipi) Handles _mpemlim08.EventLimnigrafıSagimBitti
         Me.Dispatcher.Invoke(Sub()
-            Call New m With {.ek = e, .el = Me}.islem()
+            Call New SagimIslemci08 With {.olay = e, .kontrol = Me}.Isle()
         End Sub)
     End Sub
 
@@ -449,20 +449,20 @@ Partial Public Class uc_limnigrafinfo2
 
         'connectoda tamamlandı sinyalini aldık
         Me.Dispatcher.Invoke(Sub()
-            Call New n With {.en = e, .eo = Me}.ep()
+            Call New BilgiIslemci14 With {.olay = e, .kontrol = Me}.Isle()
         End Sub)
 
 
     End Sub
 
     ''' <summary>
-    ''' Class p does the work. It queues at Normal priority and waits for completion.
+    ''' BilgiIslemci2014_2 does the work. It queues at Normal priority and waits for completion.
     ''' </summary>
     Private Sub _mpemlim14_2_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim2014_2.EventLimnigrafBilgileriniAlindi
 
         'connectoda tamamlandı sinyalini aldık
         Me.Dispatcher.Invoke(DispatcherPriority.Normal, New Action(Sub()
-            Call New p With {.eq = e, .er = Me}.et()
+            Call New BilgiIslemci2014_2 With {.olay = e, .kontrol = Me}.Isle()
         End Sub))
 
 
