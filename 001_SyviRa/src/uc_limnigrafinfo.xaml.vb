@@ -186,7 +186,7 @@ Public Class uc_limnigrafinfo
     ''' blocks the caller until it finishes. When _Error is set, nothing here runs and the retry
     ''' clock keeps going.
     ''' </summary>
-    Private Sub _mdata_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim08.EventLimnigrafBilgileriniAlindi
+    Private Sub _mpemlim08_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim08.EventLimnigrafBilgileriniAlindi
         Me.Dispatcher.Invoke(
     Windows.Threading.DispatcherPriority.Background,
     New Action(

@@ -11,7 +11,7 @@ Partial Public Class uc_limnigrafinfo2
 
     ' sagim ile bilgileri alınan Lim'e ait kayıtlı bilgiler öncelikle
     ' Veritabanı'na kayıt yapıyor.. Sonra Event ile aşağıda bunu aktarıyor...
-    Private Sub _mpemlim2014_3_basincli__EventLimnigrafYaniSagimBitti2(sender As Object, e As SagimEventTipi) Handles _mpemlim2014_3_basincli.EventLimnigrafYaniSagimBitti2
+    Private Sub _mpemlim2014_3_basincli_EventLimnigrafYaniSagimBitti2(sender As Object, e As SagimEventTipi) Handles _mpemlim2014_3_basincli.EventLimnigrafYaniSagimBitti2
         ' Runs only for a download without error. KayitSistemi "1" saves to the database, "2" does
         ' nothing here, and any other value writes text files.
         If e._Error = False Then

@@ -388,10 +388,10 @@ Partial Public Class uc_limnigrafinfo2
         ' Dispatcher.Invoke runs Kontrol_Degistir on the control's thread and blocks until it
         ' finishes, so the controls can be updated even when the event is raised on another
         ' thread.
-        Dispatcher.Invoke(New KontrokDegistirDelegate(AddressOf Kontrol_Degistir), {e})
+        Dispatcher.Invoke(New KontrolDegistirDelegate(AddressOf Kontrol_Degistir), {e})
 
     End Sub
-    Delegate Sub KontrokDegistirDelegate(ByVal e As EventTipi)
+    Delegate Sub KontrolDegistirDelegate(ByVal e As EventTipi)
     Private Sub Kontrol_Degistir(ByVal e As EventTipi)
         LimnigrafBilgileriGoster(e)
     End Sub

@@ -10,7 +10,7 @@ Partial Public Class uc_limnigrafinfo2
     ''' Runs when a logger read finishes and does nothing when e._Error is set. Failures outside
     ''' the inner Try blocks end the handler and are logged by the outer Catch.
     ''' </summary>
-    Private Sub _mpemlim2015_1_samandirali_samandirali_EventLimnigrafYaniSagimBitti2(ByVal sender As Object, ByVal e As SagimEventTipi) Handles _mpemlim2015_1_samandirali.EventLimnigrafYaniSagimBitti2
+    Private Sub _mpemlim2015_1_samandirali_EventLimnigrafYaniSagimBitti2(ByVal sender As Object, ByVal e As SagimEventTipi) Handles _mpemlim2015_1_samandirali.EventLimnigrafYaniSagimBitti2
         Try
 
 

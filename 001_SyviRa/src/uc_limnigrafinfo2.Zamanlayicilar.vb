@@ -430,7 +430,7 @@ Partial Public Class uc_limnigrafinfo2
     ''' Dispatcher.Invoke runs the body on the UI thread and blocks the raising thread until it
     ''' finishes. BilgiIslemci08 does the work.
     ''' </summary>
-    Private Sub _mdata_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim08.EventLimnigrafBilgileriniAlindi
+    Private Sub _mpemlim08_EventLimnigrafBilgileriniAlindi(sender As Object, e As EventTipi) Handles _mpemlim08.EventLimnigrafBilgileriniAlindi
         'connectoda tamamlandı sinyalini aldık
         Me.Dispatcher.Invoke(Sub()
             Call New BilgiIslemci08 With {.olay = e, .kontrol = Me}.Isle()
