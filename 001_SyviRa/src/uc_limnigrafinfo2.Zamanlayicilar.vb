@@ -332,9 +332,9 @@ Partial Public Class uc_limnigrafinfo2
     ''' showing "Durdur" and setting ipdata.yenileme to True. LimDurdur exits early with "Başlat"
     ''' and False. TimerDurumlariDegisti is raised with Nothing for both sender and args.
     ''' </summary>
-    Public Sub baglantitimergorevi(ByVal i1 As TimerDurumlari)
+    Public Sub baglantitimergorevi(ByVal gorev As TimerDurumlari)
 
-        TimerDurumu = i1
+        TimerDurumu = gorev
         ' The extra info text appears only while no station number has been received.
         If lblistasyonno.Content = "" Then
             lblekbilgi.Content = ipdata.bilgi
@@ -342,7 +342,7 @@ Partial Public Class uc_limnigrafinfo2
             lblekbilgi.Content = ""
         End If
 
-        If i1 = TimerDurumlari.YenidenDenemeBaslat Then
+        If gorev = TimerDurumlari.YenidenDenemeBaslat Then
 
             yenidendeneme_timeritime = 0
             yenidendeneme_timeriplus = 0
@@ -372,7 +372,7 @@ Partial Public Class uc_limnigrafinfo2
             dispatcherLimYenilemeTimer.Stop()
             limyenilemetime = 0
 
-        ElseIf i1 = TimerDurumlari.YenidenDenemeDurdur Then
+        ElseIf gorev = TimerDurumlari.YenidenDenemeDurdur Then
 
             yenidendeneme_timeritime = 0
             yenidendeneme_timeriplus = 0
@@ -381,7 +381,7 @@ Partial Public Class uc_limnigrafinfo2
             dispatcherYenidenBaglantiDenemeTimer.Stop()
             pbislem.ProgressValue = 0
 
-        ElseIf i1 = TimerDurumlari.LimYenilemeBaslat Then
+        ElseIf gorev = TimerDurumlari.LimYenilemeBaslat Then
             'Bağlantı başarılı olduğu için tüm bekleme olayları sıfırlanır.
 
             yenidendeneme_timeritime = 0
@@ -398,11 +398,11 @@ Partial Public Class uc_limnigrafinfo2
                 ipdatakayit()
             End If
 
-        ElseIf i1 = TimerDurumlari.LimYenilemeDurdur Then
+        ElseIf gorev = TimerDurumlari.LimYenilemeDurdur Then
             limyenilemetime = 0
             dispatcherLimYenilemeTimer.Stop()
             Uc_ProgressBar1.ProgressValue = 0
-        ElseIf i1 = TimerDurumlari.LimDurdur Then
+        ElseIf gorev = TimerDurumlari.LimDurdur Then
             'İşlemleri Tamamı Durdurmak için kullanılır.
             yenidendeneme_timeritime = 0
             yenidendeneme_timeriplus = 0
