@@ -158,35 +158,35 @@ Partial Public Class uc_limnigrafinfo2
         Try
             lblislembilgi.Content = ipdata.ip & " bağlanılmaya çalışılıyor..."
             'limnigraf bilgiler alınıyor.
-            If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 0 Then
+            If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_2010_1 Then
 
 
                 _mpemlim08.GetDatafromip()
 
-            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 1 Then
+            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1 Then
 
                 _mpemlim14.Lim_Bilgileri_Al()
 
-            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 2 Then
+            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_2 Then
 
                 _mpemlim2014_2.Lim_Bilgileri_Al()
 
-            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 3 Then
+            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_basincli Then
 
                 _mpemlim2014_3_basincli.Lim_Bilgileri_Al()
 
-            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 4 Then
+            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_samandirali Then
 
 
                 _mpemlim2014_4_samandirali.Lim_Bilgileri_Al()
 
-            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 5 Then
+            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M2014_1_samandirali_rev1 Then
 
 
                 _mpemlim2014_4_rev1_samandirali.Lim_Bilgileri_Al()
 
 
-            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 8 Then
+            ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_m_2015_1_Samandirali Then
 
 
                 _mpemlim2015_1_samandirali.Lim_Bilgileri_Al()

@@ -74,19 +74,19 @@ Partial Public Class uc_limnigrafinfo2
         ' Picks the protocol class from the model code. Only codes 0, 1, 2, 3, 4, 5, 8 and 10
         ' create an object, and at most one of the WithEvents fields is set. Any other code
         ' leaves all of them Nothing.
-        If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 0 Then
+        If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_2010_1 Then
             _mpemlim08 = New VelrerixLim("", ipdata.ip, ipdata.port, ipdata.LimTuru)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 1 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1 Then
             _mpemlim14 = New velrerix_lim_2014(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 2 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_2 Then
             _mpemlim2014_2 = New velrerix_lim_2014_2(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 3 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_basincli Then
             _mpemlim2014_3_basincli = New velrerix_lim_2014_3_basincli(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 4 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_samandirali Then
             _mpemlim2014_4_samandirali = New velrerix_lim_2014_4_samandirali(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 5 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M2014_1_samandirali_rev1 Then
             _mpemlim2014_4_rev1_samandirali = New velrerix_lim_2014_4_samandirali_rev1(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 8 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_m_2015_1_Samandirali Then
             _mpemlim2015_1_samandirali = New velrerix_lim_2015_1_Samandirali(ipdata)
         ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 10 Then
             _mpemlim2017_samandirali = New velrerix_lim_2017_samandirali(ipdata)
@@ -114,25 +114,25 @@ Partial Public Class uc_limnigrafinfo2
         Dim liminfo As New velrerix_lim_data_info
         ' This branch must run before ipdata is replaced, because it selects the object to
         ' release by the old model code, not the new one.
-        If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 0 Then
+        If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_2010_1 Then
             _mpemlim08.Dispose()
             _mpemlim08 = Nothing
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 1 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1 Then
             _mpemlim14 = Nothing
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 2 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_2 Then
             _mpemlim2014_2 = Nothing
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 3 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_basincli Then
             liminfo = _mpemlim2014_3_basincli.pemliminfo
             _mpemlim2014_3_basincli.Dispose()
             _mpemlim2014_3_basincli = Nothing
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 4 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_samandirali Then
             liminfo = _mpemlim2014_4_samandirali.pemliminfo
             _mpemlim2014_4_samandirali = Nothing
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 5 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M2014_1_samandirali_rev1 Then
             liminfo = _mpemlim2014_4_rev1_samandirali.pemliminfo
             _mpemlim2014_4_rev1_samandirali.Dispose()
             _mpemlim2014_4_rev1_samandirali = Nothing
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 8 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_m_2015_1_Samandirali Then
             liminfo = _mpemlim2015_1_samandirali.pemliminfo
             _mpemlim2015_1_samandirali.Dispose()
             _mpemlim2015_1_samandirali = Nothing
@@ -145,24 +145,24 @@ Partial Public Class uc_limnigrafinfo2
         ' From here on the model code is the new one, so the new branch can differ from the
         ' one just torn down.
         ipdata = ipd
-        If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 0 Then
+        If velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_2010_1 Then
             _mpemlim08 = New VelrerixLim("", ipdata.ip, ipdata.port, ipdata.LimTuru)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 1 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1 Then
             _mpemlim14 = New velrerix_lim_2014(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 2 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_2 Then
             _mpemlim2014_2 = New velrerix_lim_2014_2(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 3 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_basincli Then
             _mpemlim2014_3_basincli = New velrerix_lim_2014_3_basincli(ipdata)
             ' Codes 3, 5, 8 and 10 receive the carried info, even when the old model was a
             ' different one of these. If the old model was 0, 1, 2 or unknown, they get the
             ' empty instance instead.
             _mpemlim2014_3_basincli.pemliminfo = liminfo
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 4 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M_2014_1_samandirali Then
             _mpemlim2014_4_samandirali = New velrerix_lim_2014_4_samandirali(ipdata)
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 5 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_M2014_1_samandirali_rev1 Then
             _mpemlim2014_4_rev1_samandirali = New velrerix_lim_2014_4_samandirali_rev1(ipdata)
             _mpemlim2014_4_rev1_samandirali.pemliminfo = liminfo
-        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 8 Then
+        ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = LimTurids.Velrerix_Lim_m_2015_1_Samandirali Then
             _mpemlim2015_1_samandirali = New velrerix_lim_2015_1_Samandirali(ipdata)
             _mpemlim2015_1_samandirali.pemliminfo = liminfo
         ElseIf velrerix_lims.LimTurSorgula(ipdata.LimTuru) = 10 Then
