@@ -126,9 +126,9 @@ Partial Public Class uc_limnigrafinfo2
                     Dim bitisSaati As String
 
                     ' Each region (Bolge) gets its own subfolder under the application folder.
-                    klasor = My.Settings.appklasoru & "\" & DosyaAdiParcasi(CStr(kontrol._mpemlim2014_2.pemliminfo.Bolge)) & "\"
+                    klasor = My.Settings.appklasoru & "\" & DosyaAdiParcasi(kontrol._mpemlim2014_2.pemliminfo.Bolge) & "\"
                     If Not Directory.Exists(klasor) Then Directory.CreateDirectory(klasor)
-                    dosya = klasor & DosyaAdiParcasi(CStr(kontrol._mpemlim2014_2.pemliminfo.Bolge)) & "-" & DosyaAdiParcasi(kontrol._mpemlim2014_2.pemliminfo.StationName) & "_KOT.dat"
+                    dosya = klasor & DosyaAdiParcasi(kontrol._mpemlim2014_2.pemliminfo.Bolge) & "-" & DosyaAdiParcasi(kontrol._mpemlim2014_2.pemliminfo.StationName) & "_KOT.dat"
                     dosya = genel.Invalidpathtemizle(dosya)
                     ' The end is one minute before now, so the minute still in progress is not
                     ' requested.

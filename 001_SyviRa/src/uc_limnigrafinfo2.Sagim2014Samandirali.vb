@@ -88,8 +88,8 @@ Partial Public Class uc_limnigrafinfo2
                         Dim bastarsaat As Integer = CInt(e.bassat.Substring(0, 2))
                         Dim bastardk As Integer = CInt(e.bassat.Substring(3, 2))
 
-                        Dim max As Double = 0D
-                        Dim min As Double = CDbl(999999)
+                        Dim max As Double = 0
+                        Dim min As Double = 999999
                         Dim str_max As String = ""
                         Dim str_min As String = ""
 
@@ -255,8 +255,8 @@ Partial Public Class uc_limnigrafinfo2
                         End If
                     End If
 
-                    Dim max As Double = 0D
-                    Dim min As Double = CDbl(999999)
+                    Dim max As Double = 0
+                    Dim min As Double = 999999
                     Dim str_max As String = ""
                     Dim str_min As String = ""
                     Dim ort As Double = 0
@@ -289,8 +289,8 @@ Partial Public Class uc_limnigrafinfo2
                         Try
                             Dim deger_1 As Double = ((e.bytes(i - 2) * 256 + e.bytes(i + -1)) / 100)
                             Dim deger1 As Double = ((e.bytes(i + 2) * 256 + e.bytes(i + 3)) / 100)
-                            If (deger_1 + CDbl(1)) < deger Then
-                                If (deger1 + CDbl(1)) < deger Then
+                            If (deger_1 + 1) < deger Then
+                                If (deger1 + 1) < deger Then
                                     deger = (deger1 + deger_1) / 2
                                 End If
                             End If

@@ -79,9 +79,9 @@ Partial Public Class uc_limnigrafinfo2
                         End If
                         Dim str As String = ""
                         If saat < 10 Then str = str & "0"
-                        str = str & CType(saat, String) & ":"
+                        str = str & saat & ":"
                         If dakika < 10 Then str = str & "0"
-                        str = str & CType(dakika, String) & ":00"
+                        str = str & dakika & ":00"
 
                         ' Big-endian pair plus sabitkot, divided by 100. Bytes 4 and 210 with
                         ' sabitkot 0 give 1234, which becomes 12.34.
@@ -223,8 +223,8 @@ Partial Public Class uc_limnigrafinfo2
                                     ' give "9:5:00". When yenisistem is True, these two lines are
                                     ' written as the Max and Min lines instead of the scanned
                                     ' extremes.
-                                    str4 = e.tar & "  " & saatsev & "   " & String.Format("{0:0.00}", CDbl(sev / 100)).Replace(".", ",") & vbCrLf
-                                    str5 = e.tar & "  " & saattem & "   " & String.Format("{0:0.00}", CDbl(tem / 100)).Replace(".", ",") & vbCrLf
+                                    str4 = e.tar & "  " & saatsev & "   " & String.Format("{0:0.00}", sev / 100).Replace(".", ",") & vbCrLf
+                                    str5 = e.tar & "  " & saattem & "   " & String.Format("{0:0.00}", tem / 100).Replace(".", ",") & vbCrLf
 
                                     yenisistem = True
                                     sabitkot = 0
@@ -246,9 +246,9 @@ Partial Public Class uc_limnigrafinfo2
                             End If
                             Dim str As String = ""
                             If saat < 10 Then str = str & "0"
-                            str = str & CType(saat, String) & ":"
+                            str = str & saat & ":"
                             If dakika < 10 Then str = str & "0"
-                            str = str & CType(dakika, String) & ":00"
+                            str = str & dakika & ":00"
 
                             Dim yeniseviye As Double = (e.bytes(i) * 256 + e.bytes(i + 1) + sabitkot) / 100.0
 

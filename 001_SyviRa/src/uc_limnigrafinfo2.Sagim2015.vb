@@ -289,8 +289,8 @@ Partial Public Class uc_limnigrafinfo2
                                         ' hour byte above 23 throws.
                                         Dim vardmaxtarih As String = New DateTime(Now.Year, Now.Month, Now.Day, Convert.ToByte(bytesaatstr.Substring(3, 1)(0)), Convert.ToByte(bytesaatstr.Substring(4, 1)(0)), 0).ToLongTimeString
                                         Dim vardmintarih As String = New DateTime(Now.Year, Now.Month, Now.Day, Convert.ToByte(bytesaatstr.Substring(7, 1)(0)), Convert.ToByte(bytesaatstr.Substring(8, 1)(0)), 0).ToLongTimeString
-                                        vardiday_maxzaman = e.tar & "  " & vardmaxtarih & "   " & String.Format("{0:0.00}", CType((CType(max_kot_byte16, Double) / 100), Double)).Replace(".", ",") & vbNewLine
-                                        vardiday_minzaman = e.tar & "  " & vardmintarih & "   " & String.Format("{0:0.00}", CType((CType(min_kot_byte16, Double) / 100), Double)).Replace(".", ",") & vbNewLine
+                                        vardiday_maxzaman = e.tar & "  " & vardmaxtarih & "   " & String.Format("{0:0.00}", max_kot_byte16 / 100).Replace(".", ",") & vbNewLine
+                                        vardiday_minzaman = e.tar & "  " & vardmintarih & "   " & String.Format("{0:0.00}", min_kot_byte16 / 100).Replace(".", ",") & vbNewLine
                                         vardiday_basladi = True
 
                                         kot = 0
@@ -368,7 +368,7 @@ Partial Public Class uc_limnigrafinfo2
                                 ' The cutoff limits only the written lines; max and min use every
                                 ' reading in the buffer.
                                 If CDate(e.tar & " " & bits).Ticks > sonzaman.Ticks And CDate(e.tar & " " & bits).Ticks < CDate(e.tar & " " & e.bitsat).Ticks Then
-                                    str_sd_komut &= e.tar & "  " & bits & "   " & String.Format("{0:0.00}", CType(seviye, Double)).Replace(".", ",") & vbNewLine
+                                    str_sd_komut &= e.tar & "  " & bits & "   " & String.Format("{0:0.00}", seviye).Replace(".", ",") & vbNewLine
                                 End If
                                 ' ">=" keeps the latest of equal maxima, while "<" keeps the
                                 ' earliest of equal minima.
@@ -376,7 +376,7 @@ Partial Public Class uc_limnigrafinfo2
                                     maxseviye = seviye
 
                                     Try
-                                        maxzamanstr = e.tar & "  " & bits & "   " & String.Format("{0:0.00}", CType(seviye, Double)).Replace(".", ",") & vbNewLine
+                                        maxzamanstr = e.tar & "  " & bits & "   " & String.Format("{0:0.00}", seviye).Replace(".", ",") & vbNewLine
                                     Catch ex As Exception
                                         maxzamanstr = e.tar & "  " & bits & "   " & String.Format("{0:0.00}", 0).Replace(".", ",") & vbNewLine
 
@@ -387,7 +387,7 @@ Partial Public Class uc_limnigrafinfo2
                                     minxseviye = seviye
 
                                     Try
-                                        minzamanstr = e.tar & "  " & bits & "   " & String.Format("{0:0.00}", CType(seviye, Double)).Replace(".", ",") & vbNewLine
+                                        minzamanstr = e.tar & "  " & bits & "   " & String.Format("{0:0.00}", seviye).Replace(".", ",") & vbNewLine
                                     Catch ex As Exception
                                         minzamanstr = e.tar & "  " & bits & "   " & String.Format("{0:0.00}", 0).Replace(".", ",")
 
@@ -445,7 +445,7 @@ Partial Public Class uc_limnigrafinfo2
                                 If ipdata.limnigrafdatakayitformat = "0" Then
 
                                     ' Only format 0 gets an average line.
-                                    txt_dat_file &= "Ort  " & e.tar & "   " & String.Format("{0:0.00}", CType(ort, Double)).Replace(".", ",") & vbNewLine
+                                    txt_dat_file &= "Ort  " & e.tar & "   " & String.Format("{0:0.00}", ort).Replace(".", ",") & vbNewLine
                                 End If
                                 ' Device-reported max and min are used when the "-DATA" block
                                 ' parsed; otherwise the buffer values are used. The "Min" line

@@ -246,8 +246,8 @@ Partial Public Class uc_limnigrafinfo2
                                     Dim startStr As String = New DateTime(Now.Year, Now.Month, Now.Day, Convert.ToByte(kayityiz.Substring(3, 1)(0)), Convert.ToByte(kayityiz.Substring(4, 1)(0)), 0).ToLongTimeString
                                     Dim EndStr As String = New DateTime(Now.Year, Now.Month, Now.Day, Convert.ToByte(kayityiz.Substring(7, 1)(0)), Convert.ToByte(kayityiz.Substring(8, 1)(0)), 0).ToLongTimeString
 
-                                    max_yagis = e.tar & "  " & startStr & "   " & String.Format("{0:0.00}", CDbl(alarmvoltvalue / 100)).Replace(".", ",") & vbCrLf
-                                    min_yagis = e.tar & "  " & EndStr & "   " & String.Format("{0:0.00}", CDbl(alarmchargevalue / 100)).Replace(".", ",") & vbCrLf
+                                    max_yagis = e.tar & "  " & startStr & "   " & String.Format("{0:0.00}", alarmvoltvalue / 100).Replace(".", ",") & vbCrLf
+                                    min_yagis = e.tar & "  " & EndStr & "   " & String.Format("{0:0.00}", alarmchargevalue / 100).Replace(".", ",") & vbCrLf
                                     yagisanalogkayit = True
                                     kot = 0
                                 Else
