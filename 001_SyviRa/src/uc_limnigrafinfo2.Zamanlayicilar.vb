@@ -228,11 +228,9 @@ Partial Public Class uc_limnigrafinfo2
                 oLines.Enqueue(oLine)
             Loop
             osr.Close()
-            Dim oTenthLast As String = ""
             Dim oArray As String() = oLines.ToArray()
-            Dim svc As Integer = oArray.Count - 1
-            oTenthLast = oArray(svc)
-            Return oTenthLast
+            Dim oIndex As Integer = oArray.Count - 1
+            Return oArray(oIndex)
 
         Catch ex As Exception
             Return ""
@@ -254,11 +252,9 @@ Partial Public Class uc_limnigrafinfo2
                 oLines.Enqueue(oLine)
             Loop
             osr.Close()
-            Dim oTenthLast As String = ""
             Dim oArray As String() = oLines.ToArray()
-            Dim svc As Integer = oArray.Count - 6
-            oTenthLast = oArray(svc)
-            Return oTenthLast
+            Dim oIndex As Integer = oArray.Count - 6
+            Return oArray(oIndex)
 
         Catch ex As Exception
             Return ""
@@ -284,11 +280,9 @@ Partial Public Class uc_limnigrafinfo2
                 oLines.Enqueue(oLine)
             Loop
             osr.Close()
-            Dim oTenthLast As String = ""
             Dim oArray As String() = oLines.ToArray()
-            Dim svc As Integer = oArray.Count - 2
-            oTenthLast = oArray(svc)
-            Return oTenthLast
+            Dim oIndex As Integer = oArray.Count - 2
+            Return oArray(oIndex)
 
         Catch ex As Exception
             Return ""
@@ -313,11 +307,9 @@ Partial Public Class uc_limnigrafinfo2
                 oLines.Enqueue(oLine)
             Loop
             osr.Close()
-            Dim oTenthLast As String = ""
             Dim oArray As String() = oLines.ToArray()
-            Dim svc As Integer = oArray.Count - 1
-            oTenthLast = oArray(svc)
-            Return oTenthLast
+            Dim oIndex As Integer = oArray.Count - 1
+            Return oArray(oIndex)
 
 
         Catch ex As Exception
