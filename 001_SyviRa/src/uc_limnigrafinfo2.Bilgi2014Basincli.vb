@@ -312,7 +312,7 @@ Partial Public Class uc_limnigrafinfo2
                                                             ' minutes. With a 15-minute interval the threshold
                                                             ' is 23:29, so 23:45 moves the start to the next day
                                                             ' and 23:00 keeps the same day.
-                                                            If (artikdate.AddMinutes(-2 * _mpemlim2014_3_basincli.ipdata.otokayitsiklik + -1)) < sondateandtime Then
+                                                            If (artikdate.AddMinutes(-2 * _mpemlim2014_3_basincli.ipdata.otokayitsiklik - 1)) < sondateandtime Then
                                                                 buguntarihi = (CDate(sondata.Substring(0, 10) & " 00:00:00")).AddDays(1)
                                                             Else
                                                                 buguntarihi = (CDate(sondata.Substring(0, 10) & " 00:00:00"))

@@ -287,7 +287,7 @@ Partial Public Class uc_limnigrafinfo2
                         ' have no neighbour on one side. The index error is swallowed and they
                         ' keep their own value.
                         Try
-                            Dim deger_1 As Double = ((e.bytes(i - 2) * 256 + e.bytes(i + -1)) / 100)
+                            Dim deger_1 As Double = ((e.bytes(i - 2) * 256 + e.bytes(i - 1)) / 100)
                             Dim deger1 As Double = ((e.bytes(i + 2) * 256 + e.bytes(i + 3)) / 100)
                             If (deger_1 + 1) < deger Then
                                 If (deger1 + 1) < deger Then

@@ -258,7 +258,7 @@ Partial Public Class uc_limnigrafinfo2
                                     ' pair's value. On the last pair i+3 is out of range and the
                                     ' original value is kept.
                                     If str = "00:00:00" AndAlso e.bytes.Length > 3 Then
-                                        yeniseviye = (e.bytes(i + 1 + 1) * 256 + e.bytes(i + 3) + sabitkot) / 100.0
+                                        yeniseviye = (e.bytes(i + 2) * 256 + e.bytes(i + 3) + sabitkot) / 100.0
                                     End If
                                 End If
                             Catch ex As Exception
@@ -271,8 +271,8 @@ Partial Public Class uc_limnigrafinfo2
                                 ' replaced by their mean, e.g. 10.00, 11.50, 10.20 gives 10.10. At
                                 ' the first and last pair the neighbour index leaves the buffer,
                                 ' the Catch fires, and the reading stays as it is.
-                                Dim onceki As Double = (e.bytes(i - 2) * 256 + e.bytes((i + 1) - 2) + sabitkot) / 100.0
-                                Dim sonraki As Double = (e.bytes(i + 2) * 256 + e.bytes((i + 1) + 2) + sabitkot) / 100.0
+                                Dim onceki As Double = (e.bytes(i - 2) * 256 + e.bytes(i - 1) + sabitkot) / 100.0
+                                Dim sonraki As Double = (e.bytes(i + 2) * 256 + e.bytes(i + 3) + sabitkot) / 100.0
                                 If onceki + 1 < yeniseviye Then
                                     If sonraki + 1 < yeniseviye Then
                                         yeniseviye = (onceki + sonraki) / 2

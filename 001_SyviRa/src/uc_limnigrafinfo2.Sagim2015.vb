@@ -186,7 +186,7 @@ Partial Public Class uc_limnigrafinfo2
                                 If sonzamanstr = "" Then
                                     sonzaman = CDate(_mpemlim2015_1_samandirali.pemliminfo.LimDate.ToShortDateString & " 00:00:00")
                                 ElseIf sonzamanstr.IndexOf("Min") <> -1 Then
-                                    sonzaman = CDate(sonzamanstr.Substring(5, 10) & " 00:00:00").AddDays((1)).AddMinutes(-1)
+                                    sonzaman = CDate(sonzamanstr.Substring(5, 10) & " 00:00:00").AddDays(1).AddMinutes(-1)
                                 Else
                                     Try
                                         ' Data lines are the 10-character date, two spaces,
@@ -347,7 +347,7 @@ Partial Public Class uc_limnigrafinfo2
                                 ' neighbours it becomes their mean, e.g. 2.00, 3.50, 2.10 gives
                                 ' 2.05. The first and last readings lack a neighbour, so the index
                                 ' error sends them to the empty Catch unchanged.
-                                Dim seviye_bir_once As Double = (((e.bytes(len - 2) * 256) + e.bytes(len + -1)) + kot) / 100
+                                Dim seviye_bir_once As Double = (((e.bytes(len - 2) * 256) + e.bytes(len - 1)) + kot) / 100
                                 Dim seviye_bir_sonra As Double = (((e.bytes(len + 2) * 256) + e.bytes(len + 3)) + kot) / 100
                                 If seviye_bir_once + 1 < seviye Then
                                     If seviye_bir_sonra + 1 < seviye Then

@@ -291,7 +291,7 @@ Partial Public Class uc_limnigrafinfo2
                                 ' replaced by their mean, e.g. 2.10, 3.50, 2.20 gives 2.15. Only
                                 ' upward spikes are caught. The first and last samples have no
                                 ' neighbour, so the index throws and they pass through unfiltered.
-                                Dim minus1seviye As Double = (((e.bytes(k - 2) * 256) + e.bytes(k + -1)) + kot) / 100
+                                Dim minus1seviye As Double = (((e.bytes(k - 2) * 256) + e.bytes(k - 1)) + kot) / 100
                                 Dim plus1seviye As Double = (((e.bytes(k + 2) * 256) + e.bytes(k + 3)) + kot) / 100
                                 If minus1seviye + 1 < sev Then
                                     If plus1seviye + 1 < sev Then
