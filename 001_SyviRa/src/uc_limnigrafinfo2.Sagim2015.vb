@@ -215,7 +215,7 @@ Partial Public Class uc_limnigrafinfo2
                         ' These are sentinels, and the first reading replaces both. With no
                         ' readings, maxzamanstr and minzamanstr stay empty and the summary lines
                         ' carry only their labels.
-                        Dim minxseviye As Double = 999999
+                        Dim minseviye As Double = 999999
                         Dim maxzamanstr As String = ""
                         Dim minzamanstr As String = ""
 
@@ -383,8 +383,8 @@ Partial Public Class uc_limnigrafinfo2
                                     End Try
 
                                 End If
-                                If seviye < minxseviye Then
-                                    minxseviye = seviye
+                                If seviye < minseviye Then
+                                    minseviye = seviye
 
                                     Try
                                         minzamanstr = e.tar & "  " & bits & "   " & String.Format("{0:0.00}", seviye).Replace(".", ",") & vbNewLine
