@@ -4,7 +4,7 @@ Imports System.IO
 Imports System.Net.Dns
 Imports System.Net.Sockets
 Imports SyviRa.genel
-Imports DynamicDataDisplay.DataSources
+Imports Microsoft.Research.DynamicDataDisplay.DataSources
 Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Media
